@@ -1,0 +1,160 @@
+Imports System.Threading
+''' <summary>
+''' Locates the conversion library file, probes it through avLib.converter and, when the probe
+''' succeeds, copies it into the program folder and makes it the default MP3 encoder.
+''' </summary>
+Public NotInheritable Class DefaultMp3Configurator
+    Private converter As avLib.converter
+    Private thdConversion As Thread
+
+    Private Delegate Sub SuccessCallback()
+    Private Delegate Sub ProgressCallback()
+    Private Delegate Sub FailureCallback()
+    Private initializationInvokeCallback As SuccessCallback
+    Private conversionCallback As SuccessCallback
+    Private initializationErrorCallBack As SuccessCallback
+
+    ''' <summary>
+    ''' Does nothing when the file is missing. A sampleRate below zero after init counts as failure
+    ''' and clears OutputFolder and IsRunning.
+    ''' </summary>
+    Public Sub ConvertFile(ByVal filepath As String)
+        If System.IO.File.Exists(filepath) Then
+            Dim sampleRate As Long = 0
+            Dim frameSize As Long = 0
+
+            converter = New avLib.converter
+            Call converter.init(filepath, sampleRate, frameSize)
+
+            ' The converter only probes the file, so BASS is unloaded before the result is acted
+            ' on.
+            Call converter.unloadBass()
+
+            If sampleRate > -1 Then
+                AppSettings.OutputFolder = filepath
+                AppSettings.IsRunning = True
+
+                Call Me.initializationInvokeCallback.Invoke()
+            Else
+                AppSettings.OutputFolder = String.Empty
+                AppSettings.IsRunning = False
+
+                Call Me.initializationErrorCallBack.Invoke()
+            End If
+
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Tries the System folder first, then searches Program Files recursively.
+    ''' </summary>
+    Private Sub InitializeAAC()
+        Dim filepath As String = Environment.GetFolderPath(Environment.SpecialFolder.System)
+        If Right(filepath, 1) <> "\"c Then filepath += "\"c
+        filepath += Constants.FileName_iTunes
+
+        If System.IO.File.Exists(filepath) Then
+            Dim sampleRate As Long = 0
+            Dim frameSize As Long = 0
+
+            converter = New avLib.converter
+            Call converter.init(filepath, sampleRate, frameSize)
+
+            Call converter.unloadBass()
+
+            If sampleRate > -1 Then
+                AppSettings.OutputFolder = filepath
+                AppSettings.IsRunning = True
+
+                Call Me.initializationInvokeCallback.Invoke()
+
+                Call AppSettings.MainInstance.trySetDefaultMp3()
+            End If
+
+        Else
+            'check in program files first
+            filepath = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
+            If Right(filepath, 1) <> "\"c Then filepath += "\"c
+            Dim parentdir As New System.IO.DirectoryInfo(filepath)
+            For Each fileobj As System.IO.FileInfo In parentdir.GetFiles
+                ' Only the file name is lowercased, so this matches only if
+                ' Constants.FileName_iTunes is lowercase.
+                If fileobj.Name.ToLower = Constants.FileName_iTunes Then
+                    AppSettings.OutputFolder = fileobj.FullName
+                    AppSettings.IsRunning = True
+                End If
+            Next
+
+            For Each dirobj As System.IO.DirectoryInfo In parentdir.GetDirectories
+                Call CheckFolderForiTunes(dirobj.FullName)
+                If AppSettings.IsRunning Then Exit For
+            Next
+        End If
+
+        ' Runs on both branches, with whatever path OutputFolder holds at this point.
+        Dim sampleRateNew As Long = 0
+        Dim frameSizeNew As Long = 0
+
+        converter = New avLib.converter
+        Call converter.init(AppSettings.OutputFolder, sampleRateNew, frameSizeNew)
+
+        Call converter.unloadBass()
+
+
+        If sampleRateNew > -1 Then
+            Call Me.initializationInvokeCallback.Invoke()
+            Dim pathToMove As String = IniFile.AppFolder & StringTable.rt(-116412733)
+            Try
+                ' OutputFolder moves to the copy only after the copy succeeds. A failed copy is
+                ' swallowed and leaves OutputFolder on the found path.
+                Call System.IO.File.Copy(AppSettings.OutputFolder, pathToMove, True)
+                AppSettings.OutputFolder = pathToMove
+
+                Call AppSettings.MainInstance.trySetDefaultMp3()
+
+            Catch ex As Exception
+
+            End Try
+
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' The callbacks from InitializeAAC fire on this background thread, not the UI thread.
+    ''' </summary>
+    Public Sub StartSearch()
+        Me.thdConversion = New Thread(AddressOf InitializeAAC)
+        Me.thdConversion.Name = "AAC_INIT_THREAD"
+        Me.thdConversion.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Searches depth-first, with IsRunning doubling as the found flag. An exception in a folder
+    ''' ends the search of that folder and its remaining subfolders.
+    ''' </summary>
+    Private Sub CheckFolderForiTunes(ByVal strPath As String)
+        Try
+            Dim foldObjParent As New System.IO.DirectoryInfo(strPath)
+            For Each fileobj As System.IO.FileInfo In foldObjParent.GetFiles
+                If fileobj.Name.ToLower = Constants.FileName_iTunes Then
+                    AppSettings.OutputFolder = fileobj.FullName
+                    AppSettings.IsRunning = True
+                End If
+            Next
+
+            If AppSettings.IsRunning Then Exit Sub
+
+            For Each dirobj As System.IO.DirectoryInfo In foldObjParent.GetDirectories
+                Call CheckFolderForiTunes(dirobj.FullName)
+            Next
+
+            If AppSettings.IsRunning Then Exit Sub
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+End Class

@@ -1,0 +1,361 @@
+''' <summary>
+''' The INI functions use the ANSI Win32 entry points, so characters outside the system code page do
+''' not survive a write and read.
+''' </summary>
+Module IniFile
+
+
+#Region " Shell Method Utility "
+
+    ''' <summary>
+    ''' Runs the Shell Execute Method
+    ''' </summary>
+    ''' <param name="hwnd">
+    ''' Integer Owner Window Handle
+    ''' </param>
+    ''' <param name="lpOperation">
+    ''' String Operation to Perform
+    ''' </param>
+    ''' <param name="lpFile">
+    ''' String File to Execute
+    ''' </param>
+    ''' <param name="lpParameters">
+    ''' String Parameters
+    ''' </param>
+    ''' <param name="lpDirectory">
+    ''' String Working Directory
+    ''' </param>
+    ''' <param name="nShowCmd">
+    ''' Integer Show Command
+    ''' </param>
+    ''' <returns></returns>
+    ''' <remarks>
+    ''' Instead of using the Shell Keyword it has been evaled to use 
+    ''' Shell Execute Function in the Shell32.dll for Enhanced Functionality
+    ''' </remarks>
+    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+
+#End Region
+
+#Region "API Calls for INI Management"
+    ''' <summary>
+    ''' Gets Access to the  Native Windows INI Manager Utility
+    ''' </summary>
+    ''' <param name="_Section">
+    ''' String Section Header
+    ''' </param>
+    ''' <param name="_Key">
+    ''' String Name Field
+    ''' </param>
+    ''' <param name="_Default">
+    ''' String Key Field
+    ''' </param>
+    ''' <param name="_Retval">
+    ''' StringBuilder Instance of String Builder Object
+    ''' </param>
+    ''' <param name="_Size">
+    ''' Max value of StringBuilder
+    ''' </param>
+    ''' <param name="_FileName">
+    ''' String Name of INI File
+    ''' </param>
+    ''' <returns>
+    ''' Integer Operation Result
+    ''' </returns>
+    Private Declare Ansi Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" ( _
+      ByVal _Section As String, ByVal _Key As String, ByVal _Default As String, _
+      ByVal _Retval As System.Text.StringBuilder, ByVal _Size As Integer, ByVal _FileName As String) As Integer
+
+    ''' <summary>
+    ''' Delegates the Task of Writing to an INI File to the Native Windows System
+    ''' Utility
+    ''' </summary>
+    ''' <param name="_Section">
+    ''' String Section Name where the Key Apears
+    ''' </param>
+    ''' <param name="_Key">
+    ''' String Key Field Name to Add
+    ''' </param>
+    ''' <param name="_Value">
+    ''' String Value Associated to the Key Field
+    ''' </param>
+    ''' <param name="_FileName">
+    ''' String Name of the INI File
+    ''' </param>
+    ''' <returns>
+    ''' Long
+    ''' </returns>
+    Private Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" ( _
+   ByVal _Section As String, ByVal _Key As String, ByVal _Value As String, _
+   ByVal _FileName As String) As Long
+
+
+    ''' <summary>
+    ''' Gets the Names of all Sections of an INI File from the Native Windows System
+    ''' Utility
+    ''' </summary>
+    ''' <param name="_section">
+    ''' Buffer for the Section Names
+    ''' </param>
+    ''' <param name="nSize">
+    ''' nSize 
+    ''' </param>
+    ''' <param name="_FileName">
+    ''' String Name of the INI File
+    ''' </param>
+    ''' <returns>
+    ''' Integer 
+    ''' </returns>
+    Private Declare Function GetPrivateProfileSectionNames Lib "kernel32.dll" _
+                    Alias "GetPrivateProfileSectionNamesA" (ByVal _section() As Byte, ByVal _
+                    nSize As Integer, ByVal _FileName As String) As Integer
+#End Region
+
+#Region "Common INI File Functions in Module"
+
+#Region " AppData Directories Locator "
+    ''' <summary>
+    ''' Only GetAppDataFolder assigns this path, so it must run before the first ReadIniString or
+    ''' WriteIniString.
+    ''' </summary>
+    Private IniPath As String
+    Public AppFolder, StartupFolder As String
+    Public UseAppData As Boolean = True
+    ''' <summary>
+    ''' Gets the default User Application Data Dir and Local App Data Dir as its Own Subfolder
+    ''' </summary>
+    ''' <returns>
+    ''' String Path to the INI File
+    ''' </returns>
+    Public Function GetAppDataFolder() As String
+        ' Errors, including a failed MkDir, are skipped and the path is still returned.
+        On Error Resume Next
+        Dim iniFilePath As String
+        iniFilePath = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+
+        Dim lastChar, startupLastChar As String
+        lastChar = iniFilePath.Substring(iniFilePath.Length - 1, 1)
+        If lastChar <> "\" Then
+            iniFilePath = iniFilePath & "\"
+        End If
+
+        If DirectoryExists(iniFilePath) Then
+            ' In this branch AppFolder ends without a backslash, while the fallback branch below
+            ' ends with one.
+            AppFolder = iniFilePath
+            AppFolder = AppFolder & "M4A DVR Converters"
+
+            If Not DirectoryExists(AppFolder) Then
+                MkDir(AppFolder)
+            End If
+
+            iniFilePath = iniFilePath & "M4A DVR Converters"
+
+            If Not DirectoryExists(iniFilePath) Then
+                MkDir(iniFilePath)
+            End If
+
+            ' The result is the roaming ApplicationData folder plus "M4A DVR
+            ' Converters\M4A_DVR_Converter.ini".
+            iniFilePath = iniFilePath & "\M4A_DVR_Converter.ini"
+        Else
+            'We decided to implement a contingancy on this one
+
+            AppFolder = Application.StartupPath
+            startupLastChar = AppFolder.Substring(AppFolder.Length - 1, 1)
+            If startupLastChar <> "\" Then
+                AppFolder = AppFolder & "\"
+            End If
+            ' StartupFolder is assigned only on this branch. On the normal path it keeps its
+            ' previous value.
+            StartupFolder = AppFolder
+            iniFilePath = Application.StartupPath & "M4A_DVR_Converter.ini"
+        End If
+        IniPath = iniFilePath
+        Return iniFilePath
+    End Function
+
+
+    ''' <summary>
+    ''' Removes the INI File From the Cache
+    ''' </summary>
+    ''' <remarks>
+    ''' This ensures that the File in Memory is not used when it is Updated.
+    ''' </remarks>
+    Public Sub DeleteConfigFile()
+        ' Kill raises an error when the file does not exist.
+        Kill(IniPath)
+    End Sub
+
+
+    ''' <summary>
+    ''' Tests the Existance of a Directory
+    ''' </summary>
+    ''' <param name="pathSpec">
+    ''' String Path Name
+    ''' </param>
+    ''' <returns>
+    ''' Boolean 
+    ''' </returns>
+    Public Function DirectoryExists(ByVal pathSpec As String) As Boolean
+
+        ' DirectoryInfo.Exists is False for a file path and when the check itself fails. An empty
+        ' string throws from the constructor.
+        Dim info As New System.IO.DirectoryInfo(pathSpec)
+        Return info.Exists
+    End Function
+
+    ''' <summary>
+    ''' Tests if specifed File Exists
+    ''' </summary>
+    ''' <param name="filePath">
+    ''' String File Name
+    ''' </param>
+    ''' <returns>
+    ''' Boolean
+    ''' </returns>
+    Public Function FileExists(ByVal filePath As String) As Boolean
+        On Error Resume Next
+        ' Any error from FileLen, such as a missing file or denied access, makes Err.Number
+        ' positive and the result False.
+        Dim length As Long = FileLen(filePath)
+        Dim exists As Boolean = Err.Number <= 0
+        On Error GoTo 0
+        Return exists
+    End Function
+
+#End Region
+
+#Region " Writes a Key to an INI File "
+
+    ''' <summary>
+    ''' Runs the Shell Execute Method on a File
+    ''' </summary>
+    ''' <param name="filePath">
+    ''' String File to Execute
+    ''' </param>
+    ''' <param name="workingFolder">
+    ''' String Working Directory
+    ''' </param>
+    ''' <param name="extra">
+    ''' String Not Used
+    ''' </param>
+    ''' <returns>
+    ''' Long Result of Shell Execute
+    ''' </returns>
+    Public Function RunShellCommand(ByVal filePath As String, ByVal workingFolder As String, ByVal extra As String) As Long
+
+        Dim windowHandle As Integer = 0
+        Dim operation As String = "invalid"
+        Dim parameters As String = String.Empty
+        Dim result As Long
+        result = ShellExecute(windowHandle, operation, filePath, parameters, workingFolder, 1)
+        Return result
+    End Function
+
+
+    ''' <summary>
+    ''' Retrieves the Value of an Ini Key using the Default INI File
+    ''' </summary>
+    ''' <param name="section">
+    ''' String Name of Section where Key is found
+    ''' </param>
+    ''' <param name="key">
+    ''' String Name of the Key to Access
+    ''' </param>
+    ''' <returns>
+    ''' String Lookup Value
+    ''' </returns>
+    Public Function ReadIniString(ByVal section As String, ByVal key As String) As String
+
+        ' This empty default is what comes back for a missing key or section, which is why callers
+        ' test for String.Empty.
+        Dim RetVal As String = System.String.Empty
+        Try
+            ' Values longer than 32767 characters are cut off at the buffer size.
+            Dim StringBuilder As New System.Text.StringBuilder(32768)
+            Dim _ReturnVal As Integer = GetPrivateProfileString(section, key, RetVal, StringBuilder, 32768, IniPath)
+            ReadIniString = StringBuilder.ToString()
+        Catch ex As Exception
+            ReadIniString = RetVal
+        End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Writes the Key to the INI File 
+    ''' </summary>
+    ''' <param name="section">
+    ''' String Name of the Section where the Value is
+    ''' </param>
+    ''' <param name="key">
+    ''' String Name of Key to Update
+    ''' </param>
+    ''' <param name="value">
+    ''' Value to Assign to the Key
+    ''' </param>
+    ''' <returns>
+    ''' Object Result of the Update
+    ''' </returns>
+    Public Function WriteIniString(ByVal section As String, ByVal key As String, ByVal value As String) As Object
+
+        ' WritePrivateProfileString creates the file, section and key as needed. Its
+        ' nonzero-on-success result is returned boxed as Object.
+        Return WritePrivateProfileString(section, key, value, IniPath)
+    End Function
+#End Region
+
+#Region " Reads a Key from a File "
+    Public Function ReadIniValue(ByVal section As String, ByVal key As String) As Object
+        Dim RetVal As String = Nothing
+        Return WritePrivateProfileString(section, key, RetVal, IniPath)
+    End Function
+
+    ''' <summary>
+    ''' Gets the List of Sections in the Ini File
+    ''' </summary>
+    ''' <returns>
+    ''' ArrayList List of Sections
+    ''' </returns>
+    Public Function ReadIniSectionNames() As ArrayList
+        Dim sections As New ArrayList
+        Dim buffer() As Byte
+        ' Holds 32769 bytes while only 32768 are offered to the API, leaving one spare byte.
+        ReDim buffer(32768)
+        Dim position, lastPosition As Integer
+        lastPosition = 0
+        Try
+            ' The result is the count of characters copied, without the final null. 0 leaves the
+            ' list empty.
+            position = GetPrivateProfileSectionNames(buffer, 32768, IniPath)
+        Catch
+            Return sections
+        End Try
+        ' ASCII decoding turns bytes above 127 into question marks, so section names with such
+        ' characters do not come back intact.
+        Dim encoding As New System.Text.ASCIIEncoding
+        If position > 0 Then
+            Dim names As String = encoding.GetString(buffer)
+            position = 0
+            lastPosition = -1
+            ' Names are separated by single nulls and end with a double null. "A\0B\0\0" yields A
+            ' and B, and the loop stops at the empty gap between the two final nulls.
+            Do
+                position = names.IndexOf(Chr(0), lastPosition + 1)
+                If (position - lastPosition) = 1 Then Exit Do
+                If position = -1 Then Exit Do
+                Try
+                    sections.Add(names.Substring(lastPosition + 1, position - lastPosition - 1))
+                Catch
+                End Try
+                lastPosition = position
+            Loop
+        End If
+        Return sections
+    End Function
+
+#End Region
+
+#End Region
+
+End Module

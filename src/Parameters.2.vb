@@ -1,0 +1,330 @@
+Partial Public Class Parameters
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Captions are looked up by fixed index in UiText.Lines, then every control is filled from
+    ''' AppSettings. The change handlers below write back to the same fields, so each load line and
+    ''' its handler must name the same field.
+    ''' </summary>
+    Private Sub LoadLocalizedText(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Text = UiText.Lines(35)
+        SettingsTabControl.TabPages(0).Text = UiText.Lines(90)
+        SettingsTabControl.TabPages(1).Text = UiText.Lines(91)
+        SettingsTabControl.TabPages(2).Text = UiText.Lines(123)
+        SettingsTabControl.TabPages(3).Text = UiText.Lines(92)
+        SettingsTabControl.TabPages(4).Text = UiText.Lines(93)
+        TrimSilenceCheckBox.Text = UiText.Lines(94)
+        FileNameLabel.Text = UiText.Lines(95)
+        DitherLabel.Text = UiText.Lines(96)
+        OutputPathLabel.Text = UiText.Lines(97)
+        ThreadCountLabel.Text = UiText.Lines(98)
+        VbrModeLabel.Text = UiText.Lines(99)
+        KeepDateCheckBox.Text = UiText.Lines(100)
+        DeleteSourceCheckBox.Text = UiText.Lines(101)
+        OverwriteCheckBox.Text = UiText.Lines(102)
+        StartTimeCheckBox.Text = UiText.Lines(103)
+        CopyTagsCheckBox.Text = UiText.Lines(104)
+        CodecLabel.Text = UiText.Lines(105)
+        QualityLabel.Text = UiText.Lines(106)
+        ChannelsLabel.Text = UiText.Lines(107)
+        SampleRateLabel.Text = UiText.Lines(108)
+        BitrateLabel.Text = UiText.Lines(109)
+        DelayCheckBox.Text = UiText.Lines(110)
+        GainLabel.Text = UiText.Lines(111)
+        ChannelMapLabel.Text = UiText.Lines(112)
+        CaptionLabel4.Text = UiText.Lines(113)
+        OutputGroupBox.Text = UiText.Lines(114)
+        MonoCheckBox.Text = UiText.Lines(115)
+        ContainerLabel.Text = UiText.Lines(116)
+        EncoderGroupBox.Text = UiText.Lines(117)
+        FastStartCheckBox.Text = UiText.Lines(118)
+        DepthLabel.Text = UiText.Lines(119)
+        ResamplerLabel.Text = UiText.Lines(120)
+        ' This label reuses index 116, the ContainerLabel caption. The three labels below likewise
+        ' reuse indexes 111 to 113.
+        CaptionLabel5.Text = UiText.Lines(116)
+        StartButton.Text = UiText.Lines(89)
+        CaptionLabel3.Text = UiText.Lines(111)
+        CaptionLabel2.Text = UiText.Lines(112)
+        CaptionLabel1.Text = UiText.Lines(113)
+        OutputFolderTextBox.Text = AppSettings.OutputFolder
+        TrimSilenceCheckBox.Checked = AppSettings.UseSourceFolder
+        ' Keep this in step with OnUseSourceFolderChanged, which applies the same enable rule when
+        ' the box is toggled.
+        If AppSettings.UseSourceFolder Then
+            FileNameTextBox.Enabled = False
+            BrowseButton.Enabled = False
+        Else
+            FileNameTextBox.Enabled = True
+            BrowseButton.Enabled = True
+        End If
+        FileNameTextBox.Text = AppSettings.SettingsFolder
+        ' The stored value is used as a list position. It must lie between -1 and Items.Count - 1,
+        ' or the assignment throws ArgumentOutOfRangeException.
+        FormatComboBox.SelectedIndex = CInt(AppSettings.ThreadCount)
+        ChannelMapComboBox.Text = AppSettings.EncodeOptions.Channels.ToString
+        GainComboBox.Text = AppSettings.EncodeOptions.SampleRate.ToString
+        ProfileComboBox.Text = AppSettings.EncodeOptions.Bitrate.ToString
+        MonoCheckBox.Checked = AppSettings.EncodeOptions.IsMono
+        FastStartCheckBox.Checked = AppSettings.EncodeOptions.IsVbr
+        ContainerComboBox.Text = AppSettings.EncodeOptions.Level.ToString
+        DepthComboBox.Text = AppSettings.EncodeOptions.MinBitrate.ToString
+        ResamplerComboBox.Text = AppSettings.EncodeOptions.MaxBitrate.ToString
+        ChoiceBox2.Text = CStr(AppSettings.StreamOptions.Channels)
+        ChoiceBox1.Text = CStr(AppSettings.StreamOptions.Bitrate)
+        ChoiceBox3.Text = CStr(AppSettings.StreamOptions.SampleRate)
+        ThreadCountComboBox.Text = AppSettings.OutputOptions.OutBitrate.ToString
+        VbrModeComboBox.Text = AppSettings.OutputOptions.OutFormat.ToString
+        ' These options are stored as integers, and any nonzero value counts as checked. The
+        ' checkbox handlers store CInt(Boolean), which is -1 for True, while OnOptionGroupToggled
+        ' stores 1. Both read back as checked.
+        KeepDateCheckBox.Checked = AppSettings.OutputOptions.OutChannels <> 0
+        DeleteSourceCheckBox.Checked = AppSettings.OutputOptions.OutQuality <> 0
+        OverwriteCheckBox.Checked = AppSettings.OutputOptions.OutGain <> 0
+        StartTimeCheckBox.Checked = AppSettings.OutputOptions.OutStartTime <> 0
+        CopyTagsCheckBox.Checked = AppSettings.OutputOptions.OutEndTime <> 0
+        CodecComboBox.Text = AppSettings.OutputOptions.OutExtension
+        QualityComboBox.Text = AppSettings.OutputOptions.FallbackBitrate.ToString
+        ChannelsComboBox.Text = AppSettings.OutputOptions.OutNamePattern
+        SampleRateComboBox.Text = AppSettings.OutputOptions.OutFolderPattern
+        BitrateComboBox.Text = AppSettings.OutputOptions.OutSampleRate.ToString
+        DelayCheckBox.Checked = AppSettings.OutputOptions.OutDelay <> 0
+        ' The same range rule as the format index applies here. OnDeviceIndexChanged also passes
+        ' this value on to Form1.TabControl2.
+        DeviceComboBox.SelectedIndex = AppSettings.MaxRetries
+    End Sub
+
+    Private Sub OnFormatIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        AppSettings.ThreadCount = FormatComboBox.SelectedIndex
+    End Sub
+
+    ''' <summary>
+    ''' Mono and VBR exclude each other, so checking one clears the other. With mono on, only the
+    ''' level box is editable. With neither on, the fixed bitrate box is editable again.
+    ''' </summary>
+    Private Sub OnFirstModeToggled(ByVal sender As Object, ByVal e As System.EventArgs)
+        AppSettings.EncodeOptions.IsMono = MonoCheckBox.Checked
+        If MonoCheckBox.Checked Then
+            FastStartCheckBox.Checked = False
+            DepthComboBox.Enabled = False
+            ResamplerComboBox.Enabled = False
+            ContainerComboBox.Enabled = True
+            ProfileComboBox.Enabled = False
+        Else
+            ContainerComboBox.Enabled = False
+            ' Within this branch mono is already off, so the fixed bitrate box comes back only
+            ' when VBR is off too.
+            If Not MonoCheckBox.Checked And Not FastStartCheckBox.Checked Then
+                ProfileComboBox.Enabled = True
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' With VBR on, the minimum and maximum bitrate boxes are editable and the level box is not.
+    ''' </summary>
+    Private Sub OnSecondModeToggled(ByVal sender As Object, ByVal e As System.EventArgs)
+        AppSettings.EncodeOptions.IsVbr = FastStartCheckBox.Checked
+        If FastStartCheckBox.Checked Then
+            MonoCheckBox.Checked = False
+            DepthComboBox.Enabled = True
+            ResamplerComboBox.Enabled = True
+            ContainerComboBox.Enabled = False
+        Else
+            DepthComboBox.Enabled = False
+            ResamplerComboBox.Enabled = False
+            If Not MonoCheckBox.Checked Then
+                ProfileComboBox.Enabled = True
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' IsRunning is read after ConvertFile runs on the output folder. When it is False, the user is
+    ''' warned and a path read from the INI file replaces the folder, which is then tried once more.
+    ''' An empty INI value skips the retry. The form closes in every case, whatever the second
+    ''' attempt leaves in IsRunning.
+    ''' </summary>
+    Private Sub OnSaveAndClose(ByVal sender As Object, ByVal e As EventArgs)
+        Dim configurator As New DefaultMp3Configurator
+        configurator.ConvertFile(OutputFolderTextBox.Text)
+        If Not AppSettings.IsRunning Then
+            MsgBox(UiText.Lines(39), MsgBoxStyle.Exclamation, Application.ProductName)
+            Dim strEncoderPath As String
+            strEncoderPath = IniFile.ReadIniString(UiText.Lines(40), UiText.Lines(41))
+            If strEncoderPath <> String.Empty Then
+                OutputFolderTextBox.Text = strEncoderPath
+                AppSettings.OutputFolder = strEncoderPath
+                configurator.ConvertFile(OutputFolderTextBox.Text)
+            End If
+        End If
+        configurator = Nothing
+        Close()
+    End Sub
+
+    Private Sub OnValueNChanged(ByVal sender As Object, ByVal e As EventArgs)
+        ' CInt throws InvalidCastException on empty or non-numeric text, such as while the user is
+        ' typing, and nothing catches it here. Fractional text is rounded to even, so "128.5"
+        ' gives 128 and "129.5" gives 130.
+        AppSettings.EncodeOptions.SampleRate = CInt(GainComboBox.Text)
+    End Sub
+
+    Private Sub OnValueLChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.EncodeOptions.Channels = CInt(ChannelMapComboBox.Text)
+    End Sub
+
+    Private Sub OnValueMChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.EncodeOptions.Bitrate = CInt(ProfileComboBox.Text)
+    End Sub
+
+    Private Sub OnValueOChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.EncodeOptions.Level = CInt(ContainerComboBox.Text)
+    End Sub
+
+    Private Sub OnValueRChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.EncodeOptions.MinBitrate = CInt(DepthComboBox.Text)
+    End Sub
+
+    Private Sub OnValueSChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.EncodeOptions.MaxBitrate = CInt(ResamplerComboBox.Text)
+    End Sub
+
+    ''' <summary>
+    ''' This box gates the six output detail controls handled below. Its own flag is stored as 1 or
+    ''' 0.
+    ''' </summary>
+    Private Sub OnOptionGroupToggled(ByVal sender As Object, ByVal e As EventArgs)
+        If CopyTagsCheckBox.Checked Then
+            AppSettings.OutputOptions.OutEndTime = 1
+            CodecComboBox.Enabled = True
+            QualityComboBox.Enabled = True
+            ChannelsComboBox.Enabled = True
+            SampleRateComboBox.Enabled = True
+            BitrateComboBox.Enabled = True
+            DelayCheckBox.Enabled = True
+        Else
+            AppSettings.OutputOptions.OutEndTime = 0
+            CodecComboBox.Enabled = False
+            QualityComboBox.Enabled = False
+            ChannelsComboBox.Enabled = False
+            SampleRateComboBox.Enabled = False
+            BitrateComboBox.Enabled = False
+            DelayCheckBox.Enabled = False
+        End If
+    End Sub
+
+    Private Sub OnCountTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutBitrate = CInt(ThreadCountComboBox.Text)
+    End Sub
+
+    Private Sub OnNameTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutFormat = VbrModeComboBox.Text
+    End Sub
+
+    Private Sub OnOptionWChecked(ByVal sender As Object, ByVal e As EventArgs)
+        ' CInt(True) is -1 in Visual Basic, so the stored flag is -1 or 0.
+        AppSettings.OutputOptions.OutChannels = CInt(KeepDateCheckBox.Checked)
+    End Sub
+
+    Private Sub OnOptionXChecked(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutQuality = CInt(DeleteSourceCheckBox.Checked)
+    End Sub
+
+    Private Sub OnOptionYChecked(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutGain = CInt(OverwriteCheckBox.Checked)
+    End Sub
+
+    Private Sub OnOptionZChecked(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutStartTime = CInt(StartTimeCheckBox.Checked)
+    End Sub
+
+    Private Sub OnTitleTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutExtension = CodecComboBox.Text
+    End Sub
+
+    Private Sub OnSizeTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.FallbackBitrate = CInt(QualityComboBox.Text)
+    End Sub
+
+    Private Sub OnPathTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutNamePattern = ChannelsComboBox.Text
+    End Sub
+
+    Private Sub OnNoteTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutFolderPattern = SampleRateComboBox.Text
+    End Sub
+
+    Private Sub OnDelayTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutSampleRate = CInt(BitrateComboBox.Text)
+    End Sub
+
+    Private Sub OnExtraChecked(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.OutputOptions.OutDelay = CInt(DelayCheckBox.Checked)
+    End Sub
+
+    ''' <summary>
+    ''' The same index also selects a tab in Form1.TabControl2, so it must be valid for both
+    ''' controls.
+    ''' </summary>
+    Private Sub OnDeviceIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.MaxRetries = DeviceComboBox.SelectedIndex
+        My.Forms.Form1.TabControl2.SelectedIndex = AppSettings.MaxRetries
+    End Sub
+
+    ''' <summary>
+    ''' The dialog result is not checked. On Cancel, SelectedPath keeps its earlier value, so a
+    ''' previous choice is applied again. Any exception is discarded.
+    ''' </summary>
+    Private Sub OnBrowseFolderClicked(ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            FolderDialog.ShowDialog()
+            If FolderDialog.SelectedPath <> String.Empty Then
+                AppSettings.SettingsFolder = FolderDialog.SelectedPath
+                AppSettings.AppendBackslash(AppSettings.SettingsFolder)
+                FileNameTextBox.Text = AppSettings.SettingsFolder
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub OnUseSourceFolderChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.UseSourceFolder = TrimSilenceCheckBox.Checked
+        If AppSettings.UseSourceFolder Then
+            FileNameTextBox.Enabled = False
+            BrowseButton.Enabled = False
+        Else
+            FileNameTextBox.Enabled = True
+            BrowseButton.Enabled = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' These are the same steps as OnBrowseFolderClicked, and both handlers update SettingsFolder
+    ''' and FileNameTextBox.
+    ''' </summary>
+    Private Sub OnBrowseOutputFolderClicked(ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            FolderDialog.ShowDialog()
+            If FolderDialog.SelectedPath <> String.Empty Then
+                AppSettings.SettingsFolder = FolderDialog.SelectedPath
+                AppSettings.AppendBackslash(AppSettings.SettingsFolder)
+                FileNameTextBox.Text = AppSettings.SettingsFolder
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub OnLevelKChanged(ByVal sender As Object, ByVal e As EventArgs)
+        ' The same CInt rule holds here: empty or non-numeric text throws.
+        AppSettings.StreamOptions.SampleRate = CInt(ChoiceBox3.Text)
+    End Sub
+
+    Private Sub OnLevelIChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.StreamOptions.Channels = CInt(ChoiceBox2.Text)
+    End Sub
+
+    Private Sub OnLevelJChanged(ByVal sender As Object, ByVal e As EventArgs)
+        AppSettings.StreamOptions.Bitrate = CInt(ChoiceBox1.Text)
+    End Sub
+
+End Class

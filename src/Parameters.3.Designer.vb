@@ -1,0 +1,4 @@
+Partial Class Parameters
+    Inherits System.Windows.Forms.Form
+
+End Class

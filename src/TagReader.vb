@@ -1,0 +1,471 @@
+Imports System.IO
+''' <summary>
+''' Reads a file that starts with a 4-byte big-endian signature, a flags byte and two 4-byte fields,
+''' 13 bytes in all, followed by tags. Each tag is a type byte, a 24-bit body size, 4 bytes and 3
+''' more bytes, then the body and a 4-byte trailer, so a 200-byte body spans 215 bytes.
+''' </summary>
+Public NotInheritable Class TagReader
+
+    Public HasBitOneFlag As Boolean
+    Public HasBitFourFlag As Boolean
+    Public FrameKind As String = String.Empty
+
+    ''' <summary>
+    ''' These are masks for the flags byte: 1 sets HasBitOneFlag and 4 sets HasBitFourFlag. Only
+    ''' TYPE_ID3v2 tags are parsed, and other tag types are skipped.
+    ''' </summary>
+    Private Shared ADDR_MPEG4 As Integer = 1
+    Private Shared ADDR_RAW_ABSENT As Integer = 4
+    Private Shared OBJ_LOC_SAMPR_FREQ As Integer = 18
+    Private Shared TYPE_ID3v2 As Integer = 8
+    Private Shared TYPE_VERSION As Integer = 9
+
+
+    Public _handler As Object
+    Public TagCount As Long = 0
+
+    Public PeakFloor As Long = -29
+    Public SentinelValue As Long = -9999
+
+
+    Public ProcessedCount As Long = 0
+    Public LastIndex As Long = -1
+
+    Private BytesCounter As Long = 0
+
+    Public DefaultTitle As String = StringTable.rt(-116416390)
+
+    Public Sub ResetDecoder()
+        Call Me._handler.SetOffset(0)
+    End Sub
+
+    ''' <summary>
+    ''' Returns True only when the codec byte of a TYPE_ID3v2 tag maps to a profile that gets a
+    ''' handler. A read past the end is caught and returns False.
+    ''' </summary>
+    Public Function TryLoadFile(ByVal filePath As String) As Boolean
+        Dim headerType As Integer
+        Dim fsAACFile As FileStream = Nothing
+        fsAACFile = New FileStream(filePath, FileMode.Open)
+        Dim br As New BinaryReader(fsAACFile)
+        Dim ReadBytes(3) As Byte
+
+        Try
+
+            ReadBytes = br.ReadBytes(4)
+            ' BitConverter uses machine order, so reversing gives big-endian on little-endian
+            ' machines.
+            If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+
+            Dim type As Int32 = BitConverter.ToInt32(ReadBytes, 0)
+
+            If type = 1179407873 Then
+
+                Dim items As Integer = br.ReadByte
+
+                HasBitOneFlag = False
+                HasBitFourFlag = False
+
+                If (items And ADDR_MPEG4) > 0 Then
+                    HasBitOneFlag = True
+                End If
+
+                If (items And ADDR_RAW_ABSENT) > 0 Then
+                    HasBitFourFlag = True
+                End If
+
+                ReadBytes = br.ReadBytes(4)
+
+                ReadBytes = br.ReadBytes(4)
+
+                ' Stops at the first TYPE_ID3v2 tag, so only that tag picks the handler. If its
+                ' size is zero, no handler is made here.
+                Do Until headerType = TYPE_ID3v2
+
+                    headerType = br.ReadByte
+                    Dim frameSize As Integer = AppSettings.ReadInt24(br)
+
+                    ReadBytes = br.ReadBytes(4)
+
+
+                    AppSettings.ReadInt24(br)
+
+                    If (frameSize > 0) Then
+                        Dim chunk As Int32 = br.ReadByte And &HFF
+
+                        ' The codec byte is already read, hence frameSize - 1.
+                        fsAACFile.Seek(frameSize - 1, SeekOrigin.Current)
+
+                        If headerType = TYPE_ID3v2 Then
+                            Call GetProfile(chunk)
+
+                            ' HE_AAC gets no handler. GetProfile leaves FrameKind unchanged for
+                            ' unmapped values, so an earlier result can carry over.
+                            If FrameKind = Constants.AACPROFILE_ER_AAC_LC Then
+                                Me._handler = New Metadata
+                            ElseIf FrameKind = Constants.AACPROFILE_AAC Then
+                                Me._handler = New MpegFrameParser
+                            End If
+                        End If
+
+                    End If
+
+                    Try
+                        fsAACFile.Seek(&H4, SeekOrigin.Current)
+                    Catch ex As Exception
+                        br.Close()
+                        fsAACFile.Close()
+                        Return False
+                    End Try
+
+                Loop
+
+                br.Close()
+                fsAACFile.Close()
+                If Me._handler Is Nothing Then Return False Else Return True
+
+            Else
+                br.Close()
+                fsAACFile.Close()
+                Return False
+            End If
+
+        Catch ex As Exception
+            br.Close()
+            fsAACFile.Close()
+            Return False
+        End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Adds TYPE_ID3v2 tags to TagCount without resetting it, and a zero-size tag ends the count.
+    ''' </summary>
+    Private Sub ReadAACFileFrameCount(ByVal filepath As String)
+        Dim fsAACFile As FileStream = Nothing
+        fsAACFile = New FileStream(filepath, FileMode.Open)
+        Dim br As New BinaryReader(fsAACFile)
+        Dim BytesPerKB As Integer = 1024 * 4
+        Dim HeaderSize As Integer = 0
+        Dim ReadBytes(3) As Byte
+
+        Try
+
+            ReadBytes = br.ReadBytes(4)
+            If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+
+            Dim type As Int32 = BitConverter.ToInt32(ReadBytes, 0)
+
+            HeaderSize = 4
+
+            If type = 1179407873 Then
+
+                Dim items As Integer = br.ReadByte
+
+                ReadBytes = br.ReadBytes(4)
+                If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                Dim tlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+
+                ReadBytes = br.ReadBytes(4)
+                If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                Dim vlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+
+                Dim headerType As Integer = 0
+
+                Do While fsAACFile.Position < fsAACFile.Length
+
+                    headerType = br.ReadByte
+                    Dim frameSize As Integer = AppSettings.ReadInt24(br)
+
+                    ReadBytes = br.ReadBytes(4)
+
+                    AppSettings.ReadInt24(br)
+
+                    If frameSize <= 0 Then Exit Do
+
+                    Dim chunk As Int32 = br.ReadByte And &HFF
+
+                    fsAACFile.Seek(frameSize - 1, SeekOrigin.Current)
+
+                    If headerType = TYPE_ID3v2 Then
+                        TagCount += 1
+                    End If
+
+                    Try
+                        fsAACFile.Seek(&H4, SeekOrigin.Current)
+                    Catch ex As Exception
+                        br.Close()
+                        fsAACFile.Close()
+                    End Try
+
+                Loop
+
+                br.Close()
+                fsAACFile.Close()
+            End If
+        Catch ex As Exception
+            br.Close()
+            fsAACFile.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Only the high nibble selects the profile: &amp;HA2 gives 10, which is ER_AAC_LC. Values
+    ''' other than 0, 2, 3, 10 and 14 leave FrameKind as it was.
+    ''' </summary>
+    Private Sub GetProfile(ByVal chunk As Int32)
+        Dim iObjLoc As Long = chunk >> 4
+        Dim sampRateLoc As Long = chunk >> 2 And 3
+        Dim chCfg As Long = chunk >> 1 And 1
+        Dim gaSpecConf As Long = chunk And 1
+        If iObjLoc = 2 OrElse iObjLoc = 14 Then
+            FrameKind = Constants.AACPROFILE_AAC
+        ElseIf iObjLoc = 0 OrElse iObjLoc = 3 Then
+            FrameKind = Constants.AACPROFILE_HE_AAC
+        ElseIf iObjLoc = 10 Then
+            FrameKind = Constants.AACPROFILE_ER_AAC_LC
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' _handler must be set by TryLoadFile first. Each TYPE_ID3v2 body, minus its codec byte, goes
+    ''' to AddFrame with its file offset, and FirstPass runs only after every frame was accepted.
+    ''' Cancellation through AppSettings.IsLoaded and read errors return False.
+    ''' </summary>
+    Public Function ExtractFrames(ByVal filepath As String) As Boolean
+        Call Me._handler.SetOffset(600000)
+        BytesCounter = 0
+
+        Dim BytesPerKB As Integer = 1024 * 4
+
+        Dim fsAACFile As FileStream = Nothing
+        fsAACFile = New FileStream(filepath, FileMode.Open)
+        Dim br As New BinaryReader(fsAACFile)
+        Dim HeaderSize As Integer = 0
+        Dim ReadBytes(3) As Byte
+
+        Try
+
+            ReadBytes = br.ReadBytes(4)
+            If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+
+            Dim type As Int32 = BitConverter.ToInt32(ReadBytes, 0)
+
+            HeaderSize = 4
+
+            If type = 1179407873 Then
+
+                Dim items As Integer = br.ReadByte
+
+                ReadBytes = br.ReadBytes(4)
+                If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                Dim tlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+
+                ReadBytes = br.ReadBytes(4)
+                If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                Dim vlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+
+                Dim headerType As Integer = 0
+
+                Do While fsAACFile.Position < fsAACFile.Length
+
+                    ' Stops before a header that would run past the end of the file.
+                    If fsAACFile.Position + 4 >= fsAACFile.Length Then Exit Do
+
+                    headerType = br.ReadByte
+                    Dim frameSize As Integer = AppSettings.ReadInt24(br)
+
+                    If fsAACFile.Position + 4 >= fsAACFile.Length Then Exit Do
+
+                    ReadBytes = br.ReadBytes(4)
+                    If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                    Dim mlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+
+
+                    AppSettings.ReadInt24(br)
+
+                    If frameSize <= 0 Then Exit Do
+
+                    Dim chunk As Int32 = br.ReadByte And &HFF
+
+                    Dim currentAACFrameSizeOffset As Long = fsAACFile.Position
+                    frameSize -= 1
+                    ' A body reaching the end of the file is treated as truncated and ends the
+                    ' walk.
+                    If fsAACFile.Position + frameSize >= fsAACFile.Length Then Exit Do
+                    ' For a size field of 200, data2 holds the 199 bytes after the codec byte.
+                    Dim data2() As Byte = New Byte(frameSize - 1) {}
+                    br.Read(data2, 0, frameSize)
+
+                    If headerType = TYPE_ID3v2 Then
+                        GetProfile(chunk)
+
+                        ' For ER_AAC_LC, every frame after the first drops one more leading byte,
+                        ' and its offset moves up by one to match.
+                        If Left(CStr(Me._handler.Profile), 3) = Constants.AACPROFILE_ER_AAC_LC And BytesCounter > 0 Then
+                            currentAACFrameSizeOffset += 1
+                            Dim data3() As Byte = New Byte(frameSize) {}
+                            Array.Copy(data2, 1, data3, 0, frameSize - 1)
+                            If Me._handler.AddFrame(data3, frameSize, currentAACFrameSizeOffset) = False Then
+                                Return False
+                            End If
+                        ElseIf Me._handler.AddFrame(data2, frameSize, currentAACFrameSizeOffset) = False Then
+                            Return False
+                        End If
+
+                        ' This is checked after each frame. The exception reaches the outer Catch,
+                        ' which closes both streams and returns False.
+                        If AppSettings.IsLoaded Then
+                            Throw New Exception("User Cancelled")
+                        End If
+                        BytesCounter += 1
+                        ' TotalBytes counts frames fed so far, not bytes.
+                        AppSettings.TotalBytes = BytesCounter
+                    End If
+
+                    Try
+                        ReadBytes = br.ReadBytes(4)
+                        If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                        vlen = BitConverter.ToInt32(ReadBytes, 0)
+                    Catch ex As Exception
+
+                        br.Close()
+                        fsAACFile.Close()
+                        Return False
+                    End Try
+
+                Loop
+
+                br.Close()
+                fsAACFile.Close()
+                Call Me._handler.FirstPass()
+                Return True
+            Else
+                Return False
+            End If
+        Catch ex As Exception
+
+            br.Close()
+            fsAACFile.Close()
+            Return False
+        End Try
+    End Function
+
+
+    ''' <summary>
+    ''' Returns 0 when the walk ends, -1 when flag bit 4 is clear or an error occurs, and -2 for a
+    ''' wrong signature. profileName gets the profile of the last TYPE_ID3v2 tag. The output file is
+    ''' created before the signature is checked, so a failed call can leave it empty.
+    ''' </summary>
+    Public Function TranscodeFile(ByVal filepath As String, ByVal outputPath As String, ByRef profileName As String) As Integer
+
+        Dim BytesPerKB As Integer = 1024 * 4
+
+        Dim fsAACFile As FileStream = Nothing
+        fsAACFile = New FileStream(filepath, FileMode.Open)
+        Dim br As New BinaryReader(fsAACFile)
+        Dim HeaderSize As Integer = 0
+        Dim ReadBytes(3) As Byte
+        Dim fsRawAAC As FileStream = Nothing
+        Dim bwRawAAC As BinaryWriter = Nothing
+
+        Try
+
+            fsRawAAC = New FileStream(outputPath, FileMode.Create)
+            bwRawAAC = New BinaryWriter(fsRawAAC)
+
+            ReadBytes = br.ReadBytes(4)
+            If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+
+            Dim type As Int32 = BitConverter.ToInt32(ReadBytes, 0)
+
+            HeaderSize = 4
+
+            If type = 1179407873 Then
+
+                Dim items As Integer = br.ReadByte
+                HasBitOneFlag = False
+                HasBitFourFlag = False
+                If (items And ADDR_MPEG4) > 0 Then HasBitOneFlag = True
+                If (items And ADDR_RAW_ABSENT) > 0 Then HasBitFourFlag = True
+
+                If Not HasBitFourFlag Then Return -1
+
+                ReadBytes = br.ReadBytes(4)
+                If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                Dim isid3v2len As Integer = BitConverter.ToInt32(ReadBytes, 0)
+
+                ReadBytes = br.ReadBytes(4)
+                If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                Dim tlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+
+                Dim headerType As Integer = 0
+
+                Do While fsAACFile.Position < fsAACFile.Length
+
+                    headerType = br.ReadByte
+                    Dim frameSize As Integer = AppSettings.ReadInt24(br)
+
+                    ReadBytes = br.ReadBytes(4)
+                    If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                    Dim mlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+
+
+                    AppSettings.ReadInt24(br)
+
+                    If frameSize <= 0 Then Exit Do
+
+                    Dim chunk As Int32 = br.ReadByte And &HFF
+
+                    Dim data2() As Byte = New Byte(frameSize - 2) {}
+                    br.Read(data2, 0, frameSize - 1)
+
+
+                    If headerType = TYPE_ID3v2 Then
+                        GetProfile(chunk)
+                        profileName = FrameKind
+                        If FrameKind = Constants.AACPROFILE_ER_AAC_LC Then
+                            ' The cast needs the Metadata handler from TryLoadFile; any other
+                            ' handler throws, and the call returns -1.
+                            CType(Me._handler, Metadata).ti(data2, mlen, bwRawAAC)
+                        Else
+                            bwRawAAC.Write(data2, 0, frameSize - 1)
+                        End If
+                    End If
+
+                    Try
+                        ' BitConverter.ToInt32 throws on fewer than 4 bytes, so a short read at
+                        ' the end returns 0.
+                        ReadBytes = br.ReadBytes(4)
+                        If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
+                        tlen = BitConverter.ToInt32(ReadBytes, 0)
+                    Catch ex As Exception
+                        bwRawAAC.Close()
+                        fsRawAAC.Close()
+                        Return 0
+                    End Try
+                Loop
+
+                bwRawAAC.Close()
+                fsRawAAC.Close()
+
+                br.Close()
+                fsAACFile.Close()
+
+                Return 0
+
+            Else
+                Return -2
+            End If
+
+        Catch ex As Exception
+            If bwRawAAC IsNot Nothing Then bwRawAAC.Close()
+            If fsRawAAC IsNot Nothing Then fsRawAAC.Close()
+
+            br.Close()
+            fsAACFile.Close()
+            Return -1
+        End Try
+    End Function
+
+End Class
