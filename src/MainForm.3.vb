@@ -577,12 +577,6 @@ Partial Public Class MainForm
         StartBatchConversion()
     End Sub
 
-    Public TabDraw As UserControl
-    Public mIsConverting As Boolean
-    Private _cancelRequested As Boolean
-    Private _currentIndex As Integer
-    Private _isLoading As Boolean
-    Private _isDirty As Boolean
 
     Private Sub ConvertSelectedFile(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' A second single-file conversion is refused while one is running.
