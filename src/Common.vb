@@ -480,13 +480,13 @@ Public NotInheritable Class ItemExtractor
             ' two markers and the empty last slot is never listed.
             For i As Integer = 0 To entries.GetLength(0) - 1
                 If entries(i).Marker = PrivateStreamId Then
-                    StreamSelectForm.lstStreams.Items.Add(StringTable.rt(-116416253) & i.ToString())
+                    selectTracks.TrackCombo.Items.Add(StringTable.rt(-116416253) & i.ToString())
                 ElseIf entries(i).Marker = AudioStreamId Then
-                    StreamSelectForm.lstStreams.Items.Add(StringTable.rt(-116416208) & i.ToString())
+                    selectTracks.TrackCombo.Items.Add(StringTable.rt(-116416208) & i.ToString())
                 End If
             Next
-            StreamSelectForm.lstStreams.SelectedIndex = 0
-            StreamSelectForm.ShowDialog()
+            selectTracks.TrackCombo.SelectedIndex = 0
+            selectTracks.ShowDialog()
             selected = AppSettings.ProcessedCount
         Else
             selected = 0

@@ -58,6 +58,49 @@ Partial Class MainForm
     Friend WithEvents ImportItem As ToolStripMenuItem
     Friend WithEvents ImportSeparator As ToolStripSeparator
     Friend WithEvents InfoLabel As ToolStripLabel
+    Friend WithEvents ButtonAddFiles As ToolStripButton
+    Friend WithEvents ButtonBrowse As ToolStripButton
+    Friend WithEvents ButtonCancel As ToolStripButton
+    Friend WithEvents ButtonClear As ToolStripButton
+    Friend WithEvents ButtonConvert As ToolStripSplitButton
+    Friend WithEvents ButtonOptions As ToolStripButton
+    Friend WithEvents ButtonRemove As ToolStripButton
+    Friend WithEvents ButtonStop As ToolStripButton
+    Friend WithEvents ColumnDuration As ColumnHeader
+    Friend WithEvents ColumnFormat As ColumnHeader
+    Friend WithEvents ColumnName As ColumnHeader
+    Friend WithEvents ColumnSize As ColumnHeader
+    Friend WithEvents ColumnStatus As ColumnHeader
+    Friend WithEvents ComboFormat As ToolStripComboBox
+    Friend WithEvents EditOptionsMenuItem As ToolStripMenuItem
+    Friend WithEvents FileList As xListView.listViewx
+    Friend WithEvents ImageListIcons As ImageList
+    Friend WithEvents LabelFileCount As ToolStripLabel
+    Friend WithEvents LabelProgress As ToolStripLabel
+    Friend WithEvents MenuClearRecent As ToolStripMenuItem
+    Friend WithEvents MenuContents As ToolStripMenuItem
+    Friend WithEvents MenuDonate As ToolStripMenuItem
+    Friend WithEvents MenuFile As ToolStripMenuItem
+    Friend WithEvents MenuFormat3 As ToolStripMenuItem
+    Friend WithEvents MenuFormat4 As ToolStripMenuItem
+    Friend WithEvents MenuFormat5 As ToolStripMenuItem
+    Friend WithEvents MenuHelp As ToolStripMenuItem
+    Friend WithEvents MenuLanguage As ToolStripMenuItem
+    Friend WithEvents MenuLicense As ToolStripMenuItem
+    Friend WithEvents MenuOpen As ToolStripMenuItem
+    Friend WithEvents MenuPreferences As ToolStripMenuItem
+    Friend WithEvents MenuRecent As ToolStripMenuItem
+    Friend WithEvents MenuSaveAs As ToolStripMenuItem
+    Friend WithEvents MenuSupport As ToolStripMenuItem
+    Friend WithEvents MenuUpdate As ToolStripMenuItem
+    Friend WithEvents MenuWebsite As ToolStripMenuItem
+    Friend WithEvents MoveUpButton As ToolStripButton
+    Friend WithEvents ProgressTimer As System.Windows.Forms.Timer
+    Friend WithEvents SeparatorDonate As ToolStripSeparator
+    Friend WithEvents SeparatorFile As ToolStripSeparator
+    Friend WithEvents SeparatorLanguage As ToolStripSeparator
+    Friend WithEvents SeparatorOptions As ToolStripSeparator
+    Friend WithEvents SeparatorRecent As ToolStripSeparator
 
 
 End Class

@@ -325,7 +325,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ShowOptionsDialog(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Form2.ShowDialog()
+        Parameters.ShowDialog()
     End Sub
 #End Region
 
@@ -616,10 +616,10 @@ Partial Public Class MainForm
         If GetFileListView().SelectedItems.Count = 0 Then Exit Sub
         Dim sel As soundfiles = AppSettings.FileList(GetFileListView().SelectedItems.Item(0).Index)
         ' The file is handed to Form4 before its tags are loaded and the dialog is opened modally.
-        Form4.myFile = sel
+        tagfrm.myFile = sel
         sel.retrieveTag()
-        Form4.ShowDialog()
-        sel = Form4.myFile
+        tagfrm.ShowDialog()
+        sel = tagfrm.myFile
     End Sub
     Private Sub OnEditTagClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         EditSelectedTag(sender, e)

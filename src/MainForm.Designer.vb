@@ -5,7 +5,7 @@ Partial Class MainForm
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
-    Private Sub InitializeComponent() Handles Me.FormClosing
+    Private Sub InitializeComponent()
         Me._components = New System.ComponentModel.Container
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(MainForm))
         Me.StatusBar = New System.Windows.Forms.StatusStrip

@@ -20,6 +20,7 @@ Public NotInheritable Class WaveformView
     Private Delegate Sub ResizeDelegate(ByVal pWidth As Long)
     Private Delegate Sub MoveLeftDelegate(ByVal pLeft As Long)
 
+    Private Shared ReadOnly eDefaultFont As FontFamily = SystemFonts.DefaultFont.FontFamily
     Private f1 As Font = New Font(eDefaultFont, 9, FontStyle.Bold, GraphicsUnit.Pixel)
     Private f2 As Font = New Font(eDefaultFont, 9, FontStyle.[Regular], GraphicsUnit.Pixel)
     Private fText As Font = New Font(eDefaultFont, 12, FontStyle.Bold, GraphicsUnit.Pixel)

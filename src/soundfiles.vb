@@ -142,18 +142,18 @@ Partial Public Class soundfiles
             ' modes write a temporary file named by a GUID, which mConvert deletes after
             ' converting.
             If mMode = 0 Then 'if aac aac then check file name
-                tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & language.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats().FileExtension
+                tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats().FileExtension
                 Dim counter As Integer = 1
                 ' Picks the first name that does not exist yet, trying numbered variants built
                 ' from destEnd, counter and destSuffix, starting at 1.
                 While System.IO.File.Exists(tmpfile)
-                    tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & language.GiveLanguage.destEnd & counter.ToString() & language.GiveLanguage.destSuffix & language.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats().FileExtension
+                    tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destEnd & counter.ToString() & UiText.GiveLanguage.destSuffix & UiText.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats().FileExtension
                     counter += 1
                 End While
             Else
                 Dim tempFolder As String = AppSettings.GetTempFolder()
                 Dim newGuid As Guid = Guid.NewGuid()
-                tmpfile = (tempFolder & newGuid.ToString() & language.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats().FileExtension
+                tmpfile = (tempFolder & newGuid.ToString() & UiText.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats().FileExtension
             End If
             ' mConvert replaces this with the final output name when a conversion pass follows, so
             ' tags go to the file the user receives.
@@ -272,25 +272,25 @@ Partial Public Class soundfiles
             ' Tags are written only for WAV, MP3 and m4a or mp4 copies. taggableFileName points at
             ' the final output by now.
             sTag = New Id3v1Tag(taggableFileName)
-                sTag.SetField(Id3v1Tag.TagField.xiALBUM, m_album)
-                sTag.SetField(Id3v1Tag.TagField.xiARTIST, m_artist)
-                sTag.SetField(Id3v1Tag.TagField.xiCOMMENT, m_comment)
-                sTag.SetField(Id3v1Tag.TagField.xiTITLE, m_title)
-                sTag.SetField(Id3v1Tag.TagField.xiTRACK, m_track)
+                sTag.SetField(Id3v1Tag.TagField.ALBUM, m_album)
+                sTag.SetField(Id3v1Tag.TagField.ARTIST, m_artist)
+                sTag.SetField(Id3v1Tag.TagField.COMMENT, m_comment)
+                sTag.SetField(Id3v1Tag.TagField.TITLE, m_title)
+                sTag.SetField(Id3v1Tag.TagField.TRACKNR, m_track)
             ' A genre longer than 3 characters is a name and is stored as its index in the genre
             ' list. If the name is not in the list, no genre is written.
             If Len(m_genre) > 3 Then
-                For xloop = 0 To My.Forms.genreMenu.cbGenre.Items.Count - 1
-                    If m_genre = My.Forms.genreMenu.cbGenre.Items(xloop) Then
-                        sTag.SetField(Id3v1Tag.TagField.xiGENRE, xloop.ToString())
+                For xloop = 0 To My.Forms.tagfrm.genreText.Items.Count - 1
+                    If m_genre = My.Forms.tagfrm.genreText.Items(xloop) Then
+                        sTag.SetField(Id3v1Tag.TagField.GENRE, xloop.ToString())
                         Exit For
                     End If
                 Next
             Else
                 ' A short genre is taken as a number. Val of an empty string is 0.
-                sTag.SetField(Id3v1Tag.TagField.xiGENRE, Val(m_genre))
+                sTag.SetField(Id3v1Tag.TagField.GENRE, Val(m_genre))
             End If
-                sTag.SetField(Id3v1Tag.TagField.xiYEAR, m_year)
+                sTag.SetField(Id3v1Tag.TagField.YEAR, m_year)
                 sTag.WriteTag()
 
         End If
@@ -300,13 +300,19 @@ Partial Public Class soundfiles
 
 
     End Sub
+    ''' <summary>
+    ''' The genre as a number, the form the genre list index takes.
+    ''' </summary>
+    Private Function mChiffre() As String
+        Return Val(m_genre).ToString()
+    End Function
     Public Sub retrieveTag()
         If TagGetDone = False Then
 
-            Dim tmpclass As NoOpHost
-            tmpclass = New NoOpHost
+            Dim tmpclass As bassTagRet
+            tmpclass = New bassTagRet
 
-            tmpclass.retrieveTagl(myDemuxer, FileName, m_album, m_artist, m_comment, m_genre, m_title, m_track, m_year)
+            tmpclass.getTag(myDemuxer, FileName, m_album, m_artist, m_comment, m_genre, m_title, m_track, m_year)
 
             TagGetDone = True
             tmpclass = Nothing
@@ -318,13 +324,13 @@ Partial Public Class soundfiles
             Dim sTagGet As Id3v1Tag
             sTagGet = New Id3v1Tag(FileName)
             If sTagGet.IsTagPresent() Then
-                m_album = sTagGet.GetField(Id3v1Tag.TagField.xiALBUM)
-                m_artist = sTagGet.GetField(Id3v1Tag.TagField.xiARTIST)
-                m_comment = sTagGet.GetField(Id3v1Tag.TagField.xiCOMMENT)
-                m_title = sTagGet.GetField(Id3v1Tag.TagField.xiTITLE)
-                m_track = sTagGet.GetField(Id3v1Tag.TagField.xiTRACK)
-                m_genre = sTagGet.GetField(Id3v1Tag.TagField.xiGENRE)
-                m_year = sTagGet.GetField(Id3v1Tag.TagField.xiYEAR)
+                m_album = sTagGet.GetField(Id3v1Tag.TagField.ALBUM)
+                m_artist = sTagGet.GetField(Id3v1Tag.TagField.ARTIST)
+                m_comment = sTagGet.GetField(Id3v1Tag.TagField.COMMENT)
+                m_title = sTagGet.GetField(Id3v1Tag.TagField.TITLE)
+                m_track = sTagGet.GetField(Id3v1Tag.TagField.TRACKNR)
+                m_genre = sTagGet.GetField(Id3v1Tag.TagField.GENRE)
+                m_year = sTagGet.GetField(Id3v1Tag.TagField.YEAR)
             End If
         End If
     End Sub
@@ -347,7 +353,7 @@ Partial Public Class soundfiles
             Else
                 ' Mode 0 keeps the container, and its extension comes from the first three
                 ' characters of MP4_ext, lowercased.
-                extStr = language.GiveLanguage.destPrefix & Left(myDemuxer.MP4_ext.SerializeToString(), 3).ToLower()
+                extStr = UiText.GiveLanguage.destPrefix & Left(myDemuxer.MP4_ext.SerializeToString(), 3).ToLower()
             End If
 
         End If 'aac aac
@@ -357,7 +363,7 @@ Partial Public Class soundfiles
         newFileName = AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & extStr
         Dim counter As Integer = 1
         While System.IO.File.Exists(newFileName)
-            newFileName = AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & language.GiveLanguage.destEnd & counter.ToString() & language.GiveLanguage.destSuffix & extStr
+            newFileName = AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destEnd & counter.ToString() & UiText.GiveLanguage.destSuffix & extStr
             counter += 1
         End While
         taggableFileName = newFileName
@@ -398,9 +404,9 @@ Partial Public Class soundfiles
             ' The inverse of the tag mapping: a short numeric genre becomes the name at that list
             ' index. If no index matches, the value from mChiffre is kept.
             If Len(m_genre) <= 3 Then
-                For xloop = 0 To My.Forms.genreMenu.cbGenre.Items.Count - 1
+                For xloop = 0 To My.Forms.tagfrm.genreText.Items.Count - 1
                     If Val(m_genre) = xloop Then
-                        testgenre = My.Forms.genreMenu.cbGenre.Items(xloop)
+                        testgenre = My.Forms.tagfrm.genreText.Items(xloop)
                         Exit For
                     End If
                 Next
