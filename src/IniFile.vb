@@ -1,6 +1,5 @@
 ''' <summary>
-''' The INI functions use the ANSI Win32 entry points, so characters outside the system code page do
-''' not survive a write and read.
+''' The INI functions read and write the INI file in managed code.
 ''' </summary>
 Module IniFile
 
@@ -33,7 +32,15 @@ Module IniFile
     ''' Instead of using the Shell Keyword it has been evaled to use 
     ''' Shell Execute Function in the Shell32.dll for Enhanced Functionality
     ''' </remarks>
-    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+    Private Function ShellExecute(ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+        ' Opens the file or folder with the desktop's handler; above 32 means success.
+        Try
+            Process.Start(New ProcessStartInfo(lpFile) With {.UseShellExecute = True, .WorkingDirectory = lpDirectory})
+            Return 42
+        Catch ex As Exception
+            Return 2
+        End Try
+    End Function
 
 #End Region
 
@@ -62,9 +69,17 @@ Module IniFile
     ''' <returns>
     ''' Integer Operation Result
     ''' </returns>
-    Private Declare Ansi Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" ( _
+    Private Function GetPrivateProfileString( _
       ByVal _Section As String, ByVal _Key As String, ByVal _Default As String, _
       ByVal _Retval As System.Text.StringBuilder, ByVal _Size As Integer, ByVal _FileName As String) As Integer
+        Dim lines As List(Of String) = ReadIniLines(_FileName)
+        Dim index As Integer = FindIniKey(lines, _Section, _Key)
+        Dim value As String = _Default
+        If index >= 0 Then value = lines(index).Substring(lines(index).IndexOf("=") + 1)
+        If value.Length >= _Size Then value = value.Substring(0, _Size - 1)
+        _Retval.Append(value)
+        Return value.Length
+    End Function
 
     ''' <summary>
     ''' Delegates the Task of Writing to an INI File to the Native Windows System
@@ -85,9 +100,46 @@ Module IniFile
     ''' <returns>
     ''' Long
     ''' </returns>
-    Private Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" ( _
+    Private Function WritePrivateProfileString( _
    ByVal _Section As String, ByVal _Key As String, ByVal _Value As String, _
    ByVal _FileName As String) As Long
+        Dim lines As List(Of String) = ReadIniLines(_FileName)
+        Dim index As Integer = FindIniKey(lines, _Section, _Key)
+        If index >= 0 Then
+            ' A value of Nothing deletes the key.
+            If _Value Is Nothing Then lines.RemoveAt(index) Else lines(index) = _Key & "=" & _Value
+        ElseIf _Value IsNot Nothing Then
+            Dim header As Integer = lines.FindIndex(Function(l) String.Equals(l.Trim(), "[" & _Section & "]", StringComparison.OrdinalIgnoreCase))
+            If header < 0 Then
+                lines.Add("[" & _Section & "]")
+                header = lines.Count - 1
+            End If
+            lines.Insert(header + 1, _Key & "=" & _Value)
+        End If
+        System.IO.File.WriteAllLines(_FileName, lines)
+        Return 1
+    End Function
+
+    Private Function ReadIniLines(ByVal _FileName As String) As List(Of String)
+        If Not System.IO.File.Exists(_FileName) Then Return New List(Of String)
+        Return New List(Of String)(System.IO.File.ReadAllLines(_FileName))
+    End Function
+
+    ''' <summary>
+    ''' The line of the key in the section, or -1. Section and key names ignore case.
+    ''' </summary>
+    Private Function FindIniKey(ByVal lines As List(Of String), ByVal _Section As String, ByVal _Key As String) As Integer
+        Dim inSection As Boolean = False
+        For index As Integer = 0 To lines.Count - 1
+            Dim line As String = lines(index).Trim()
+            If line.StartsWith("[") AndAlso line.EndsWith("]") Then
+                inSection = String.Equals(line, "[" & _Section & "]", StringComparison.OrdinalIgnoreCase)
+            ElseIf inSection AndAlso line.Contains("=") AndAlso String.Equals(line.Substring(0, line.IndexOf("=")).Trim(), _Key, StringComparison.OrdinalIgnoreCase) Then
+                Return index
+            End If
+        Next
+        Return -1
+    End Function
 
 
     ''' <summary>
@@ -106,9 +158,17 @@ Module IniFile
     ''' <returns>
     ''' Integer 
     ''' </returns>
-    Private Declare Function GetPrivateProfileSectionNames Lib "kernel32.dll" _
-                    Alias "GetPrivateProfileSectionNamesA" (ByVal _section() As Byte, ByVal _
+    Private Function GetPrivateProfileSectionNames(ByVal _section() As Byte, ByVal _
                     nSize As Integer, ByVal _FileName As String) As Integer
+        Dim names As New System.Text.StringBuilder
+        For Each line As String In ReadIniLines(_FileName)
+            line = line.Trim()
+            If line.StartsWith("[") AndAlso line.EndsWith("]") Then names.Append(line.Substring(1, line.Length - 2) & Chr(0))
+        Next
+        Dim count As Integer = System.Text.Encoding.ASCII.GetBytes(names.ToString(), 0, Math.Min(names.Length, nSize - 1), _section, 0)
+        _section(count) = 0
+        Return count
+    End Function
 #End Region
 
 #Region "Common INI File Functions in Module"
