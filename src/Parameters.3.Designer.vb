@@ -1,4 +1,0 @@
-Partial Class Parameters
-    Inherits System.Windows.Forms.Form
-
-End Class
