@@ -22,19 +22,19 @@ Partial Public Class Parameters
         KeepDateCheckBox.Text = UiText.Lines(100)
         DeleteSourceCheckBox.Text = UiText.Lines(101)
         OverwriteCheckBox.Text = UiText.Lines(102)
-        StartTimeCheckBox.Text = UiText.Lines(103)
+        ReplaceOriginalCheckBox.Text = UiText.Lines(103)
         CopyTagsCheckBox.Text = UiText.Lines(104)
         CodecLabel.Text = UiText.Lines(105)
         QualityLabel.Text = UiText.Lines(106)
         ChannelsLabel.Text = UiText.Lines(107)
         SampleRateLabel.Text = UiText.Lines(108)
         BitrateLabel.Text = UiText.Lines(109)
-        DelayCheckBox.Text = UiText.Lines(110)
+        NormalizeCheckBox.Text = UiText.Lines(110)
         GainLabel.Text = UiText.Lines(111)
         ChannelMapLabel.Text = UiText.Lines(112)
         CaptionLabel4.Text = UiText.Lines(113)
         OutputGroupBox.Text = UiText.Lines(114)
-        MonoCheckBox.Text = UiText.Lines(115)
+        MonoMixCheckBox.Text = UiText.Lines(115)
         ContainerLabel.Text = UiText.Lines(116)
         EncoderGroupBox.Text = UiText.Lines(117)
         FastStartCheckBox.Text = UiText.Lines(118)
@@ -47,7 +47,7 @@ Partial Public Class Parameters
         CaptionLabel3.Text = UiText.Lines(111)
         CaptionLabel2.Text = UiText.Lines(112)
         CaptionLabel1.Text = UiText.Lines(113)
-        OutputFolderTextBox.Text = AppSettings.OutputFolder
+        OutputPathTextBox.Text = AppSettings.OutputFolder
         TrimSilenceCheckBox.Checked = AppSettings.UseSourceFolder
         ' Keep this in step with OnUseSourceFolderChanged, which applies the same enable rule when
         ' the box is toggled.
@@ -65,7 +65,7 @@ Partial Public Class Parameters
         ChannelMapComboBox.Text = AppSettings.EncodeOptions.Channels.ToString
         GainComboBox.Text = AppSettings.EncodeOptions.SampleRate.ToString
         ProfileComboBox.Text = AppSettings.EncodeOptions.Bitrate.ToString
-        MonoCheckBox.Checked = AppSettings.EncodeOptions.IsMono
+        MonoMixCheckBox.Checked = AppSettings.EncodeOptions.IsMono
         FastStartCheckBox.Checked = AppSettings.EncodeOptions.IsVbr
         ContainerComboBox.Text = AppSettings.EncodeOptions.Level.ToString
         DepthComboBox.Text = AppSettings.EncodeOptions.MinBitrate.ToString
@@ -81,20 +81,20 @@ Partial Public Class Parameters
         KeepDateCheckBox.Checked = AppSettings.OutputOptions.OutChannels <> 0
         DeleteSourceCheckBox.Checked = AppSettings.OutputOptions.OutQuality <> 0
         OverwriteCheckBox.Checked = AppSettings.OutputOptions.OutGain <> 0
-        StartTimeCheckBox.Checked = AppSettings.OutputOptions.OutStartTime <> 0
+        ReplaceOriginalCheckBox.Checked = AppSettings.OutputOptions.OutStartTime <> 0
         CopyTagsCheckBox.Checked = AppSettings.OutputOptions.OutEndTime <> 0
         CodecComboBox.Text = AppSettings.OutputOptions.OutExtension
         QualityComboBox.Text = AppSettings.OutputOptions.FallbackBitrate.ToString
         ChannelsComboBox.Text = AppSettings.OutputOptions.OutNamePattern
         SampleRateComboBox.Text = AppSettings.OutputOptions.OutFolderPattern
         BitrateComboBox.Text = AppSettings.OutputOptions.OutSampleRate.ToString
-        DelayCheckBox.Checked = AppSettings.OutputOptions.OutDelay <> 0
+        NormalizeCheckBox.Checked = AppSettings.OutputOptions.OutDelay <> 0
         ' The same range rule as the format index applies here. OnDeviceIndexChanged also passes
-        ' this value on to Form1.TabControl2.
-        DeviceComboBox.SelectedIndex = AppSettings.MaxRetries
+        ' this value on to MainForm.ComboFormat.
+        DitherComboBox.SelectedIndex = AppSettings.MaxRetries
     End Sub
 
-    Private Sub OnFormatIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnFormatIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FormatComboBox.SelectedIndexChanged
         AppSettings.ThreadCount = FormatComboBox.SelectedIndex
     End Sub
 
@@ -102,9 +102,9 @@ Partial Public Class Parameters
     ''' Mono and VBR exclude each other, so checking one clears the other. With mono on, only the
     ''' level box is editable. With neither on, the fixed bitrate box is editable again.
     ''' </summary>
-    Private Sub OnFirstModeToggled(ByVal sender As Object, ByVal e As System.EventArgs)
-        AppSettings.EncodeOptions.IsMono = MonoCheckBox.Checked
-        If MonoCheckBox.Checked Then
+    Private Sub OnFirstModeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles MonoMixCheckBox.CheckedChanged
+        AppSettings.EncodeOptions.IsMono = MonoMixCheckBox.Checked
+        If MonoMixCheckBox.Checked Then
             FastStartCheckBox.Checked = False
             DepthComboBox.Enabled = False
             ResamplerComboBox.Enabled = False
@@ -114,7 +114,7 @@ Partial Public Class Parameters
             ContainerComboBox.Enabled = False
             ' Within this branch mono is already off, so the fixed bitrate box comes back only
             ' when VBR is off too.
-            If Not MonoCheckBox.Checked And Not FastStartCheckBox.Checked Then
+            If Not MonoMixCheckBox.Checked And Not FastStartCheckBox.Checked Then
                 ProfileComboBox.Enabled = True
             End If
         End If
@@ -123,17 +123,17 @@ Partial Public Class Parameters
     ''' <summary>
     ''' With VBR on, the minimum and maximum bitrate boxes are editable and the level box is not.
     ''' </summary>
-    Private Sub OnSecondModeToggled(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnSecondModeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles FastStartCheckBox.CheckedChanged
         AppSettings.EncodeOptions.IsVbr = FastStartCheckBox.Checked
         If FastStartCheckBox.Checked Then
-            MonoCheckBox.Checked = False
+            MonoMixCheckBox.Checked = False
             DepthComboBox.Enabled = True
             ResamplerComboBox.Enabled = True
             ContainerComboBox.Enabled = False
         Else
             DepthComboBox.Enabled = False
             ResamplerComboBox.Enabled = False
-            If Not MonoCheckBox.Checked Then
+            If Not MonoMixCheckBox.Checked Then
                 ProfileComboBox.Enabled = True
             End If
         End If
@@ -145,47 +145,47 @@ Partial Public Class Parameters
     ''' An empty INI value skips the retry. The form closes in every case, whatever the second
     ''' attempt leaves in IsRunning.
     ''' </summary>
-    Private Sub OnSaveAndClose(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnSaveAndClose(ByVal sender As Object, ByVal e As EventArgs) Handles StartButton.Click
         Dim configurator As New DefaultMp3Configurator
-        configurator.ConvertFile(OutputFolderTextBox.Text)
+        configurator.ConvertFile(OutputPathTextBox.Text)
         If Not AppSettings.IsRunning Then
             MsgBox(UiText.Lines(39), MsgBoxStyle.Exclamation, Application.ProductName)
             Dim strEncoderPath As String
             strEncoderPath = IniFile.ReadIniString(UiText.Lines(40), UiText.Lines(41))
             If strEncoderPath <> String.Empty Then
-                OutputFolderTextBox.Text = strEncoderPath
+                OutputPathTextBox.Text = strEncoderPath
                 AppSettings.OutputFolder = strEncoderPath
-                configurator.ConvertFile(OutputFolderTextBox.Text)
+                configurator.ConvertFile(OutputPathTextBox.Text)
             End If
         End If
         configurator = Nothing
         Close()
     End Sub
 
-    Private Sub OnValueNChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnValueNChanged(ByVal sender As Object, ByVal e As EventArgs) Handles GainComboBox.SelectedIndexChanged
         ' CInt throws InvalidCastException on empty or non-numeric text, such as while the user is
         ' typing, and nothing catches it here. Fractional text is rounded to even, so "128.5"
         ' gives 128 and "129.5" gives 130.
         AppSettings.EncodeOptions.SampleRate = CInt(GainComboBox.Text)
     End Sub
 
-    Private Sub OnValueLChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnValueLChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelMapComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.Channels = CInt(ChannelMapComboBox.Text)
     End Sub
 
-    Private Sub OnValueMChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnValueMChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ProfileComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.Bitrate = CInt(ProfileComboBox.Text)
     End Sub
 
-    Private Sub OnValueOChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnValueOChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ContainerComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.Level = CInt(ContainerComboBox.Text)
     End Sub
 
-    Private Sub OnValueRChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnValueRChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DepthComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.MinBitrate = CInt(DepthComboBox.Text)
     End Sub
 
-    Private Sub OnValueSChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnValueSChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ResamplerComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.MaxBitrate = CInt(ResamplerComboBox.Text)
     End Sub
 
@@ -193,7 +193,7 @@ Partial Public Class Parameters
     ''' This box gates the six output detail controls handled below. Its own flag is stored as 1 or
     ''' 0.
     ''' </summary>
-    Private Sub OnOptionGroupToggled(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnOptionGroupToggled(ByVal sender As Object, ByVal e As EventArgs) Handles CopyTagsCheckBox.CheckedChanged
         If CopyTagsCheckBox.Checked Then
             AppSettings.OutputOptions.OutEndTime = 1
             CodecComboBox.Enabled = True
@@ -201,7 +201,7 @@ Partial Public Class Parameters
             ChannelsComboBox.Enabled = True
             SampleRateComboBox.Enabled = True
             BitrateComboBox.Enabled = True
-            DelayCheckBox.Enabled = True
+            NormalizeCheckBox.Enabled = True
         Else
             AppSettings.OutputOptions.OutEndTime = 0
             CodecComboBox.Enabled = False
@@ -209,73 +209,73 @@ Partial Public Class Parameters
             ChannelsComboBox.Enabled = False
             SampleRateComboBox.Enabled = False
             BitrateComboBox.Enabled = False
-            DelayCheckBox.Enabled = False
+            NormalizeCheckBox.Enabled = False
         End If
     End Sub
 
-    Private Sub OnCountTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnCountTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ThreadCountComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutBitrate = CInt(ThreadCountComboBox.Text)
     End Sub
 
-    Private Sub OnNameTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnNameTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles VbrModeComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutFormat = VbrModeComboBox.Text
     End Sub
 
-    Private Sub OnOptionWChecked(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnOptionWChecked(ByVal sender As Object, ByVal e As EventArgs) Handles KeepDateCheckBox.CheckedChanged
         ' CInt(True) is -1 in Visual Basic, so the stored flag is -1 or 0.
         AppSettings.OutputOptions.OutChannels = CInt(KeepDateCheckBox.Checked)
     End Sub
 
-    Private Sub OnOptionXChecked(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnOptionXChecked(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteSourceCheckBox.CheckedChanged
         AppSettings.OutputOptions.OutQuality = CInt(DeleteSourceCheckBox.Checked)
     End Sub
 
-    Private Sub OnOptionYChecked(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnOptionYChecked(ByVal sender As Object, ByVal e As EventArgs) Handles OverwriteCheckBox.CheckedChanged
         AppSettings.OutputOptions.OutGain = CInt(OverwriteCheckBox.Checked)
     End Sub
 
-    Private Sub OnOptionZChecked(ByVal sender As Object, ByVal e As EventArgs)
-        AppSettings.OutputOptions.OutStartTime = CInt(StartTimeCheckBox.Checked)
+    Private Sub OnOptionZChecked(ByVal sender As Object, ByVal e As EventArgs) Handles ReplaceOriginalCheckBox.CheckedChanged
+        AppSettings.OutputOptions.OutStartTime = CInt(ReplaceOriginalCheckBox.Checked)
     End Sub
 
-    Private Sub OnTitleTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnTitleTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CodecComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutExtension = CodecComboBox.Text
     End Sub
 
-    Private Sub OnSizeTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnSizeTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles QualityComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.FallbackBitrate = CInt(QualityComboBox.Text)
     End Sub
 
-    Private Sub OnPathTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnPathTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutNamePattern = ChannelsComboBox.Text
     End Sub
 
-    Private Sub OnNoteTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnNoteTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SampleRateComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutFolderPattern = SampleRateComboBox.Text
     End Sub
 
-    Private Sub OnDelayTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnDelayTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles BitrateComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutSampleRate = CInt(BitrateComboBox.Text)
     End Sub
 
-    Private Sub OnExtraChecked(ByVal sender As Object, ByVal e As EventArgs)
-        AppSettings.OutputOptions.OutDelay = CInt(DelayCheckBox.Checked)
+    Private Sub OnExtraChecked(ByVal sender As Object, ByVal e As EventArgs) Handles NormalizeCheckBox.CheckedChanged
+        AppSettings.OutputOptions.OutDelay = CInt(NormalizeCheckBox.Checked)
     End Sub
 
     ''' <summary>
-    ''' The same index also selects a tab in Form1.TabControl2, so it must be valid for both
+    ''' The same index also selects the format in MainForm.ComboFormat, so it must be valid for both
     ''' controls.
     ''' </summary>
-    Private Sub OnDeviceIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
-        AppSettings.MaxRetries = DeviceComboBox.SelectedIndex
-        My.Forms.Form1.TabControl2.SelectedIndex = AppSettings.MaxRetries
+    Private Sub OnDeviceIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DitherComboBox.SelectedIndexChanged
+        AppSettings.MaxRetries = DitherComboBox.SelectedIndex
+        My.Forms.MainForm.ComboFormat.SelectedIndex = AppSettings.MaxRetries
     End Sub
 
     ''' <summary>
     ''' The dialog result is not checked. On Cancel, SelectedPath keeps its earlier value, so a
     ''' previous choice is applied again. Any exception is discarded.
     ''' </summary>
-    Private Sub OnBrowseFolderClicked(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnBrowseFolderClicked(ByVal sender As Object, ByVal e As EventArgs) Handles BrowseButton.Click
         Try
             FolderDialog.ShowDialog()
             If FolderDialog.SelectedPath <> String.Empty Then
@@ -287,7 +287,7 @@ Partial Public Class Parameters
         End Try
     End Sub
 
-    Private Sub OnUseSourceFolderChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnUseSourceFolderChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TrimSilenceCheckBox.CheckedChanged
         AppSettings.UseSourceFolder = TrimSilenceCheckBox.Checked
         If AppSettings.UseSourceFolder Then
             FileNameTextBox.Enabled = False
@@ -302,7 +302,7 @@ Partial Public Class Parameters
     ''' These are the same steps as OnBrowseFolderClicked, and both handlers update SettingsFolder
     ''' and FileNameTextBox.
     ''' </summary>
-    Private Sub OnBrowseOutputFolderClicked(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnBrowseOutputFolderClicked(ByVal sender As Object, ByVal e As EventArgs) Handles ActionButton.Click
         Try
             FolderDialog.ShowDialog()
             If FolderDialog.SelectedPath <> String.Empty Then
@@ -314,16 +314,16 @@ Partial Public Class Parameters
         End Try
     End Sub
 
-    Private Sub OnLevelKChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnLevelKChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox3.SelectedIndexChanged
         ' The same CInt rule holds here: empty or non-numeric text throws.
         AppSettings.StreamOptions.SampleRate = CInt(ChoiceBox3.Text)
     End Sub
 
-    Private Sub OnLevelIChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnLevelIChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox2.SelectedIndexChanged
         AppSettings.StreamOptions.Channels = CInt(ChoiceBox2.Text)
     End Sub
 
-    Private Sub OnLevelJChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnLevelJChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox1.SelectedIndexChanged
         AppSettings.StreamOptions.Bitrate = CInt(ChoiceBox1.Text)
     End Sub
 
