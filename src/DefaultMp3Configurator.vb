@@ -34,12 +34,12 @@ Public NotInheritable Class DefaultMp3Configurator
                 AppSettings.OutputFolder = filepath
                 AppSettings.IsRunning = True
 
-                Call Me.initializationInvokeCallback.Invoke()
+                Call Me.initializationInvokeCallback?.Invoke()
             Else
                 AppSettings.OutputFolder = String.Empty
                 AppSettings.IsRunning = False
 
-                Call Me.initializationErrorCallBack.Invoke()
+                Call Me.initializationErrorCallBack?.Invoke()
             End If
 
         End If
@@ -52,7 +52,7 @@ Public NotInheritable Class DefaultMp3Configurator
     Private Sub InitializeAAC()
         Dim filepath As String = Environment.GetFolderPath(Environment.SpecialFolder.System)
         If Right(filepath, 1) <> "\"c Then filepath += "\"c
-        filepath += Constants.FileName_iTunes
+        filepath += "lame_enc.dll"
 
         If System.IO.File.Exists(filepath) Then
             Dim sampleRate As Long = 0
@@ -67,7 +67,7 @@ Public NotInheritable Class DefaultMp3Configurator
                 AppSettings.OutputFolder = filepath
                 AppSettings.IsRunning = True
 
-                Call Me.initializationInvokeCallback.Invoke()
+                Call Me.initializationInvokeCallback?.Invoke()
 
                 Call AppSettings.MainInstance.trySetDefaultMp3()
             End If
@@ -79,8 +79,8 @@ Public NotInheritable Class DefaultMp3Configurator
             Dim parentdir As New System.IO.DirectoryInfo(filepath)
             For Each fileobj As System.IO.FileInfo In parentdir.GetFiles
                 ' Only the file name is lowercased, so this matches only if
-                ' Constants.FileName_iTunes is lowercase.
-                If fileobj.Name.ToLower = Constants.FileName_iTunes Then
+                ' "lame_enc.dll" is lowercase.
+                If fileobj.Name.ToLower = "lame_enc.dll" Then
                     AppSettings.OutputFolder = fileobj.FullName
                     AppSettings.IsRunning = True
                 End If
@@ -103,7 +103,7 @@ Public NotInheritable Class DefaultMp3Configurator
 
 
         If sampleRateNew > -1 Then
-            Call Me.initializationInvokeCallback.Invoke()
+            Call Me.initializationInvokeCallback?.Invoke()
             Dim pathToMove As String = IniFile.AppFolder & StringTable.rt(-116412733)
             Try
                 ' OutputFolder moves to the copy only after the copy succeeds. A failed copy is
@@ -138,7 +138,7 @@ Public NotInheritable Class DefaultMp3Configurator
         Try
             Dim foldObjParent As New System.IO.DirectoryInfo(strPath)
             For Each fileobj As System.IO.FileInfo In foldObjParent.GetFiles
-                If fileobj.Name.ToLower = Constants.FileName_iTunes Then
+                If fileobj.Name.ToLower = "lame_enc.dll" Then
                     AppSettings.OutputFolder = fileobj.FullName
                     AppSettings.IsRunning = True
                 End If
