@@ -1,6 +1,6 @@
 ' Stand-in for the BASS audio library's .NET wrapper (Un4seen.Bass), which no registry serves.
 ' Sound output is a device: this stand-in plays silently.
-' Streams are decoded by Debian's ffmpeg into 32-bit float stereo PCM at 44100 Hz; a channel's
+' Streams are decoded by Debian's ffmpeg into 32-bit float PCM at 44100 Hz; a channel's
 ' position runs on a clock while it plays. Tags are read by the NuGet package TagLibSharp.
 Imports System.Runtime.InteropServices
 Imports System.IO
@@ -24,6 +24,7 @@ Namespace Un4seen.Bass
         BASS_OK = 0
         BASS_ERROR_FILEFORM = 41
         BASS_ERROR_HANDLE = 5
+        BASS_ERROR_FILEOPEN = 2
         BASS_ERROR_POSITION = 7
         BASS_ERROR_INIT = 8
         BASS_ERROR_ALREADY = 14
@@ -47,10 +48,11 @@ Namespace Un4seen.Bass
     End Class
 
     Public NotInheritable Class Bass
-        ' One decoded stream. Data holds interleaved float stereo samples (8 bytes a frame);
+        ' One decoded stream. Data holds interleaved float samples (Chans * 4 bytes a frame);
         ' a stream made from a path is decoded on first need.
         Private Class Channel
             Public File As String
+            Public Chans As Integer
             Public Data() As Byte
             Public BasePos As Long
             Public Clock As New Stopwatch()
@@ -58,7 +60,6 @@ Namespace Un4seen.Bass
             Public ReadOnly DecodeLock As New Object()
         End Class
 
-        Private Const BytesPerSecond As Integer = 44100 * 8
         Private Shared ReadOnly sLock As New Object()
         Private Shared ReadOnly sChannels As New Dictionary(Of Integer, Channel)
         Private Shared sNextHandle As Integer = &H10000
@@ -79,7 +80,7 @@ Namespace Un4seen.Bass
         ' Called inside sLock.
         Private Shared Function Position(ByVal ch As Channel) As Long
             If Not ch.Playing Then Return ch.BasePos
-            Dim pos As Long = ch.BasePos + CLng(Math.Floor(ch.Clock.Elapsed.TotalSeconds * 44100)) * 8
+            Dim pos As Long = ch.BasePos + CLng(Math.Floor(ch.Clock.Elapsed.TotalSeconds * 44100)) * ch.Chans * 4
             If pos >= ch.Data.LongLength Then
                 ch.Playing = False
                 ch.Clock.Stop()
@@ -109,11 +110,23 @@ Namespace Un4seen.Bass
             Return """" & file.Replace("""", "\""") & """"
         End Function
 
-        ' Decodes a file to float stereo 44100 Hz PCM; Nothing when ffmpeg cannot decode it.
+        ' Channel count of the file's first audio stream, 0 when ffprobe finds none.
+        Private Shared Function Probe(ByVal file As String) As Integer
+            Try
+                Using ms As New MemoryStream()
+                    If RunTool("ffprobe", "-v error -select_streams a:0 -show_entries stream=channels -of csv=p=0 " & ToolPath(file), ms) Then Return Val(System.Text.Encoding.ASCII.GetString(ms.ToArray()))
+                End Using
+            Catch ex As Exception
+            End Try
+            Return 0
+        End Function
+
+        ' Decodes the first audio stream of a file to float 44100 Hz PCM with its own channels;
+        ' Nothing when ffmpeg cannot decode it.
         Private Shared Function Decode(ByVal file As String) As Byte()
             Try
                 Using ms As New MemoryStream()
-                    If RunTool("ffmpeg", "-nostdin -v error -i " & ToolPath(file) & " -vn -f f32le -ac 2 -ar 44100 -", ms) AndAlso ms.Length > 0 Then Return ms.ToArray()
+                    If RunTool("ffmpeg", "-nostdin -v error -i " & ToolPath(file) & " -map 0:a:0 -f f32le -ar 44100 -", ms) AndAlso ms.Length > 0 Then Return ms.ToArray()
                 End Using
             Catch ex As Exception
             End Try
@@ -181,7 +194,8 @@ Namespace Un4seen.Bass
             Try
                 System.IO.File.WriteAllBytes(tmp, buf)
                 Dim ch As New Channel()
-                ch.Data = Decode(tmp)
+                ch.Chans = Probe(tmp)
+                If ch.Chans > 0 Then ch.Data = Decode(tmp)
                 If ch.Data Is Nothing Then
                     sError = BASSError.BASS_ERROR_FILEFORM
                     Return 0
@@ -197,12 +211,17 @@ Namespace Un4seen.Bass
             Dim handle As Integer
             If offset <> 0 Or length <> 0 Then
                 Dim buf() As Byte
-                Using fs As FileStream = System.IO.File.OpenRead(file)
-                    fs.Seek(offset, SeekOrigin.Begin)
-                    If length = 0 Then length = fs.Length - offset
-                    ReDim buf(CInt(Math.Max(length, 0)) - 1)
-                    ReDim Preserve buf(fs.Read(buf, 0, buf.Length) - 1)
-                End Using
+                Try
+                    Using fs As FileStream = System.IO.File.OpenRead(file)
+                        fs.Seek(offset, SeekOrigin.Begin)
+                        If length = 0 Then length = fs.Length - offset
+                        ReDim buf(CInt(Math.Max(length, 0)) - 1)
+                        ReDim Preserve buf(fs.Read(buf, 0, buf.Length) - 1)
+                    End Using
+                Catch ex As Exception
+                    sError = BASSError.BASS_ERROR_FILEOPEN
+                    Return 0
+                End Try
                 Dim gch As GCHandle = GCHandle.Alloc(buf, GCHandleType.Pinned)
                 Try
                     handle = BASS_StreamCreateFile(gch.AddrOfPinnedObject(), 0, buf.Length, flags)
@@ -215,16 +234,10 @@ Namespace Un4seen.Bass
                 Return handle
             End If
             ' A quick look for an audio stream stands for the decoding check.
-            Try
-                Using ms As New MemoryStream()
-                    If RunTool("ffprobe", "-v error -select_streams a -show_entries stream=index -of csv=p=0 " & ToolPath(file), ms) AndAlso ms.Length > 0 Then
-                        Dim ch As New Channel()
-                        ch.File = file
-                        Return AddChannel(ch)
-                    End If
-                End Using
-            Catch ex As Exception
-            End Try
+            Dim ch As New Channel()
+            ch.File = file
+            ch.Chans = Probe(file)
+            If ch.Chans > 0 Then Return AddChannel(ch)
             sError = BASSError.BASS_ERROR_FILEFORM
             Return 0
         End Function
@@ -278,7 +291,7 @@ Namespace Un4seen.Bass
         Public Shared Function BASS_ChannelSetPosition(ByVal handle As Integer, ByVal seconds As Double) As Boolean
             Dim ch As Channel = Find(handle)
             If ch Is Nothing OrElse Not Ensure(ch) Then Return False
-            Dim pos As Long = CLng(Math.Floor(seconds * 44100)) * 8
+            Dim pos As Long = CLng(Math.Floor(seconds * 44100)) * ch.Chans * 4
             If pos < 0 Or pos > ch.Data.LongLength Then
                 sError = BASSError.BASS_ERROR_POSITION
                 Return False
@@ -290,10 +303,11 @@ Namespace Un4seen.Bass
             Return True
         End Function
         Public Shared Function BASS_ChannelBytes2Seconds(ByVal handle As Integer, ByVal pos As Long) As Double
-            If Find(handle) Is Nothing Then Return -1
-            Return pos / BytesPerSecond
+            Dim ch As Channel = Find(handle)
+            If ch Is Nothing Then Return -1
+            Return pos / (44100 * ch.Chans * 4)
         End Function
-        ' BASS_DATA_FFT2048: 1024 magnitudes of the Hann-windowed mono mix of the 2048 samples at
+        ' BASS_DATA_FFT2048: 1024 magnitudes of the Hann-windowed mono mix of the 2048 frames at
         ' the position (a full-scale sine peaks near 1). All zero while the channel is stopped.
         Public Shared Function BASS_ChannelGetData(ByVal handle As Integer, ByVal buffer As Single(), ByVal length As Integer) As Integer
             Dim ch As Channel = Find(handle)
@@ -313,9 +327,12 @@ Namespace Un4seen.Bass
             Const n As Integer = 2048
             Dim re(n - 1) As Double, im(n - 1) As Double
             For i As Integer = 0 To n - 1
-                Dim p As Long = pos + i * 8L
-                If p + 8 > ch.Data.LongLength Then Exit For
-                re(i) = (BitConverter.ToSingle(ch.Data, CInt(p)) + BitConverter.ToSingle(ch.Data, CInt(p + 4))) / 2 * (0.5 - 0.5 * Math.Cos(2 * Math.PI * i / n))
+                Dim p As Long = pos + i * ch.Chans * 4L
+                If p + ch.Chans * 4 > ch.Data.LongLength Then Exit For
+                For c As Integer = 0 To ch.Chans - 1
+                    re(i) += BitConverter.ToSingle(ch.Data, CInt(p + c * 4)) / ch.Chans
+                Next
+                re(i) *= 0.5 - 0.5 * Math.Cos(2 * Math.PI * i / n)
             Next
             ' Iterative radix-2 FFT.
             Dim j As Integer = 0
@@ -347,7 +364,7 @@ Namespace Un4seen.Bass
             For i As Integer = 0 To Math.Min(buffer.Length, 1024) - 1
                 buffer(i) = CSng(Math.Sqrt(re(i) * re(i) + im(i) * im(i)) * 4 / n)
             Next
-            Return n * 8
+            Return n * ch.Chans * 4
         End Function
         Public Shared Function BASS_ErrorGetCode() As BASSError
             Return sError
