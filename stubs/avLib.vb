@@ -36,10 +36,10 @@ Namespace avLib
             If Not File.Exists(encoderPath) Then Exit Sub
             Try
                 Dim p As Process = startTool(encoderPath, "--version", True, False)
+                Dim outText = p.StandardOutput.ReadToEndAsync()
+                Dim errText = p.StandardError.ReadToEndAsync()
                 If Not p.WaitForExit(5000) Then p.Kill()
-                p.WaitForExit()
-                Dim answer As String = p.StandardOutput.ReadToEnd() & p.StandardError.ReadToEnd()
-                If p.ExitCode = 0 AndAlso answer.IndexOf("LAME", StringComparison.OrdinalIgnoreCase) >= 0 Then
+                If outText.Wait(1000) AndAlso errText.Wait(1000) AndAlso p.WaitForExit(1000) AndAlso p.ExitCode = 0 AndAlso (outText.Result & errText.Result).IndexOf("LAME", StringComparison.OrdinalIgnoreCase) >= 0 Then
                     encoder = encoderPath
                     sampleRate = 44100
                     frameSize = 1152
@@ -271,6 +271,8 @@ Namespace avLib
             psi.RedirectStandardError = True
             psi.RedirectStandardOutput = redirectOut
             psi.RedirectStandardInput = redirectIn
+            ' The tools read non-ASCII arguments (tags) as UTF-8 only under a UTF-8 locale.
+            psi.EnvironmentVariables("LC_ALL") = "C.UTF-8"
             SyncLock tools
                 If cancelled Then Throw New OperationCanceledException()
                 Dim p As Process = Process.Start(psi)
@@ -287,7 +289,7 @@ Namespace avLib
                 For Each p As Process In tools
                     Try
                         If Not p.HasExited Then p.Kill()
-                        p.WaitForExit()
+                        p.WaitForExit(5000)
                         p.Dispose()
                     Catch ex As Exception
                     End Try
@@ -316,12 +318,15 @@ Namespace avLib
         ''' </summary>
         Private Function tagArgs(ByVal forLame As Boolean) As String
             Dim keys() As String = {"album", "artist", "comment", "genre", "title", "track", "date"}
-            Dim switches() As String = {"--tl", "--ta", "--tc", "--tg", "--tt", "--tn", "--ty"}
+            ' lame 3.100 writes a UTF-16 comment frame that readers reject (its empty description has
+            ' no byte order mark), so the comment alone goes in Latin-1.
+            Dim switches() As String = {"--tl", "--ta", "--id3v2-latin1 --tc", "--tg", "--tt", "--tn", "--ty"}
             Dim a As String = ""
             For i As Integer = 0 To 6
                 If tagValues(i) <> "" Then
                     If forLame Then
                         a &= " " & switches(i) & " " & q(tagValues(i))
+                        If i = 2 Then a &= " --id3v2-utf16"
                     Else
                         a &= " -metadata " & q(keys(i) & "=" & tagValues(i))
                     End If
