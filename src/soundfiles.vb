@@ -267,7 +267,7 @@ Partial Public Class soundfiles
         End If
 
         'add iTunes tag
-        If (mMode = 2 Or mMode = 1 Or (myDemuxer.SupportedFormats() = ".m4a" And mMode = 0) Or (myDemuxer.SupportedFormats() = ".mp4" And mMode = 0)) Then
+        If mCONVERTING And (mMode = 2 Or mMode = 1 Or (myDemuxer.SupportedFormats() = ".m4a" And mMode = 0) Or (myDemuxer.SupportedFormats() = ".mp4" And mMode = 0)) Then
 
             ' Tags are written only for WAV, MP3 and m4a or mp4 copies. taggableFileName points at
             ' the final output by now.
@@ -446,7 +446,7 @@ Partial Public Class soundfiles
     ''' Converter progress is offset by the extraction share. After extraction (50) a count of 40
     ''' becomes 50 + 20 = 70.
     ''' </summary>
-    Private Sub mConvert(ByVal myUpgradeCount As Integer)
+    Private Sub mConvert(ByVal myUpgradeCount As Integer) Handles myConverter.Progress
 
 
         If mProgressPourcentage = 50 Then

@@ -122,16 +122,16 @@ Namespace avLib
         ''' <summary>
         ''' The OGG Vorbis options, from AppSettings.EncodeOptions. channels: 1 or 2. bitrate: kbps.
         ''' sampleRate: Hz. level: Vorbis quality (-q:a, 1 to 10). vbr: 1 = managed bitrate between
-        ''' minBitrate and maxBitrate (kbps) around bitrate. qualityMode: 1 = quality-based VBR by
-        ''' level, bitrates ignored (the settings name this flag IsMono, but the options dialog makes
-        ''' it the box under which only the level is editable). Both 0: constant bitrate.
+        ''' minBitrate and maxBitrate (kbps) around bitrate. mono: 1 = one channel, quality-based VBR by
+        ''' level, bitrates ignored (the options dialog leaves only the level editable under it).
+        ''' Both 0: constant bitrate.
         ''' </summary>
-        Public Sub setOggParameter(ByVal channels As Integer, ByVal bitrate As Integer, ByVal sampleRate As Integer, ByVal level As Integer, ByVal vbr As Byte, ByVal qualityMode As Byte, ByVal minBitrate As Integer, ByVal maxBitrate As Integer)
+        Public Sub setOggParameter(ByVal channels As Integer, ByVal bitrate As Integer, ByVal sampleRate As Integer, ByVal level As Integer, ByVal vbr As Byte, ByVal mono As Byte, ByVal minBitrate As Integer, ByVal maxBitrate As Integer)
             Dim a As String = ""
             If channels > 0 Then a &= " -ac " & channels
             If sampleRate > 0 Then a &= " -ar " & sampleRate
-            If qualityMode <> 0 Then
-                a &= " -q:a " & level
+            If mono <> 0 Then
+                a &= " -ac 1 -q:a " & level
             ElseIf vbr <> 0 Then
                 a &= " -b:a " & bitrate & "k -minrate " & minBitrate & "k -maxrate " & maxBitrate & "k"
             Else
