@@ -119,7 +119,7 @@ Public Class AACDemuxer
                     audioFormat.AnalyzeFrame(frame, xTemp - 7, inFile.Position - (xTemp - 7))
                 End If
                 ' Cancelling is checked after each frame and makes scanRaw return False.
-                If cancelAdder Then Throw New Exception("cancelled")
+                If AppSettings.IsLoaded Then Throw New Exception("cancelled")
 
             End While
             myReader.Close()

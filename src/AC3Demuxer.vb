@@ -3,6 +3,7 @@ Imports System.IO
 ''' Reads a raw AC3 file. A frame start is recognised by byte 11 followed by byte 119.
 ''' </summary>
 Public Class AC3Demuxer
+    Inherits DemuxerNames
 
     Public HASVideo As Boolean
     Public HASAudio As Boolean
@@ -27,27 +28,28 @@ Public Class AC3Demuxer
         audioFormat.setTotalFrames(0)
     End Sub
 
-    Public Function isAC3Format(ByVal input As String) As Boolean
+    Public Function Open_File(ByVal input As String) As Boolean
+        layer = LCase(IO.Path.GetExtension(input))
         Dim inFile As FileStream = Nothing
         inFile = New FileStream(input, FileMode.Open)
         Dim myReader As BinaryReader = New BinaryReader(inFile)
         Dim header(4) As Byte
 
         Try
-            header = myReader.ReadBytes(5) 'read the header
+            header = myReader.ReadBytes(8) 'read the header
             If header(0) <> 11 And header(1) <> 119 Then
                 Dim xtemp As Long = 0
-                inFile.Seek(-xtemp - 5, SeekOrigin.Current)
+                inFile.Seek(-xtemp - 8, SeekOrigin.Current)
                 ' Tests each offset from 1 to 2048 past the start, rewinding to the start after
                 ' each miss.
                 For i = 1 To 2048
                     xtemp = i
                     inFile.Seek(xtemp, SeekOrigin.Current)
-                    header = myReader.ReadBytes(5)
+                    header = myReader.ReadBytes(8)
                     If header(0) = 11 And header(1) = 119 Then
                         Exit For
                     Else
-                        inFile.Seek(-xtemp - 5, SeekOrigin.Current)
+                        inFile.Seek(-xtemp - 8, SeekOrigin.Current)
                     End If
                 Next
 
@@ -84,10 +86,10 @@ Public Class AC3Demuxer
     End Function
 
     ''' <summary>
-    ''' Needs audioFormat from isAC3Format. Each frame's 5-byte header goes to AnalyzeFrame together
+    ''' Needs audioFormat from Open_File. Each frame's 5-byte header goes to AnalyzeFrame together
     ''' with its file offset.
     ''' </summary>
-    Public Function scanRaw(ByVal input As String) As Boolean
+    Public Function File_Check(ByVal input As String) As Boolean
 
 
         Dim successful As Boolean = True

@@ -499,7 +499,7 @@ ExitSeek:
 
 NextChank1:
                 counter = counter + 1
-                functions.ValFramesScanned = counter
+                AppSettings.TotalBytes = counter
                 If HeaderInProgress Then
                     HeaderInProgress = False
                     Array.Copy(recievedData, 0, HeaderTransFrame, 12 - HeaderLeft, HeaderLeft)
@@ -555,7 +555,7 @@ AnalyzeTest:
 
                     Throw New Exception("Failed Analyze Frame")
                 End If
-                If functions.cancelAdder Then
+                If AppSettings.IsLoaded Then
                     Throw New Exception("cancelled")
                 End If
                 If paddedLength > size Then

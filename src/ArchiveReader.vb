@@ -361,7 +361,7 @@ Public NotInheritable Class ArchiveReader
             Dim args() As Object
             If value = 176 Or value = 255 Or value = 384 Or value = 16707 Or value = 28781 Or value = 41222 Then
                 CurrentKind = StringTable.rt(-116414803)
-                LateBoundHandler = New Metadata()
+                LateBoundHandler = New aac()
                 args = New Object() {entries(atomcount).Value}
                 CallByName(LateBoundHandler, StringTable.rt(-116415143), CallType.Method, args)
                 entries(atomcount).Value = CInt(args(0))
@@ -374,13 +374,13 @@ Public NotInheritable Class ArchiveReader
                 CallByName(LateBoundHandler, StringTable.rt(-116415568), CallType.Let, format.Mode)
             ElseIf entries(atomcount).Code = 85 Or entries(atomcount).Code = 80 Then
                 CurrentKind = StringTable.rt(-116414684)
-                LateBoundHandler = New MpegFrameParser()
+                LateBoundHandler = New mp3()
                 args = New Object() {entries(atomcount).Value}
                 CallByName(LateBoundHandler, StringTable.rt(-116415143), CallType.Method, args)
                 entries(atomcount).Value = CInt(args(0))
             ElseIf entries(atomcount).Code = 1 Then
                 CurrentKind = StringTable.rt(-116414743)
-                LateBoundHandler = New WavStreamInfo()
+                LateBoundHandler = New wav()
                 CallByName(LateBoundHandler, StringTable.rt(-116415143), CallType.Method, 2000000)
             Else
                 Throw New Exception(StringTable.rt(-116415525))
@@ -457,7 +457,7 @@ Public NotInheritable Class ArchiveReader
                     probeBuffer = New Byte(12) {}
                     Dim count As Integer
                     Dim valid As Boolean
-                    Dim parser As MpegFrameParser
+                    Dim parser As mp3
                     While Not found
                         If lastPos > 100000 Then
                             Exit While
@@ -469,10 +469,10 @@ Public NotInheritable Class ArchiveReader
                                 Exit While
                             End If
                             Array.Copy(chunkBuffer, searchPos + probeOffset, probeBuffer, 0, 12)
-                            parser = New MpegFrameParser()
+                            parser = New mp3()
                             frameSize = 0
                             headerValue = 0
-                            valid = parser.ParseHeader(probeBuffer, frameSize, headerValue)
+                            valid = parser.getFrameLen(probeBuffer, frameSize, headerValue)
                             probeOffset = probeOffset + frameSize
                             If Not valid Then
                                 searchPos = searchPos + 1

@@ -63,7 +63,7 @@ Public NotInheritable Class AudioFileReader
 
                     kuki = BR.ReadBytes(KukiLengthIndex)  ' parse it so we can get the chunk
 
-                    Decoder = New WavStreamInfo
+                    Decoder = New wav
                     ' This result replaces the True set just above.
                     HasEmbeddedImage = Decoder.ReadChapterFile(kuki, KukiLengthIndex, FS.Length)
 

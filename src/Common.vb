@@ -28,7 +28,7 @@ Public NotInheritable Class StreamAnalyzer
     Public Label As String = StringTable.rt(-116414684)
 
     Public Sub ResetDecoder()
-        Decoder.Allocate(0)
+        Decoder.setTotalFrames(0)
     End Sub
 
     ''' <summary>
@@ -54,7 +54,7 @@ Public NotInheritable Class StreamAnalyzer
         Dim fldNr As Integer
         Dim bl As Byte()
         Dim bChertified As Boolean
-        Dim parser As MpegFrameParser
+        Dim parser As mp3
         Try
             fldPos = 0
             AACHeaderLength = 0
@@ -74,10 +74,10 @@ NextPosition:
                     fs.Seek(pos + tempPos2, SeekOrigin.Begin)
                     bl = New Byte(11) {}
                     bl = br.ReadBytes(12)
-                    parser = New MpegFrameParser
+                    parser = New mp3
                     fldPos = 0
                     AACHeaderLength = 0
-                    bChertified = parser.ParseHeader(bl, fldPos, AACHeaderLength)
+                    bChertified = parser.getFrameLen(bl, fldPos, AACHeaderLength)
                     ' fldPos holds the frame length, so the next header is read where this frame
                     ' ends.
                     tempPos2 = tempPos2 + fldPos
@@ -130,19 +130,19 @@ NextPosition:
         fs = New FileStream(infilename, FileMode.Open)
         br = New BinaryReader(fs)
         ReDim x(3)
-        Dim parser As MpegFrameParser
+        Dim parser As mp3
         Dim bl As Byte()
         Dim fldPos, AACHeaderLength As Long
         Try
             pos = startPoint
             fs.Seek(pos, SeekOrigin.Begin)
-            parser = New MpegFrameParser
+            parser = New mp3
             While fs.Position < fs.Length
                 bl = New Byte(11) {}
                 bl = br.ReadBytes(12)
                 fldPos = 0
                 AACHeaderLength = 0
-                parser.ParseHeader(bl, fldPos, AACHeaderLength)
+                parser.getFrameLen(bl, fldPos, AACHeaderLength)
                 ' A length of 0 is replaced by 12 so the position still moves past the 12 bytes
                 ' just read and the loop cannot stall.
                 If fldPos = 0 Then
@@ -172,7 +172,7 @@ NextPosition:
     ''' </summary>
     Public Function ProcessFile(ByVal infilename As String) As Boolean
         CountFrames(infilename)
-        Decoder = New MpegFrameParser
+        Decoder = New mp3
         Dim x As Byte()
         Dim br As BinaryReader
         Dim fs As FileStream
@@ -180,9 +180,9 @@ NextPosition:
         Dim fldNr As Integer
         Dim bl As Byte()
         Dim fldPos As Long
-        Dim parser As MpegFrameParser
+        Dim parser As mp3
         Dim AACHeaderLength As Long
-        Decoder.Allocate(FrameCount)
+        Decoder.setTotalFrames(FrameCount)
         If Not (Mid(infilename, infilename.Length - 2, 3).ToLower() = StringTable.rt(-116416376)) And Not (Mid(infilename, infilename.Length - 2, 3).ToLower() = StringTable.rt(-116416378)) Then
             Return False
         End If
@@ -200,10 +200,10 @@ NextPosition:
                 bl = New Byte(11) {}
                 bl = br.ReadBytes(12)
                 If bl(0) <> 255 Then Exit While
-                parser = New MpegFrameParser
+                parser = New mp3
                 fldPos = 0
                 AACHeaderLength = 0
-                If Not parser.ParseHeader(bl, fldPos, AACHeaderLength) Then
+                If Not parser.getFrameLen(bl, fldPos, AACHeaderLength) Then
                     fs.Close()
                     br.Close()
                     Return False
@@ -211,7 +211,7 @@ NextPosition:
                 fs.Seek(fldPos - 12, SeekOrigin.Current)
                 ' The last argument is the frame's start offset. A 417-byte frame at 1000 leaves
                 ' the position at 1417, and 1417 - 417 = 1000.
-                Decoder.TryRecordFrame(bl, fldPos, fs.Position - fldPos)
+                Decoder.AnalyzeFrame(bl, fldPos, fs.Position - fldPos)
                 ' Setting AppSettings.IsLoaded during a run stops it; the throw is caught below
                 ' and the call returns False.
                 If AppSettings.IsLoaded Then Throw New Exception(StringTable.rt(-116414979))
@@ -502,5 +502,107 @@ Public NotInheritable Class ItemExtractor
         Public Marker As Integer
         Public Flag As Integer
     End Structure
+End Class
+''' <summary>
+''' The names that soundfiles and WaveformView call, late-bound, on a reader (Mp3Demuxer, Mp4Demuxer,
+''' AC3Demuxer): each one reads or sets the reader's older member of the same meaning (audioFormat,
+''' HASAudio, mTotalAudioSamples, mOutFormat, xStart, xEnd, xStartSample, xEndSample). Open_File
+''' and File_Check are each reader's own; Open_File sets layer to the file's extension.
+''' </summary>
+Public Class DemuxerNames
+    Public layer As String = String.Empty
+
+    Public Property demuxer() As Object
+        Get
+            Return CObj(Me).audioFormat
+        End Get
+        Set(ByVal value As Object)
+            CObj(Me).audioFormat = value
+        End Set
+    End Property
+
+    Public Function myWaveform() As Object
+        Return CObj(Me).audioFormat
+    End Function
+
+    Public Function File_Test() As Boolean
+        Return CObj(Me).HASAudio
+    End Function
+
+    Public Function numFrames() As Long
+        Return CObj(Me).mTotalAudioSamples
+    End Function
+
+    ''' <summary>
+    ''' The extension of the audio stream as it is copied out: mOutFormat "AAC" gives ".aac".
+    ''' </summary>
+    Public Function SupportedFormats() As String
+        Return "." & LCase(CObj(Me).mOutFormat)
+    End Function
+
+    Public Function TimeFormat() As String
+        Return CObj(Me).mOutFormat
+    End Function
+
+    ''' <summary>
+    ''' True when the reader read the file's own tags (getalbum .. getYear).
+    ''' </summary>
+    Public Overridable Function containsID3Tag() As Boolean
+        Return False
+    End Function
+
+    Public Property startsample() As Long
+        Get
+            Return CObj(Me).xStartSample
+        End Get
+        Set(ByVal value As Long)
+            CObj(Me).xStartSample = value
+        End Set
+    End Property
+
+    Public Property eExistingPosition() As Long
+        Get
+            Return CObj(Me).xStartSample
+        End Get
+        Set(ByVal value As Long)
+            CObj(Me).xStartSample = value
+        End Set
+    End Property
+
+    Public Property endsample() As Long
+        Get
+            Return CObj(Me).xEndSample
+        End Get
+        Set(ByVal value As Long)
+            CObj(Me).xEndSample = value
+        End Set
+    End Property
+
+    Public Property beginPosition() As Long
+        Get
+            Return CObj(Me).xEndSample
+        End Get
+        Set(ByVal value As Long)
+            CObj(Me).xEndSample = value
+        End Set
+    End Property
+
+    Public Property eInitHead() As Long
+        Get
+            Return CObj(Me).xStart
+        End Get
+        Set(ByVal value As Long)
+            CObj(Me).xStart = value
+        End Set
+    End Property
+
+    Public Property eMaxHead() As Long
+        Get
+            Return CObj(Me).xEnd
+        End Get
+        Set(ByVal value As Long)
+            CObj(Me).xEnd = value
+        End Set
+    End Property
 End Class
 #End Region

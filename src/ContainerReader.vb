@@ -151,7 +151,7 @@ Public NotInheritable Class ContainerReader
             Return False
         End Try
 
-        Session = New Metadata()
+        Session = New aac()
         CallByName(Session, StringTable.rt(-116416324), CallType.Let, StringTable.rt(-116414767))
         FindSoundTrack(FilePath)
         Return isValid

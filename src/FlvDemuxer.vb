@@ -83,9 +83,9 @@ Public Class FlvDemuxer
                 ' first audio tag.
                 While tagtype <> FLV_TAG_TYPE_AUDIO
                     tagtype = breader.ReadByte()
-                    Dim taglen As Integer = getUI24(breader)
+                    Dim taglen As Integer = AppSettings.ReadInt24(breader)
                     buf = breader.ReadBytes(4)
-                    Dim streamID As Int32 = getUI24(breader)
+                    Dim streamID As Int32 = AppSettings.ReadInt24(breader)
                     If taglen > 0 Then
                         ' For an audio tag the first body byte holds the codec code; for other
                         ' tags it is read and ignored.
@@ -192,9 +192,9 @@ Public Class FlvDemuxer
                 Dim taglen As Integer
                 While fstreamIN.Position < fstreamIN.Length
                     tagtype = breader.ReadByte()
-                    taglen = getUI24(breader)
+                    taglen = AppSettings.ReadInt24(breader)
                     buf2 = breader.ReadBytes(4)
-                    Dim streamID As Int32 = getUI24(breader)
+                    Dim streamID As Int32 = AppSettings.ReadInt24(breader)
                     If taglen <= 0 Then Exit While
                     Dim codeAudio As Integer = breader.ReadByte() And &HFF
                     'now skip the tag stuff now
@@ -308,7 +308,7 @@ Public Class FlvDemuxer
                     ' ends here instead of throwing.
                     If fstreamIN.Position + 4 >= fstreamIN.Length Then Exit While
                     tagtype = breader.ReadByte()
-                    taglen = getUI24(breader)
+                    taglen = AppSettings.ReadInt24(breader)
                     If fstreamIN.Position + 4 >= fstreamIN.Length Then Exit While
                     buf2 = breader.ReadBytes(4)
 
@@ -317,7 +317,7 @@ Public Class FlvDemuxer
                     End If
 
                     datas = BitConverter.ToInt32(buf2, 0)
-                    Dim streamID As Int32 = getUI24(breader)
+                    Dim streamID As Int32 = AppSettings.ReadInt24(breader)
                     If taglen <= 0 Then Exit While
                     Dim codeAudio As Integer = breader.ReadByte() And &HFF
                     ' File offset of the body just past the audio header byte.
@@ -352,12 +352,12 @@ Public Class FlvDemuxer
 
                         ' Polled once per audio tag; the exception lands in the outer Catch, which
                         ' closes both streams and returns False.
-                        If cancelAdder Then
+                        If AppSettings.IsLoaded Then
                             Throw New Exception("cancelled")
                         End If
                         counter += 1
                         ' Progress count of audio tags analysed so far.
-                        ValFramesScanned = counter
+                        AppSettings.TotalBytes = counter
                     End If
 
                     'tagSize
@@ -471,7 +471,7 @@ Public Class FlvDemuxer
                 Dim tagtype As Integer = 0
                 While fstreamIN.Position < fstreamIN.Length
                     tagtype = breader.ReadByte()
-                    Dim taglen As Integer = getUI24(breader)
+                    Dim taglen As Integer = AppSettings.ReadInt24(breader)
                     buf2 = breader.ReadBytes(4)
 
                     If BitConverter.IsLittleEndian Then
@@ -481,7 +481,7 @@ Public Class FlvDemuxer
                     ' datas now holds this tag's four timestamp bytes read big-endian; it is
                     ' passed on to writeAACHeader.
                     datas = BitConverter.ToInt32(buf2, 0)
-                    Dim streamID As Int32 = getUI24(breader)
+                    Dim streamID As Int32 = AppSettings.ReadInt24(breader)
                     If taglen <= 0 Then Exit While
                     Dim codeAudio As Integer = breader.ReadByte() And &HFF
                     ' Sized to hold the taglen - 1 body bytes after the header byte; a tag of

@@ -3,6 +3,7 @@ Option Explicit On
 Imports System.BitConverter
 
 Public Class Mp4Demuxer
+    Inherits DemuxerNames
 Private Shared FREE_ATOM As Integer = &H66726565
 Private Shared JUNK_ATOM As Integer = &H6A756E6B
 Private Shared MDAT_ATOM As Integer = &H6D646174
@@ -64,6 +65,38 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
     Public FORMATENTRY As String = "MP4"
 
+    Public Overrides Function containsID3Tag() As Boolean
+        Return m_album & m_artist & m_comment & m_genre & m_title & m_track & m_year <> ""
+    End Function
+
+    Public Function getalbum() As String
+        Return m_album
+    End Function
+
+    Public Function getArtist() As String
+        Return m_artist
+    End Function
+
+    Public Function getComment() As String
+        Return m_comment
+    End Function
+
+    Public Function getGenre() As String
+        Return m_genre
+    End Function
+
+    Public Function getTitle() As String
+        Return m_title
+    End Function
+
+    Public Function getTrack() As String
+        Return m_track
+    End Function
+
+    Public Function getYear() As String
+        Return m_year
+    End Function
+
     Public Sub release()
         audioFormat.setTotalFrames(0)
     End Sub
@@ -89,7 +122,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
         Return convertnow(input, output)
     End Function
 
-    Public Function isfileMP4(ByVal input As String) As Boolean
+    Public Function Open_File(ByVal input As String) As Boolean
+        layer = LCase(IO.Path.GetExtension(input))
         Dim readData As Integer = 4096
         Dim word() As Byte
         Dim sourceAAC As System.IO.FileStream = Nothing
@@ -491,7 +525,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
     End Sub
 
-    Public Function scanRaw(ByVal input As String) As Boolean
+    Public Function File_Check(ByVal input As String) As Boolean
         getAudioStreamSamples(input)
         audioFormat.setTotalFrames(mTotalAudioSamples)
         counter = 0
@@ -537,11 +571,11 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                                 If audioFormat.AnalyzeFrame(byteStream, listSampleSize(currentSample) + 1, posSeeked) = False Then
                                     Throw New Exception("Failed Analyze Frame")
                                 End If
-                                If functions.cancelAdder Then
+                                If AppSettings.IsLoaded Then
                                     Throw New Exception("cancelled")
                                 End If
                                 counter += 1
-                                functions.ValFramesScanned = counter
+                                AppSettings.TotalBytes = counter
                                 addy += listSampleSize(currentSample)
                                 currentSample += 1
                             Else
@@ -574,7 +608,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
     Public Function convertnow(ByVal input As String, ByVal output As String) As Integer
 
-        If isfileMP4(input) = False Then
+        If Open_File(input) = False Then
 
             Return -1
         End If
@@ -656,35 +690,35 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
         Dim data As Long = 0
         '12-bit sync word
-        data = functions.Write(data, 12, 4095)
+        data = AppSettings.RotateLeft(data, 12, 4095)
         '1-bit ID, 0 = MPEG-4, 1 = MPEG-2
-        data = functions.Write(data, 1, 0)
+        data = AppSettings.RotateLeft(data, 1, 0)
         '2-bit layer, always 0
-        data = functions.Write(data, 2, 0)
+        data = AppSettings.RotateLeft(data, 2, 0)
         'protection absence bit, 1 = no CRC present
-        data = functions.Write(data, 1, 1)
+        data = AppSettings.RotateLeft(data, 1, 1)
         '2-bit profile, 1 is Low Complexity
-        data = functions.Write(data, 2, 1)
+        data = AppSettings.RotateLeft(data, 2, 1)
         '4-bit sampling frequency index
-        data = functions.Write(data, 4, 4)
+        data = AppSettings.RotateLeft(data, 4, 4)
         'private bit, always 0
-        data = functions.Write(data, 1, 0)
+        data = AppSettings.RotateLeft(data, 1, 0)
         '3-bit channel configuration
-        data = functions.Write(data, 3, 2)
+        data = AppSettings.RotateLeft(data, 3, 2)
         'original/copy, always zero
-        data = functions.Write(data, 1, 0)
+        data = AppSettings.RotateLeft(data, 1, 0)
         'home, always zero
-        data = functions.Write(data, 1, 0)
+        data = AppSettings.RotateLeft(data, 1, 0)
         'copyright id bit, always zero
-        data = functions.Write(data, 1, 0)
+        data = AppSettings.RotateLeft(data, 1, 0)
         'copyright id start, always zero
-        data = functions.Write(data, 1, 0)
+        data = AppSettings.RotateLeft(data, 1, 0)
         '13-bit length of the whole frame including the header
-        data = functions.Write(data, 13, 7 + lengthLen)
+        data = AppSettings.RotateLeft(data, 13, 7 + lengthLen)
         '11-bit buffer fullness
-        data = functions.Write(data, 11, 2047)
+        data = AppSettings.RotateLeft(data, 11, 2047)
         '2-bit number of raw data blocks minus one
-        data = functions.Write(data, 2, 0)
+        data = AppSettings.RotateLeft(data, 2, 0)
         Try
             ' Only the lowest 56 bits of the value
             ' are written, most significant byte first

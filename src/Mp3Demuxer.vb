@@ -1,8 +1,9 @@
 ''' <summary>
-''' Finds MP3 frames by header sync. headerposition, set by isMP3Format and 1 until then, is where
+''' Finds MP3 frames by header sync. headerposition, set by Open_File and 1 until then, is where
 ''' the counting and scanning passes start.
 ''' </summary>
 Public Class Mp3Demuxer
+    Inherits DemuxerNames
     Public HASVideo As Boolean
     Public HASAudio As Boolean
 
@@ -30,7 +31,8 @@ Public Class Mp3Demuxer
 
     End Sub
 
-    Public Function isMP3Format(ByVal input As String) As Boolean
+    Public Function Open_File(ByVal input As String) As Boolean
+        layer = LCase(IO.Path.GetExtension(input))
         ' Only the last three characters of the path are checked, ignoring case, so "a.MP2"
         ' passes. A path shorter than three characters makes Mid throw before the Try.
         If Mid(input, input.Length - 2, 3).ToLower() <> "mp3" And Mid(input, input.Length - 2, 3).ToLower() <> "mp2" Then Return False
@@ -186,7 +188,7 @@ Public Class Mp3Demuxer
     ''' Counts frames first so the parser can be sized, then analyses each one. Returns True at end
     ''' of file or a non-0xFF byte, False on a bad frame header or cancellation.
     ''' </summary>
-    Public Function scanRaw(ByVal input As String) As Boolean
+    Public Function File_Check(ByVal input As String) As Boolean
 
         'step 1 count total samples in file
         getAudioStreamSamples(input)
@@ -236,10 +238,10 @@ Public Class Mp3Demuxer
 
                 ' The exception lands in the Catch, which closes the file and falls through to
                 ' Return False.
-                If cancelAdder Then
+                If AppSettings.IsLoaded Then
                     Throw New Exception("cancelled")
                 End If
-                ValFramesScanned = f
+                AppSettings.TotalBytes = f
 
                 f += 1
             End While

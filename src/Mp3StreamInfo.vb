@@ -1,10 +1,11 @@
-Public NotInheritable Class Mp3StreamInfo
+Public NotInheritable Class ac3
+    Inherits FrameTable
     Public CodecName As String = StringTable.rt(-116414757)
-    Public BitrateAccumulator As Int64 = 0
+    Public BitrateSum As Int64 = 0
     Public Bitrate As Integer = 0
     Public SampleRate As Integer = 0
-    Public BytesRead As Int64 = 0
-    Public ModeExtension As Integer = 0
+    Public Version As Int64 = 0
+    Public ChannelCount As Integer = 0
     Public FrameLevel As Integer = 0
     Public MinLevel As Integer = 255
     Public MaxLevel As Integer = 0
@@ -77,7 +78,11 @@ Public NotInheritable Class Mp3StreamInfo
     {1280, 1393, 1920}, _
     {1280, 1394, 1920}}
 
-    Public Sub Allocate(ByVal NumberOfPackets As Int64)
+    Public Function SerializeToString() As String
+        Return "." & LCase(CodecName)
+    End Function
+
+    Public Sub setTotalFrames(ByVal NumberOfPackets As Int64)
         Me.Capacity = NumberOfPackets
         ReDim Me.Positions(NumberOfPackets)
         ReDim Me.Sizes(NumberOfPackets)
@@ -94,7 +99,7 @@ Public NotInheritable Class Mp3StreamInfo
     End Sub
 
 
-    Public Function ReadFrameLength(ByVal bframehdr As Byte()) As Int64
+    Public Function getFrameSize(ByVal bframehdr As Byte()) As Int64
         Dim frameLength As Int64
         Dim freq As Int64
         Try
@@ -119,6 +124,14 @@ Public NotInheritable Class Mp3StreamInfo
             ' For example, code 8 at 48000 Hz gives 128 * 2 = 256 bytes.
             frameLength = FrameSizeTable(freq, Me.ModeIndex) * 2
 
+            ' Given 8 header bytes, bits 7-5 of byte 6 give the channel mode (acmod) and the LFE
+            ' bit follows the mix level fields that this mode carries (2 bits each).
+            If bframehdr.Length > 7 Then
+                Dim acmod As Integer = bframehdr(6) >> 5
+                Dim skip As Integer = IIf((acmod And 1) = 1 And acmod <> 1, 2, 0) + IIf((acmod And 4) = 4, 2, 0) + IIf(acmod = 2, 2, 0)
+                Me.ChannelCount = New Integer() {2, 1, 2, 3, 3, 4, 4, 5}(acmod) + ((((CInt(bframehdr(6)) << 8) Or bframehdr(7)) >> (12 - skip)) And 1)
+            End If
+
         Catch ex As Exception
             ' Any failure, including a short header or an out-of-range code, yields 10.
             frameLength = 10
@@ -127,7 +140,7 @@ Public NotInheritable Class Mp3StreamInfo
         Return frameLength
     End Function
 
-    Public Sub RecordFrame(ByVal Data As Byte(), ByVal DataSize As Int64, ByVal SourcePosition As Int64)
+    Public Sub AnalyzeFrame(ByVal Data As Byte(), ByVal DataSize As Int64, ByVal SourcePosition As Int64)
         Try
 
             'Get timings
@@ -140,9 +153,9 @@ Public NotInheritable Class Mp3StreamInfo
             Me.FrameLevel = 70
 
             'calculated bitrate
-            Me.BitrateAccumulator = Me.BitrateAccumulator + Me.Bitrate
+            Me.BitrateSum = Me.BitrateSum + Me.Bitrate
             If Me.tDataIndex > 0 Then
-                Me.Bitrate = Me.BitrateAccumulator / Me.tDataIndex
+                Me.Bitrate = Me.BitrateSum / Me.tDataIndex
             End If
 
             Me.TotalBytes = Me.TotalBytes + DataSize

@@ -1,4 +1,5 @@
-Public NotInheritable Class MpegFrameParser
+Public NotInheritable Class mp3
+    Inherits FrameTable
     ''' <summary>
     ''' Indexed by bits 7-4 of header byte 2, in kbit/s. Entries 0 and 15 are zero, and ParseHeader
     ''' rejects them.
@@ -40,7 +41,11 @@ Public NotInheritable Class MpegFrameParser
     Public Comment As String = String.Empty
     Public ModeName As String
 
-    Public Sub Allocate(ByVal NumberOfPackets As Int64)
+    Public Function SerializeToString() As String
+        Return "." & LCase(ModeName)
+    End Function
+
+    Public Sub setTotalFrames(ByVal NumberOfPackets As Int64)
         ' Caps the frame tables at 600000 entries. Each array still gets one extra slot.
         If NumberOfPackets > 600000 Then
             NumberOfPackets = 600000
@@ -52,7 +57,7 @@ Public NotInheritable Class MpegFrameParser
         ReDim Me.Times(NumberOfPackets)
     End Sub
 
-    Public Sub Trim()
+    Public Sub redimTabsAfterPass()
         Me.Capacity = Me.tDataIndex
         ReDim Preserve Me.Positions(Me.tDataIndex)
         ReDim Preserve Me.Sizes(Me.tDataIndex)
@@ -65,7 +70,7 @@ Public NotInheritable Class MpegFrameParser
     ''' Returns False for fewer than 12 bytes, an unlisted byte 1, or a zero bitrate or sample rate.
     ''' length and sample are set only on True. Byte 0 is not checked here.
     ''' </summary>
-    Public Function ParseHeader(ByVal bframehdr As Byte(), ByRef length As Int64, ByRef sample As Integer) As Boolean
+    Public Function getFrameLen(ByVal bframehdr As Byte(), ByRef length As Int64, ByRef sample As Integer) As Boolean
         'Declare variables
         Dim spf As Integer
         Dim slots As Double
@@ -142,7 +147,7 @@ Public NotInheritable Class MpegFrameParser
     ''' True with nothing stored. False means an exception was raised. If byte 1 is unrecognised,
     ''' Version keeps its previous value.
     ''' </summary>
-    Public Function TryRecordFrame(ByVal Data As Byte(), ByVal DataSize As Int64, ByVal SourcePosition As Int64) As Boolean
+    Public Function AnalyzeFrame(ByVal Data As Byte(), ByVal DataSize As Int64, ByVal SourcePosition As Int64) As Boolean
         Try
             Dim HdrSampleOffset As Integer
             Dim bSucess As Boolean

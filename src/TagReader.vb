@@ -101,10 +101,10 @@ Public NotInheritable Class TagReader
 
                             ' HE_AAC gets no handler. GetProfile leaves FrameKind unchanged for
                             ' unmapped values, so an earlier result can carry over.
-                            If FrameKind = Constants.AACPROFILE_ER_AAC_LC Then
-                                Me._handler = New Metadata
-                            ElseIf FrameKind = Constants.AACPROFILE_AAC Then
-                                Me._handler = New MpegFrameParser
+                            If FrameKind = StringTable.rt(-116414803) Then
+                                Me._handler = New aac
+                            ElseIf FrameKind = StringTable.rt(-116414684) Then
+                                Me._handler = New mp3
                             End If
                         End If
 
@@ -219,11 +219,11 @@ Public NotInheritable Class TagReader
         Dim chCfg As Long = chunk >> 1 And 1
         Dim gaSpecConf As Long = chunk And 1
         If iObjLoc = 2 OrElse iObjLoc = 14 Then
-            FrameKind = Constants.AACPROFILE_AAC
+            FrameKind = StringTable.rt(-116414684)
         ElseIf iObjLoc = 0 OrElse iObjLoc = 3 Then
-            FrameKind = Constants.AACPROFILE_HE_AAC
+            FrameKind = StringTable.rt(-116414743)
         ElseIf iObjLoc = 10 Then
-            FrameKind = Constants.AACPROFILE_ER_AAC_LC
+            FrameKind = StringTable.rt(-116414803)
         End If
     End Sub
 
@@ -302,7 +302,7 @@ Public NotInheritable Class TagReader
 
                         ' For ER_AAC_LC, every frame after the first drops one more leading byte,
                         ' and its offset moves up by one to match.
-                        If Left(CStr(Me._handler.Profile), 3) = Constants.AACPROFILE_ER_AAC_LC And BytesCounter > 0 Then
+                        If Left(CStr(Me._handler.Profile), 3) = StringTable.rt(-116414803) And BytesCounter > 0 Then
                             currentAACFrameSizeOffset += 1
                             Dim data3() As Byte = New Byte(frameSize) {}
                             Array.Copy(data2, 1, data3, 0, frameSize - 1)
@@ -424,10 +424,10 @@ Public NotInheritable Class TagReader
                     If headerType = TYPE_ID3v2 Then
                         GetProfile(chunk)
                         profileName = FrameKind
-                        If FrameKind = Constants.AACPROFILE_ER_AAC_LC Then
+                        If FrameKind = StringTable.rt(-116414803) Then
                             ' The cast needs the Metadata handler from TryLoadFile; any other
                             ' handler throws, and the call returns -1.
-                            CType(Me._handler, Metadata).ti(data2, mlen, bwRawAAC)
+                            CType(Me._handler, aac).writeAACHeader(data2, mlen, bwRawAAC)
                         Else
                             bwRawAAC.Write(data2, 0, frameSize - 1)
                         End If

@@ -1,4 +1,4 @@
-Public NotInheritable Class WavStreamInfo
+Public NotInheritable Class wav
     Public Label As String = StringTable.rt(-116414743)
     Public Tally As Int64 = 0
     Public Bitrate As Integer = 0
