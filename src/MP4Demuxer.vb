@@ -230,7 +230,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     audioTrak = dis.ReadBytes(CInt(Math.Min(CLng(size) - ATOM_PREAMBLE_SIZE, sourceAAC.Length - sourceAAC.Position)))
 
                     If (((audioTrak(148) = &H73) And (audioTrak(149) = &H6F) And (audioTrak(150) = &H75) And (audioTrak(151) = &H6E)) Or _
-                        ((audioTrak(168) = &H73) And (audioTrak(169) = &H6F) And (audioTrak(170) = &H75) And (audioTrak(171) = &H6E))) Then
+                        ((audioTrak(168) = &H73) And (audioTrak(169) = &H6F) And (audioTrak(170) = &H75) And (audioTrak(171) = &H6E)) Or _
+                        System.Text.Encoding.ASCII.GetString(audioTrak).IndexOf("hdlr" & New String(Chr(0), 8) & "soun") > 0) Then
                         HASAudio = True
                         mOutFormat = "AAC"
                         audioTrakLocation = moovLocation + chunksize
@@ -243,8 +244,11 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
                             If ((audioTrak(Xa) = &H65) And (audioTrak(Xa + 1) = &H73) And _
                             (audioTrak(Xa + 2) = &H64) And (audioTrak(Xa + 3) = &H73)) Then
-                                byteSpecificFormat1 = audioTrak(Xa + 30)
-                                byteSpecificFormat2 = audioTrak(Xa + 31)
+                                ' The descriptors (3, 4, then 5 holding the two bytes) may
+                                ' carry 1 to 4 length bytes each.
+                                Dim asc As Integer = afterDescriptorHeader(audioTrak, afterDescriptorHeader(audioTrak, afterDescriptorHeader(audioTrak, Xa + 8) + 3) + 13)
+                                byteSpecificFormat1 = audioTrak(asc)
+                                byteSpecificFormat2 = audioTrak(asc + 1)
                                 Exit For
                             End If
                         Next
@@ -265,6 +269,17 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
             Return False
         End Try
         Return False
+    End Function
+
+    ''' <summary>
+    ''' The index after the tag byte at p and its length bytes (each but the last has bit 7 set).
+    ''' </summary>
+    Private Function afterDescriptorHeader(ByVal data() As Byte, ByVal p As Integer) As Integer
+        p += 1
+        Do While (data(p) And &H80) <> 0
+            p += 1
+        Loop
+        Return p + 1
     End Function
 
     Private Sub analyzeUDTA(ByVal xbdata() As Byte, ByVal length As Long)

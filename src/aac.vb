@@ -109,6 +109,14 @@ Public NotInheritable Class aac
         writer.Write(chunk, 0, chunk.Length)
     End Sub
 
+    Private Function bitsAt(ByVal data() As Byte, ByVal pos As Integer, ByVal count As Integer) As Integer
+        Dim value As Integer = 0
+        For i As Integer = pos To pos + count - 1
+            value = (value << 1) Or ((data(i >> 3) >> (7 - (i And 7))) And 1)
+        Next
+        Return value
+    End Function
+
     Public Sub setTotalFrames(ByVal NumberOfPackets As Int64)
         Me.Capacity = NumberOfPackets
         Me.tDataIndex = 0
@@ -140,15 +148,28 @@ Public NotInheritable Class aac
     ''' </summary>
     Public Function AnalyzeFrame(ByVal Data As Byte(), ByVal DataSize As Int64, ByVal SourcePosition As Int64) As Boolean
         Try
-            ' A single channel element (id 0) has its global gain after 7 bits, a channel pair
-            ' (id 1) without a common window after 8 bits; other frames keep the last level.
-            If Data.Length > 1 Then
-                If Data(0) >> 5 = 0 Then
-                    Me.FrameLevel = ((Data(0) And 1) << 7) Or (Data(1) >> 1)
-                ElseIf Data(0) >> 5 = 1 And (Data(0) And 1) = 0 Then
-                    Me.FrameLevel = Data(1)
+            ' The level is the global gain of the first channel: after 7 bits in a single channel
+            ' element (id 0), after 8 bits in a channel pair (id 1), or, when the pair shares
+            ' its window, after the window info and the M/S mask.
+            Try
+                Dim id As Integer = bitsAt(Data, 0, 3)
+                Dim pos As Integer = 7
+                If id = 1 Then
+                    pos = 8
+                    If bitsAt(Data, 7, 1) = 1 Then
+                        Dim shortWindows As Boolean = (bitsAt(Data, 9, 2) = 2)
+                        Dim maxSfb As Integer = bitsAt(Data, 12, IIf(shortWindows, 4, 6))
+                        Dim groups As Integer = 1
+                        If shortWindows Then groups = 8 - Convert.ToString(bitsAt(Data, 16, 7), 2).Replace("0", "").Length
+                        pos = IIf(shortWindows, 23, 19)
+                        If bitsAt(Data, pos, 2) = 1 Then pos += groups * maxSfb
+                        pos += 2
+                    End If
                 End If
-            End If
+                If id <= 1 Then Me.FrameLevel = bitsAt(Data, pos, 8)
+            Catch ex As Exception
+                ' A frame too short for these fields keeps the last level.
+            End Try
             Me.TotalBytes = Me.TotalBytes + DataSize
             Me.BitrateSum = Me.BitrateSum + DataSize * 8 * mSampleRate / 1024 / 1000
             Me.Positions(Me.tDataIndex) = SourcePosition

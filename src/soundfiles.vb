@@ -1190,63 +1190,25 @@ Partial Public Class soundfiles
             tmpregion = Right(inFile, 3).ToLower()
 
             If tmpregion = "m4a" Or tmpregion = "m4b" Or Right(inFile, 4).ToLower() = ".mp4" Or Right(inFile, 5).ToLower() = ".m4v3" Then
-                myDemuxer = New ItemExtractor
-                tmpregionClassic = myDemuxer.Open_File(inFile)
-                ' File_Check can return another path, and the extension is read again so that path
-                ' goes through the checks below.
-                If myDemuxer.File_Test Then
-                    inFile = myDemuxer.File_Check(inFile)
-                End If
-                tmpregion = Right(inFile, 3).ToLower()
-
-            End If
-
-            ' Module formats try TagReader first and fall back to ContainerReader.
-            If tmpregion = ".xm" Or tmpregion = "mod" Or tmpregion = "mtm" Or tmpregion = "s3m" Or tmpregion = ".it" Then
-                myDemuxer = New TagReader
-
-                tmpregionClassic = myDemuxer.Open_File(inFile)
-                If tmpregionClassic = True Then Exit While
-
-                myDemuxer = New ContainerReader
-
+                myDemuxer = New Mp4Demuxer
                 tmpregionClassic = myDemuxer.Open_File(inFile)
                 If tmpregionClassic = True Then Exit While
 
             End If
 
+            ' No reader in the project reads the module formats (.xm, .mod, .mtm, .s3m, .it),
+            ' Musepack (.mpc), WavPack (.wv) or ASF (.wma, .asf): they end in Return 0 below.
             If tmpregion = "ac3" Then
-                myDemuxer = New ConversionOptions
+                myDemuxer = New AC3Demuxer
 
 
                 tmpregionClassic = myDemuxer.Open_File(inFile)
                 If tmpregionClassic = True Then Exit While
             End If
-            If tmpregion = "mpc" Then
-                myDemuxer = New ArchiveReader
-                tmpregionClassic = myDemuxer.Open_File(inFile)
-
-                If tmpregionClassic = True Then Exit While
-            End If
-
-            If tmpregion = ".wv" Then
-                myDemuxer = New ExtendedConversionOptions
-
-
-                tmpregionClassic = myDemuxer.Open_File(inFile)
-                If tmpregionClassic = True Then Exit While
-            End If
-
             If tmpregion = "mp3" Or tmpregion = "mp2" Then
-                myDemuxer = New StreamAnalyzer
+                myDemuxer = New Mp3Demuxer
                 tmpregionClassic = myDemuxer.Open_File(inFile)
 
-                If tmpregionClassic = True Then Exit While
-            End If
-
-            If tmpregion = "wma" Or tmpregion = "asf" Then
-                myDemuxer = New AudioFileReader
-                tmpregionClassic = myDemuxer.Open_File(inFile)
                 If tmpregionClassic = True Then Exit While
             End If
 
