@@ -165,8 +165,8 @@ NextPosition:
     End Sub
 
     ''' <summary>
-    ''' CountFrames runs first so Decoder.Allocate gets the frame total before any frame is
-    ''' recorded. Decoder is a late-bound Object, so Allocate and TryRecordFrame are resolved at run
+    ''' CountFrames runs first so Decoder.setTotalFrames gets the frame total before any frame is
+    ''' recorded. Decoder is a late-bound Object, so setTotalFrames and AnalyzeFrame are resolved at run
     ''' time. Returns False on a bad extension, on a header that fails to parse, or on any
     ''' exception.
     ''' </summary>

@@ -1,7 +1,7 @@
 Public NotInheritable Class mp3
     Inherits FrameTable
     ''' <summary>
-    ''' Indexed by bits 7-4 of header byte 2, in kbit/s. Entries 0 and 15 are zero, and ParseHeader
+    ''' Indexed by bits 7-4 of header byte 2, in kbit/s. Entries 0 and 15 are zero, and getFrameLen
     ''' rejects them.
     ''' </summary>
     Private BitrateByVersion() As Integer = {0, 32, 48, 56, 64, 80, 96, 112, 128, 160, 192, 224, 256, 320, 384, 0}
