@@ -447,7 +447,7 @@ continue_running:
         Else
             ' Only 1 switches UseSourceFolder on. 0, any other number or an empty key leave it
             ' off.
-            Dim flag As Integer = CInt(value)
+            Dim flag As Integer = Val(value)
             If (flag >= 0 And flag <= 1) Then
                 If flag = 0 Then
                     UseSourceFolder = False

@@ -106,6 +106,15 @@ Partial Public Class MainForm
         AddHandler SettingsMenuItem.Click, AddressOf ConvertSelectedFile
         AddHandler OpenMenuItem.Click, AddressOf OnComputeChecksumClick
         AddHandler MenuClearRecent.Click, AddressOf OnEditTagClick
+        MoveUpButton.Text = UiText.Lines(35)
+        ButtonCancel.Text = UiText.Lines(14)
+        CancelButton.Text = UiText.Lines(11)
+        ExitButton.Text = UiText.Lines(13)
+        Dim formatLines() As Integer = {31, 32, 33, 34, 16, 36}
+        For i As Integer = 0 To 5
+            ComboFormat.Items(i) = UiText.Lines(formatLines(i))
+        Next
+        MenuOpen.Enabled = True
         ComboFormat.SelectedIndex = AppSettings.MaxRetries
     End Sub
 
