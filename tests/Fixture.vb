@@ -48,21 +48,21 @@ Module Fixture
     End Sub
 
     ''' <summary>
-    ''' Opens the main window as the program does (My.Forms.MainForm), so its Load event reads the
+    ''' Opens the main window as the program does (Free_M4A_Audio_Converter.My.Forms.MainForm), so its Load event reads the
     ''' settings and binds the commands.
     ''' </summary>
     Public Function OpenMainForm() As MainForm
         PrepareSettings()
         AppSettings.FileList.Clear()
-        Dim form As MainForm = My.Forms.MainForm
+        Dim form As MainForm = Free_M4A_Audio_Converter.My.Forms.MainForm
         form.Show()
         Application.DoEvents()
         Return form
     End Function
 
     Public Sub CloseMainForm()
-        My.Forms.MainForm.Close()
-        My.Forms.MainForm = Nothing
+        Free_M4A_Audio_Converter.My.Forms.MainForm.Close()
+        Free_M4A_Audio_Converter.My.Forms.MainForm = Nothing
         AppSettings.FileList.Clear()
     End Sub
 
