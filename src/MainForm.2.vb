@@ -167,12 +167,14 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Shows the start and end markers of the selected file in its row.
+    ''' Shows the start and end markers of the selected file in its row, in the duration column
+    ''' widened to the text. A start not set yet is the beginning of the file.
     ''' </summary>
     Public Sub UpdateListviewStartEnd()
         If FileList.SelectedItems.Count = 0 Then Exit Sub
         Dim sel As soundfiles = AppSettings.FileList(FileList.SelectedItems(0).Index)
-        FileList.SelectedItems(0).SubItems(1).Text = sel.xStartTime & " - " & sel.xEndTime
+        FileList.SelectedItems(0).SubItems(1).Text = If(sel.xStartTime, AppSettings.FormatDuration(0)) & " - " & sel.xEndTime
+        FileList.AutoResizeColumn(1, ColumnHeaderAutoResizeStyle.ColumnContent)
     End Sub
 
     Public Function isPlaying() As Boolean
@@ -187,6 +189,7 @@ Partial Public Class MainForm
             sf.abortDraw()
         Next
         TabDraw.Left = 0
+        ScrollBar.Value = 0
     End Sub
 
     Private Sub resetPlayingAll()

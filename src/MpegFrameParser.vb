@@ -216,15 +216,18 @@ Public NotInheritable Class mp3
                 Me.tFrameLength = CInt(((HdrSampleOffset * Me.Bitrate * 1000) / Me.SampleRate) + Me.tSample)
 
                 bSucess = False
+                ' The level is the global gain of granule 0, channel 0 in the side information,
+                ' which starts at byte 4, or at byte 6 after the CRC when bit 0 of byte 1 is 0 (crc).
                 ' When both bits 7-6 of byte 3 are set, there is one channel. The level packs bits
-                ' into 0..255: for version 1, bit 0 of byte 10 becomes bit 7, and bits 7-1 of byte
-                ' 11 become bits 6-0.
+                ' into 0..255: for version 1, bit 0 of byte 8 becomes bit 7, and bits 7-1 of byte
+                ' 9 become bits 6-0; for version 2, bits 1-0 of byte 7 and bits 7-2 of byte 8.
+                Dim crc As Integer = IIf((Data(1) And 1) = 0, 2, 0)
                 If (Data(3) And &HC0) = &HC0 Then
                     Me.ChannelCount = 1
                     If Me.Version = 1 Then
-                        Me.FrameLevel = ((tData(10) And 1) << 7) + ((tData(11) And 254) >> 1)
+                        Me.FrameLevel = ((tData(8 + crc) And 1) << 7) + ((tData(9 + crc) And 254) >> 1)
                     Else
-                        Me.FrameLevel = ((tData(9) And 3) << 6) + ((tData(10) And &HFC) >> 2)
+                        Me.FrameLevel = ((tData(7 + crc) And 3) << 6) + ((tData(8 + crc) And &HFC) >> 2)
                     End If
                 Else
                     Me.ChannelCount = 2
@@ -235,10 +238,11 @@ Public NotInheritable Class mp3
                             Me.FrameLevel = 0
                             bSucess = True
                         Else
-                            Me.FrameLevel = ((tData(9) And &H7F) << 1) + ((tData(10) And &H80) >> 7)
+                            Me.FrameLevel = ((tData(9 + crc) And &H7F) << 1) + ((tData(10 + crc) And &H80) >> 7)
                         End If
                     Else
-                        Me.FrameLevel = ((tData(9) And &H7F) << 1) + ((tData(10) And &H80) >> 7)
+                        ' Version 2 stereo: bit 0 of byte 7 and bits 7-1 of byte 8.
+                        Me.FrameLevel = ((tData(7 + crc) And 1) << 7) + ((tData(8 + crc) And 254) >> 1)
                     End If
                 End If
                 ReDim tData(0)

@@ -690,13 +690,14 @@ DrawSamples:
 
             Me.picContain.Image = CType(ImgBackup, Image)
 
-            DrawWaveform(myFileName, myFileSize)
+            ' The overlay (shading and handles) is drawn first, so that DrawWaveform can put the
+            ' playhead and its time on top of it.
+            DrawOverlay(True)
 
             System.Threading.Thread.Sleep(100)
 
-            DrawOverlay(True)
-
             eExistingDrawing = False
+            DrawWaveform(myFileName, myFileSize)
             Exit Sub
 
         Catch ex As Exception
@@ -845,10 +846,10 @@ DrawSamples:
                     End If
 
                     ' The end cannot be dragged before the start. It snaps to the start and
-                    ' beginPosition returns to beginLongPosition.
+                    ' beginPosition returns to the start position.
                     If myController.eMaxHead < myController.eInitHead Then
                         myController.eMaxHead = myController.eInitHead
-                        myController.beginPosition = myController.beginLongPosition
+                        myController.beginPosition = myController.eExistingPosition
                     Else
                         myController.beginPosition = oClickPercent
                     End If
@@ -935,7 +936,7 @@ DrawSamples:
                 End If
             Next index2
 
-            ' eLastHead is recomputed only when beginPosition is above zero.
+            ' eMaxHead is recomputed only when beginPosition is above zero.
             If myController.beginPosition > 0 Then
 
                 If myController.beginPosition > myController.myWaveform.Times.Length - 1 Then
@@ -945,13 +946,17 @@ DrawSamples:
                 For index2 = 0 To ExtLen.GetLength(0) - 1
                     If ExtUnknown(index2) >= myController.myWaveform.Times(myController.beginPosition) Then
 
-                        myController.eLastHead = index2 - 29
+                        myController.eMaxHead = index2 - 29
                         Exit For
 
                     End If
                 Next index2
 
             End If
+
+            ' The handles are drawn again at their new columns, with the playhead on top.
+            DrawOverlay(True)
+            DrawWaveform(myFileName, myFileSize)
 
         Catch ex As Exception
 

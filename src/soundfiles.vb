@@ -1096,7 +1096,8 @@ Partial Public Class soundfiles
         mOut = dest
         dest.Width = myDemuxer.demuxer.frameOffsets.GetLength(0) - 1
         ' Example: a width of 20000 with an 800-pixel panel gives a scrollbar maximum of 19300.
-        My.Forms.MainForm.ScrollBar.Maximum = CInt(mycount - AppSettings.MainInstance.ContentPanel.Width + 100)
+        ' A waveform narrower than the panel has nothing to scroll.
+        My.Forms.MainForm.ScrollBar.Maximum = CInt(Math.Max(0, mycount - AppSettings.MainInstance.ContentPanel.Width + 100))
         My.Forms.MainForm.TabDraw.Width = CInt(mycount)
         zoomthread = New Thread(AddressOf zoombf)
         zoomthread.Name = "ZoomBar Thread"
