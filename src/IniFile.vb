@@ -35,7 +35,13 @@ Module IniFile
     Private Function ShellExecute(ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
         ' Opens the file or folder with the desktop's handler; above 32 means success.
         Try
-            Process.Start(New ProcessStartInfo(lpFile) With {.UseShellExecute = True, .WorkingDirectory = lpDirectory})
+            ' Mono's shell execute does not reach xdg-open for a folder or a link, so elsewhere than
+            ' on Windows the desktop's opener is called directly.
+            If IO.Path.DirectorySeparatorChar = "/"c Then
+                Process.Start(New ProcessStartInfo("xdg-open", """" & lpFile.Replace("\", "/") & """") With {.UseShellExecute = False})
+            Else
+                Process.Start(New ProcessStartInfo(lpFile) With {.UseShellExecute = True, .WorkingDirectory = lpDirectory})
+            End If
             Return 42
         Catch ex As Exception
             Return 2

@@ -626,7 +626,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnAboutClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        MsgBox(StringTable.GetString(-116424301), MsgBoxStyle.Information, Application.ProductName)
+        About.ShowDialog()
     End Sub
 
     Private Sub OnExitClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
