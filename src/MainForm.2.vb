@@ -211,6 +211,8 @@ Partial Public Class MainForm
         Next
         AppSettings.FileList.Clear()
         FileList.Items.Clear()
+        ' With no row left, this also blanks the waveform panel of the file last shown.
+        StopAllAndReset()
     End Sub
 
     Public Sub trySetDefaultMp3()

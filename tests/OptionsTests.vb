@@ -1,0 +1,110 @@
+''' <summary>
+''' Jobs 10 and 11: the options dialog and its encoder check, then check all, uncheck all, clear
+''' the list and About from the main window.
+''' </summary>
+Public Class OptionsTests
+    ''' <summary>
+    ''' Runs check against the modal dialog from a timer inside its message loop, then closes it.
+    ''' </summary>
+    Private Shared Sub WhileShown(ByVal dialog As Func(Of Form), ByVal check As Action)
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               If Not dialog().Visible Then Exit Sub
+                               t.Stop()
+                               Try
+                                   check()
+                               Finally
+                                   If dialog().Visible Then dialog().Close()
+                               End Try
+                           End Sub
+        t.Start()
+    End Sub
+
+    <Fact>
+    Public Sub OptionsDialogShowsTheSettingsAndAcceptsLame()
+        Dim form As MainForm = OpenMainForm()
+        Try
+            AppSettings.OutputFolder = ""
+            AppSettings.IsRunning = False
+            AppSettings.UseSourceFolder = True
+            Dim shown As String = Nothing
+            WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.Parameters, Sub()
+                                                                                     Dim p As Parameters = Free_M4A_Audio_Converter.My.Forms.Parameters
+                                                                                     shown = p.OutputPathTextBox.Text & "|" & p.TrimSilenceCheckBox.Checked & "|" & p.FileNameTextBox.Enabled
+                                                                                     p.OutputPathTextBox.Text = "/usr/bin/lame"
+                                                                                     p.StartButton.PerformClick()
+                                                                                 End Sub)
+            form.MoveUpButton.PerformClick()
+            Assert.Equal("|True|False", shown)
+            Assert.True(AppSettings.IsRunning)
+            Assert.Equal("/usr/bin/lame", AppSettings.OutputFolder)
+        Finally
+            CloseMainForm()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EncoderProbeAcceptsLameAndRefusesATextFile()
+        Dim textFile As String = Path.Combine(Work, "encoder.txt")
+        File.WriteAllText(textFile, "not an encoder")
+        Dim configurator As New DefaultMp3Configurator
+        configurator.ConvertFile("/usr/bin/lame")
+        Assert.True(AppSettings.IsRunning)
+        Assert.Equal("/usr/bin/lame", AppSettings.OutputFolder)
+        configurator.ConvertFile(textFile)
+        Assert.False(AppSettings.IsRunning)
+        Assert.Equal("", AppSettings.OutputFolder)
+    End Sub
+
+    <Fact>
+    Public Sub MonoAndVbrExcludeEachOtherAndSourceFolderDisablesTheFolderChoice()
+        PrepareSettings()
+        Using p As New Parameters
+            p.Show()
+            Application.DoEvents()
+            p.MonoMixCheckBox.Checked = True
+            p.FastStartCheckBox.Checked = True
+            Assert.False(p.MonoMixCheckBox.Checked)
+            Assert.True(AppSettings.EncodeOptions.IsVbr)
+            Assert.False(AppSettings.EncodeOptions.IsMono)
+            p.MonoMixCheckBox.Checked = True
+            Assert.False(p.FastStartCheckBox.Checked)
+            Assert.True(AppSettings.EncodeOptions.IsMono)
+            p.TrimSilenceCheckBox.Checked = False
+            Assert.True(p.FileNameTextBox.Enabled And p.BrowseButton.Enabled)
+            p.TrimSilenceCheckBox.Checked = True
+            Assert.False(p.FileNameTextBox.Enabled Or p.BrowseButton.Enabled)
+            Assert.True(AppSettings.UseSourceFolder)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckAllUncheckAllAndClearTheList()
+        Dim form As MainForm = OpenMainForm()
+        Try
+            form.AddFiles(New String() {Tone("list1.mp3", 2, "-c:a libmp3lame"), Tone("list2.mp3", 2, "-c:a libmp3lame")})
+            form.MenuDonate.PerformClick()
+            Assert.Equal(0, form.FileList.CheckedItems.Count)
+            form.MenuWebsite.PerformClick()
+            Assert.Equal(2, form.FileList.CheckedItems.Count)
+            form.ConvertButton.PerformClick()
+            Assert.Equal(0, form.FileList.Items.Count)
+            Assert.Equal(0, AppSettings.FileList.Count)
+        Finally
+            CloseMainForm()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheAssemblyVersion()
+        Dim form As MainForm = OpenMainForm()
+        Try
+            Dim version As String = Nothing
+            WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.About, Sub() version = Free_M4A_Audio_Converter.My.Forms.About.Label6.Text)
+            form.ImportItem.PerformClick()
+            Assert.Equal("Version " & Application.ProductVersion, version)
+        Finally
+            CloseMainForm()
+        End Try
+    End Sub
+End Class
