@@ -38,6 +38,11 @@ Public Class OptionsTests
             Assert.Equal("|True|False", shown)
             Assert.True(AppSettings.IsRunning)
             Assert.Equal("/usr/bin/lame", AppSettings.OutputFolder)
+            ' The dialog is opened again and shows the settings as they are now.
+            AppSettings.OutputFolder = "/usr/bin/lame-other"
+            WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.Parameters, Sub() shown = Free_M4A_Audio_Converter.My.Forms.Parameters.OutputPathTextBox.Text)
+            form.MoveUpButton.PerformClick()
+            Assert.Equal("/usr/bin/lame-other", shown)
         Finally
             CloseMainForm()
         End Try
