@@ -288,7 +288,7 @@ Partial Public Class soundfiles
                 Next
             Else
                 ' A short genre is taken as a number. Val of an empty string is 0.
-                sTag.SetField(Id3v1Tag.TagField.GENRE, Val(m_genre))
+                sTag.SetField(Id3v1Tag.TagField.GENRE, mChiffre())
             End If
                 sTag.SetField(Id3v1Tag.TagField.YEAR, m_year)
                 sTag.WriteTag()
