@@ -107,7 +107,7 @@ Public Class OptionsTests
             Dim version As String = Nothing
             WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.About, Sub() version = Free_M4A_Audio_Converter.My.Forms.About.Label6.Text)
             form.ImportItem.PerformClick()
-            Assert.Equal("Version " & Application.ProductVersion, version)
+            Assert.Equal("Version " & GetType(MainForm).Assembly.GetName().Version.ToString(3), version)
         Finally
             CloseMainForm()
         End Try
