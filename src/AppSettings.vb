@@ -735,7 +735,7 @@ continue_running:
         Dim _Path As String = System.IO.Path.GetTempPath()
         ' GetTempPath normally ends with a backslash. The check covers both forms so exactly one
         ' separator precedes the subfolder name. The returned path has no trailing backslash.
-        If Mid(_Path, _Path.Length, 1) <> "\" Then
+        If Mid(_Path, _Path.Length, 1) <> Path.DirectorySeparatorChar Then
             _Path = _Path & "\M4AAudioConverter"
         Else
             _Path = _Path & "M4AAudioConverter"

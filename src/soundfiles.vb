@@ -142,18 +142,18 @@ Partial Public Class soundfiles
             ' modes write a temporary file named by a GUID, which mConvert deletes after
             ' converting.
             If mMode = 0 Then 'if aac aac then check file name
-                tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats()
+                tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName)) + myDemuxer.SupportedFormats()
                 Dim counter As Integer = 1
                 ' Picks the first name that does not exist yet, trying numbered variants built
                 ' from destEnd, counter and destSuffix, starting at 1.
                 While System.IO.File.Exists(tmpfile)
-                    tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destEnd & counter.ToString() & UiText.GiveLanguage.destSuffix & UiText.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats()
+                    tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destEnd & counter.ToString() & UiText.GiveLanguage.destSuffix) + myDemuxer.SupportedFormats()
                     counter += 1
                 End While
             Else
                 Dim tempFolder As String = AppSettings.GetTempFolder()
                 Dim newGuid As Guid = Guid.NewGuid()
-                tmpfile = (tempFolder & newGuid.ToString() & UiText.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats()
+                tmpfile = (tempFolder & "\" & newGuid.ToString()) + myDemuxer.SupportedFormats()
             End If
             ' mConvert replaces this with the final output name when a conversion pass follows, so
             ' tags go to the file the user receives.
@@ -353,7 +353,7 @@ Partial Public Class soundfiles
             Else
                 ' Mode 0 keeps the container, and its extension comes from the first three
                 ' characters of MP4_ext, lowercased.
-                extStr = UiText.GiveLanguage.destPrefix & Left(myDemuxer.MP4_ext.SerializeToString(), 3).ToLower()
+                extStr = UiText.GiveLanguage.destPrefix & Left(Mid(myDemuxer.layer(), 2), 3).ToLower()
             End If
 
         End If 'aac aac
