@@ -261,7 +261,11 @@ Partial Public Class MainForm
 #Region "bit"
     Private Sub SelectMode1Click(ByVal e As System.Object, ByVal s As System.EventArgs)
         AppSettings.MaxRetries = 1
-        GetComboFormat().SelectedIndex = AppSettings.MaxRetries
+        ' Set on the inner combo: Mono's ToolStripComboBox re-selects the item by its text after
+        ' the handler reset it, which would ask twice. The handler refuses MP3 without an accepted
+        ' encoder and falls back to mode 0.
+        GetComboFormat().ComboBox.SelectedIndex = AppSettings.MaxRetries
+        If AppSettings.MaxRetries <> 1 Then Exit Sub
 
         GetMenuOpen().Checked = True
         GetMenuMode3().Checked = False
@@ -449,13 +453,14 @@ Partial Public Class MainForm
                 GetMenuFile().Checked = True
             Case 1
                 ' Mode 1 is only accepted while AppSettings.IsRunning is True. Otherwise
-                ' MaxRetries falls back to 0, the File item is checked and a warning is shown, but
-                ' the combo keeps index 1.
+                ' MaxRetries falls back to 0, the File item is checked, a warning is shown and the
+                ' combo goes back to index 0.
                 If AppSettings.MaxRetries = 1 And AppSettings.IsRunning = False Then
                     AppSettings.MaxRetries = 0
                     GetButtonConvert().Text = UiText.Lines(61)
                     GetMenuFile().Checked = True
                     MsgBox(UiText.Lines(64), MsgBoxStyle.Exclamation, Application.ProductName)
+                    GetComboFormat().SelectedIndex = 0
                 Else
                     GetButtonConvert().Text = UiText.Lines(57)
                     GetMenuOpen().Checked = True

@@ -77,7 +77,7 @@ Partial Public Class soundfiles
 
     Public Sub setCancel()
         If mCONVERTING Then mCONVERTING = False
-        If Not myConverter Is Nothing Then myConverter.cancel()
+        myConverter?.cancel()
     End Sub
     Private Sub mConvertingThread()
 
@@ -254,6 +254,8 @@ Partial Public Class soundfiles
             fsWAV.Close()
             sbw.Close()
             fsout.Close()
+            ' A cancelled extraction leaves neither a partial output nor a temporary file.
+            If mCONVERTING = False Then System.IO.File.Delete(tmpfile)
             ' Marks extraction as done, so the progress overload of mConvert maps converter
             ' progress into 50 to 100.
             mProgressPourcentage = 50
@@ -403,7 +405,7 @@ Partial Public Class soundfiles
             testgenre = mChiffre()
             ' The inverse of the tag mapping: a short numeric genre becomes the name at that list
             ' index. If no index matches, the value from mChiffre is kept.
-            If Len(m_genre) <= 3 Then
+            If m_genre <> "" And Len(m_genre) <= 3 Then
                 For xloop = 0 To My.Forms.tagfrm.genreText.Items.Count - 1
                     If Val(m_genre) = xloop Then
                         testgenre = My.Forms.tagfrm.genreText.Items(xloop)
