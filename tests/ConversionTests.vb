@@ -1,0 +1,182 @@
+''' <summary>
+''' Jobs 6, 7 and 8: the output choice, conversions started from the main window, and cancel.
+''' Outputs land next to the source (UseSourceFolder), each source copied into its own folder.
+''' </summary>
+Public Class ConversionTests
+    Private Shared Function Mp3() As String
+        Return Tone("tagged.mp3", 6, "-c:a libmp3lame -id3v2_version 3 -write_id3v1 1 -metadata title=Tmp3 -metadata artist=Amp3 -metadata album=Bmp3 -metadata genre=Rock -metadata date=2020 -metadata track=3")
+    End Function
+
+    Private Shared Function Open() As MainForm
+        Dim form As MainForm = OpenMainForm()
+        AppSettings.UseSourceFolder = True
+        Call New DefaultMp3Configurator().ConvertFile("/usr/bin/lame")
+        Return form
+    End Function
+
+    ''' <summary>
+    ''' Copies the sample into a new folder and adds it to the list; returns its row.
+    ''' </summary>
+    Private Shared Function AddCopy(ByVal form As MainForm, ByVal source As String) As ListViewItem
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(Work, Guid.NewGuid().ToString("N"))).FullName
+        Dim copy As String = Path.Combine(folder, Path.GetFileName(source))
+        File.Copy(source, copy)
+        form.AddFiles({copy})
+        Return form.FileList.Items(form.FileList.Items.Count - 1)
+    End Function
+
+    ''' <summary>
+    ''' Selects the row (markers from startSec to endSec when given) and starts File > Convert
+    ''' selected; returns the output path once the controls are back.
+    ''' </summary>
+    Private Shared Function ConvertRow(ByVal form As MainForm, ByVal row As ListViewItem, ByVal ext As String, Optional ByVal startSec As Double = -1, Optional ByVal endSec As Double = -1) As String
+        Dim folder As String = Path.GetDirectoryName(AppSettings.FileList(row.Index).FileName)
+        Dim before() As String = Directory.GetFiles(folder)
+        row.Selected = True
+        Application.DoEvents()
+        Dim sf As soundfiles = AppSettings.FileList(row.Index)
+        If startSec >= 0 Then
+            sf.mCurrentPosPlayer = startSec
+            sf.setStartToCurrentPos()
+            sf.mCurrentPosPlayer = endSec
+            sf.setEndToCurrentPos()
+        End If
+        form.MenuLicense.PerformClick()
+        Assert.True(WaitFor(Function() form.ButtonConvert.Visible AndAlso Not sf.mCONVERTING, 60))
+        Assert.Equal("100%", form.ProgressLabel.Text)
+        Dim made() As String = Directory.GetFiles(folder).Except(before).ToArray()
+        Assert.Single(made)
+        Assert.EndsWith(ext, made(0))
+        Return made(0)
+    End Function
+
+    ''' <summary>
+    ''' Closes each message box it finds open (MsgBox waits for it) until disposed.
+    ''' </summary>
+    Private Shared Function AnswerMessages() As Timer
+        Dim t As New Timer With {.Interval = 300}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                   If Not TypeOf f Is MainForm AndAlso f.Visible AndAlso f.Modal Then f.Close()
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub ModeItemsCheckOneItemSetTheCaptionAndRefuseMp3WithoutEncoder()
+        Dim form As MainForm = Open()
+        Try
+            Dim items() As ToolStripMenuItem = {form.MenuFile, form.MenuOpen, form.MenuSaveAs, form.MenuFormat3, form.MenuFormat4, form.MenuFormat5}
+            Dim captions() As Integer = {61, 57, 59, 58, 60, 124}
+            For mode As Integer = 5 To 0 Step -1
+                items(mode).PerformClick()
+                Assert.Equal(mode, AppSettings.MaxRetries)
+                Assert.Equal(mode, form.ComboFormat.SelectedIndex)
+                Assert.Equal(UiText.Lines(captions(mode)), form.ButtonConvert.Text)
+                Assert.Equal({mode}, Enumerable.Range(0, 6).Where(Function(i) items(i).Checked))
+            Next
+            form.ComboFormat.SelectedIndex = 2
+            Assert.True(form.MenuSaveAs.Checked)
+            AppSettings.IsRunning = False
+            Using AnswerMessages()
+                form.MenuOpen.PerformClick()
+            End Using
+            Assert.Equal(0, AppSettings.MaxRetries)
+            Assert.Equal(0, form.ComboFormat.SelectedIndex)
+            Assert.Equal(UiText.Lines(61), form.ButtonConvert.Text)
+            Assert.Equal({0}, Enumerable.Range(0, 6).Where(Function(i) items(i).Checked))
+        Finally
+            CloseMainForm()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EachModeConvertsTheSelectedFileWithItsTags()
+        Dim form As MainForm = Open()
+        Try
+            Dim exts() As String = {".mp3", ".mp3", ".wav", ".ogg", ".flac", ".wma"}
+            Dim codecs() As String = {"mp3", "mp3", "pcm_s16le", "vorbis", "flac", "wmav2"}
+            For mode As Integer = 0 To 5
+                form.ComboFormat.SelectedIndex = mode
+                Dim row As ListViewItem = AddCopy(form, Mp3())
+                Dim output As String = ConvertRow(form, row, exts(mode))
+                Assert.Equal(codecs(mode) & vbLf & "44100", Probe(output, "stream=codec_name,sample_rate"))
+                Assert.InRange(Val(Probe(output, "format=duration")), 5.8, 6.3)
+                ' The program writes tags to MP3 (ID3v1), OGG and WMA; mode 0 copies the frames only.
+                If mode = 1 Or mode = 3 Or mode = 5 Then Assert.Contains("Tmp3", Probe(output, "format_tags=title:stream_tags=title"))
+                Assert.True(row.Checked)
+            Next
+            ' Mode 0 keeps the source format: the whole .m4a is copied, an .ac3 is cut to frames.
+            form.ComboFormat.SelectedIndex = 0
+            Dim m4a As String = Tone("whole.m4a", 4, "-c:a aac")
+            Assert.Equal(File.ReadAllBytes(m4a), File.ReadAllBytes(ConvertRow(form, AddCopy(form, m4a), " (1).m4a")))
+            Dim ac3 As String = ConvertRow(form, AddCopy(form, Tone("frames.ac3", 4, "-c:a ac3")), " (1).ac3")
+            Assert.Equal("ac3", Probe(ac3, "stream=codec_name"))
+        Finally
+            CloseMainForm()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MarkersCutTheOutputAndASecondOutputGetsANumberedName()
+        Dim form As MainForm = Open()
+        Try
+            form.ComboFormat.SelectedIndex = 2
+            Dim row As ListViewItem = AddCopy(form, Tone("marked.m4a", 6, "-c:a aac"))
+            Dim first As String = ConvertRow(form, row, "marked.wav", 2, 4)
+            Dim second As String = ConvertRow(form, row, "marked (1).wav", 2, 4)
+            For Each output As String In {first, second}
+                Assert.InRange(Val(Probe(output, "format=duration")), 1.9, 2.2)
+            Next
+        Finally
+            CloseMainForm()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConvertButtonRunsEveryCheckedRowAndUnchecksEach()
+        Dim form As MainForm = Open()
+        Try
+            form.ComboFormat.SelectedIndex = 4
+            Dim rows() As ListViewItem = {AddCopy(form, Mp3()), AddCopy(form, Mp3()), AddCopy(form, Mp3())}
+            rows(1).Checked = False
+            form.ButtonConvert.PerformButtonClick()
+            Assert.False(form.MainToolStrip.Enabled)
+            Assert.True(WaitFor(Function() Not rows(2).Checked AndAlso form.ButtonConvert.Visible, 60))
+            Assert.True(form.MainToolStrip.Enabled)
+            Assert.False(rows(0).Checked)
+            For i As Integer = 0 To 2
+                Assert.Equal(i <> 1, File.Exists(Path.ChangeExtension(AppSettings.FileList(rows(i).Index).FileName, ".flac")))
+            Next
+        Finally
+            CloseMainForm()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CancelStopsTheConversionLeavesNoOutputAndGivesTheControlsBack()
+        Dim form As MainForm = Open()
+        Try
+            form.ComboFormat.SelectedIndex = 3
+            Dim row As ListViewItem = AddCopy(form, Tone("long.mp3", 600, "-c:a libmp3lame -b:a 64k"))
+            Dim sf As soundfiles = AppSettings.FileList(row.Index)
+            Dim folder As String = Path.GetDirectoryName(sf.FileName)
+            row.Selected = True
+            form.MenuLicense.PerformClick()
+            Assert.True(form.ButtonCancel.Visible)
+            Assert.False(form.ButtonConvert.Visible Or form.BrowseButton.Enabled Or form.MainToolStrip.Enabled)
+            Assert.True(WaitFor(Function() sf.ConverterCurValue >= 60, 60))
+            form.ButtonCancel.PerformClick()
+            Assert.True(WaitFor(Function() form.ButtonConvert.Visible, 20))
+            Assert.False(form.ButtonCancel.Visible)
+            Assert.True(form.BrowseButton.Enabled And form.MainToolStrip.Enabled)
+            Assert.True(row.Checked)
+            Threading.Thread.Sleep(500)
+            Assert.Equal({sf.FileName}, Directory.GetFiles(folder))
+        Finally
+            CloseMainForm()
+        End Try
+    End Sub
+End Class
