@@ -685,8 +685,10 @@ continue_running:
             AppendBackslash(folder)
             Return folder
         Else
-            ' Returned as stored, so a trailing backslash is not guaranteed on this branch.
-            Return SettingsFolder
+            ' The default folder (GetAppFolder) has no trailing separator: a backslash is added then.
+            Dim folder As String = SettingsFolder
+            If Right(folder, 1) <> "/" Then AppendBackslash(folder)
+            Return folder
         End If
 
     End Function

@@ -15,6 +15,14 @@ Public Class ConversionTests
     End Function
 
     ''' <summary>
+    ''' Closes the window in mode 0, so the next start (other tests) reads the default mode back.
+    ''' </summary>
+    Private Shared Sub Close(ByVal form As MainForm)
+        form.ComboFormat.SelectedIndex = 0
+        CloseMainForm()
+    End Sub
+
+    ''' <summary>
     ''' Copies the sample into a new folder and adds it to the list; returns its row.
     ''' </summary>
     Private Shared Function AddCopy(ByVal form As MainForm, ByVal source As String) As ListViewItem
@@ -88,7 +96,7 @@ Public Class ConversionTests
             Assert.Equal(UiText.Lines(61), form.ButtonConvert.Text)
             Assert.Equal({0}, Enumerable.Range(0, 6).Where(Function(i) items(i).Checked))
         Finally
-            CloseMainForm()
+            Close(form)
         End Try
     End Sub
 
@@ -115,7 +123,7 @@ Public Class ConversionTests
             Dim ac3 As String = ConvertRow(form, AddCopy(form, Tone("frames.ac3", 4, "-c:a ac3")), " (1).ac3")
             Assert.Equal("ac3", Probe(ac3, "stream=codec_name"))
         Finally
-            CloseMainForm()
+            Close(form)
         End Try
     End Sub
 
@@ -131,7 +139,7 @@ Public Class ConversionTests
                 Assert.InRange(Val(Probe(output, "format=duration")), 1.9, 2.2)
             Next
         Finally
-            CloseMainForm()
+            Close(form)
         End Try
     End Sub
 
@@ -151,7 +159,7 @@ Public Class ConversionTests
                 Assert.Equal(i <> 1, File.Exists(Path.ChangeExtension(AppSettings.FileList(rows(i).Index).FileName, ".flac")))
             Next
         Finally
-            CloseMainForm()
+            Close(form)
         End Try
     End Sub
 
@@ -176,7 +184,7 @@ Public Class ConversionTests
             Threading.Thread.Sleep(500)
             Assert.Equal({sf.FileName}, Directory.GetFiles(folder))
         Finally
-            CloseMainForm()
+            Close(form)
         End Try
     End Sub
 End Class
