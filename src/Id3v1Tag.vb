@@ -91,12 +91,13 @@ Public NotInheritable Class Id3v1Tag
                 FileGet(FileNumber, lgenre)
                 FileGet(FileNumber, bgenre2)
 
-                aryFileTag(TagField.TITLE) = strTitle
-                aryFileTag(TagField.ARTIST) = strArtist
-                aryFileTag(TagField.ALBUM) = strAlbum
-                aryFileTag(TagField.YEAR) = strYear
+                ' The fields are padded with zero bytes or spaces, which are not part of the text.
+                aryFileTag(TagField.TITLE) = strTitle.TrimEnd(Chr(0), " "c)
+                aryFileTag(TagField.ARTIST) = strArtist.TrimEnd(Chr(0), " "c)
+                aryFileTag(TagField.ALBUM) = strAlbum.TrimEnd(Chr(0), " "c)
+                aryFileTag(TagField.YEAR) = strYear.TrimEnd(Chr(0), " "c)
                 aryFileTag(TagField.TRACKNR) = lgenre
-                aryFileTag(TagField.COMMENT) = strComment
+                aryFileTag(TagField.COMMENT) = strComment.TrimEnd(Chr(0), " "c)
                 aryFileTag(TagField.GENRE) = bgenre2
             End If
         End If

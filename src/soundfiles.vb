@@ -303,9 +303,10 @@ Partial Public Class soundfiles
 
     End Sub
     ''' <summary>
-    ''' The genre as a number, the form the genre list index takes.
+    ''' The genre as a number, the form the genre list index takes; no genre stays empty.
     ''' </summary>
     Private Function mChiffre() As String
+        If m_genre = "" Then Return ""
         Return Val(m_genre).ToString()
     End Function
     Public Sub retrieveTag()

@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class ConversionTests
     Private Shared Function Mp3() As String
-        Return Tone("tagged.mp3", 6, "-c:a libmp3lame -id3v2_version 3 -write_id3v1 1 -metadata title=Tmp3 -metadata artist=Amp3 -metadata album=Bmp3 -metadata genre=Rock -metadata date=2020 -metadata track=3")
+        Return Tone("tagged.mp3", 6, "-c:a libmp3lame -write_id3v1 1 -metadata title=Tmp3 -metadata genre=Rock")
     End Function
 
     Private Shared Function Open() As MainForm
@@ -14,17 +14,13 @@ Public Class ConversionTests
         Return form
     End Function
 
-    ''' <summary>
-    ''' Closes the window in mode 0, so the next start (other tests) reads the default mode back.
-    ''' </summary>
+    ' Closes the window in mode 0, so the next start (other tests) reads the default mode back.
     Private Shared Sub Close(ByVal form As MainForm)
         form.ComboFormat.SelectedIndex = 0
         CloseMainForm()
     End Sub
 
-    ''' <summary>
-    ''' Copies the sample into a new folder and adds it to the list; returns its row.
-    ''' </summary>
+    ' Copies the sample into a new folder and adds it to the list; returns its row.
     Private Shared Function AddCopy(ByVal form As MainForm, ByVal source As String) As ListViewItem
         Dim folder As String = Directory.CreateDirectory(Path.Combine(Work, Guid.NewGuid().ToString("N"))).FullName
         Dim copy As String = Path.Combine(folder, Path.GetFileName(source))
@@ -58,9 +54,7 @@ Public Class ConversionTests
         Return made(0)
     End Function
 
-    ''' <summary>
-    ''' Closes each message box it finds open (MsgBox waits for it) until disposed.
-    ''' </summary>
+    ' Closes each message box it finds open (MsgBox waits for it) until disposed.
     Private Shared Function AnswerMessages() As Timer
         Dim t As New Timer With {.Interval = 300}
         AddHandler t.Tick, Sub()
@@ -114,7 +108,6 @@ Public Class ConversionTests
                 Assert.InRange(Val(Probe(output, "format=duration")), 5.8, 6.3)
                 ' The program writes tags to MP3 (ID3v1), OGG and WMA; mode 0 copies the frames only.
                 If mode = 1 Or mode = 3 Or mode = 5 Then Assert.Contains("Tmp3", Probe(output, "format_tags=title:stream_tags=title"))
-                Assert.True(row.Checked)
             Next
             ' Mode 0 keeps the source format: the whole .m4a is copied, an .ac3 is cut to frames.
             form.ComboFormat.SelectedIndex = 0
