@@ -41,7 +41,8 @@ Partial Public Class MainForm
             EditMenuItem.Enabled = value
             MainToolStrip.Enabled = value
             MenuLicense.Enabled = value
-            EditMenuItem.Enabled = value
+            ' File > Cancel the conversion goes with the cancel button.
+            ViewMenuItem.Enabled = Not value
             MenuHelp.Enabled = value
             MenuUpdate.Enabled = value
             MenuLanguage.Enabled = value
