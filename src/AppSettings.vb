@@ -685,8 +685,10 @@ continue_running:
             AppendBackslash(folder)
             Return folder
         Else
-            ' Returned as stored, so a trailing backslash is not guaranteed on this branch.
-            Return SettingsFolder
+            ' The default folder (GetAppFolder) has no trailing separator: a backslash is added then.
+            Dim folder As String = SettingsFolder
+            If Right(folder, 1) <> "/" Then AppendBackslash(folder)
+            Return folder
         End If
 
     End Function
@@ -735,7 +737,7 @@ continue_running:
         Dim _Path As String = System.IO.Path.GetTempPath()
         ' GetTempPath normally ends with a backslash. The check covers both forms so exactly one
         ' separator precedes the subfolder name. The returned path has no trailing backslash.
-        If Mid(_Path, _Path.Length, 1) <> "\" Then
+        If Mid(_Path, _Path.Length, 1) <> Path.DirectorySeparatorChar Then
             _Path = _Path & "\M4AAudioConverter"
         Else
             _Path = _Path & "M4AAudioConverter"

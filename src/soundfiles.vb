@@ -77,7 +77,7 @@ Partial Public Class soundfiles
 
     Public Sub setCancel()
         If mCONVERTING Then mCONVERTING = False
-        If Not myConverter Is Nothing Then myConverter.cancel()
+        myConverter?.cancel()
     End Sub
     Private Sub mConvertingThread()
 
@@ -142,18 +142,18 @@ Partial Public Class soundfiles
             ' modes write a temporary file named by a GUID, which mConvert deletes after
             ' converting.
             If mMode = 0 Then 'if aac aac then check file name
-                tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats()
+                tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName)) + myDemuxer.SupportedFormats()
                 Dim counter As Integer = 1
                 ' Picks the first name that does not exist yet, trying numbered variants built
                 ' from destEnd, counter and destSuffix, starting at 1.
                 While System.IO.File.Exists(tmpfile)
-                    tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destEnd & counter.ToString() & UiText.GiveLanguage.destSuffix & UiText.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats()
+                    tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destEnd & counter.ToString() & UiText.GiveLanguage.destSuffix) + myDemuxer.SupportedFormats()
                     counter += 1
                 End While
             Else
                 Dim tempFolder As String = AppSettings.GetTempFolder()
                 Dim newGuid As Guid = Guid.NewGuid()
-                tmpfile = (tempFolder & newGuid.ToString() & UiText.GiveLanguage.destPrefix) + myDemuxer.SupportedFormats()
+                tmpfile = (tempFolder & "\" & newGuid.ToString()) + myDemuxer.SupportedFormats()
             End If
             ' mConvert replaces this with the final output name when a conversion pass follows, so
             ' tags go to the file the user receives.
@@ -254,6 +254,8 @@ Partial Public Class soundfiles
             fsWAV.Close()
             sbw.Close()
             fsout.Close()
+            ' A cancelled extraction leaves neither a partial output nor a temporary file.
+            If mCONVERTING = False Then System.IO.File.Delete(tmpfile)
             ' Marks extraction as done, so the progress overload of mConvert maps converter
             ' progress into 50 to 100.
             mProgressPourcentage = 50
@@ -301,9 +303,10 @@ Partial Public Class soundfiles
 
     End Sub
     ''' <summary>
-    ''' The genre as a number, the form the genre list index takes.
+    ''' The genre as a number, the form the genre list index takes; no genre stays empty.
     ''' </summary>
     Private Function mChiffre() As String
+        If m_genre = "" Then Return ""
         Return Val(m_genre).ToString()
     End Function
     Public Sub retrieveTag()
@@ -353,7 +356,7 @@ Partial Public Class soundfiles
             Else
                 ' Mode 0 keeps the container, and its extension comes from the first three
                 ' characters of MP4_ext, lowercased.
-                extStr = UiText.GiveLanguage.destPrefix & Left(myDemuxer.MP4_ext.SerializeToString(), 3).ToLower()
+                extStr = UiText.GiveLanguage.destPrefix & Left(Mid(myDemuxer.layer(), 2), 3).ToLower()
             End If
 
         End If 'aac aac
@@ -403,7 +406,7 @@ Partial Public Class soundfiles
             testgenre = mChiffre()
             ' The inverse of the tag mapping: a short numeric genre becomes the name at that list
             ' index. If no index matches, the value from mChiffre is kept.
-            If Len(m_genre) <= 3 Then
+            If m_genre <> "" And Len(m_genre) <= 3 Then
                 For xloop = 0 To My.Forms.tagfrm.genreText.Items.Count - 1
                     If Val(m_genre) = xloop Then
                         testgenre = My.Forms.tagfrm.genreText.Items(xloop)
