@@ -116,6 +116,7 @@ Partial Public Class MainForm
             ComboFormat.Items(i) = UiText.Lines(formatLines(i))
         Next
         MenuOpen.Enabled = True
+        ButtonCancel.Visible = False
         ComboFormat.SelectedIndex = AppSettings.MaxRetries
     End Sub
 

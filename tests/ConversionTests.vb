@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class ConversionTests
     Private Shared Function Mp3() As String
-        Return Tone("tagged.mp3", 6, "-c:a libmp3lame -write_id3v1 1 -metadata title=Tmp3 -metadata genre=Rock")
+        Return Tone("convtag.mp3", 6, "-c:a libmp3lame -write_id3v1 1 -metadata title=Tmp3 -metadata genre=Rock")
     End Function
 
     Private Shared Function Open() As MainForm
@@ -111,7 +111,7 @@ Public Class ConversionTests
             Next
             ' Mode 0 keeps the source format: the whole .m4a is copied, an .ac3 is cut to frames.
             form.ComboFormat.SelectedIndex = 0
-            Dim m4a As String = Tone("whole.m4a", 4, "-c:a aac")
+            Dim m4a As String = Tone("convwhole.m4a", 4, "-c:a aac")
             Assert.Equal(File.ReadAllBytes(m4a), File.ReadAllBytes(ConvertRow(form, AddCopy(form, m4a), " (1).m4a")))
             Dim ac3 As String = ConvertRow(form, AddCopy(form, Tone("frames.ac3", 4, "-c:a ac3")), " (1).ac3")
             Assert.Equal("ac3", Probe(ac3, "stream=codec_name"))
