@@ -134,7 +134,7 @@ Partial Public Class MainForm
             ' including on early exit and on exceptions.
             _isDirty = True
 
-            Dim i_Bitmap As New Bitmap(16, 16)
+            Dim i_Bitmap As New Bitmap(GetVisualizer().Width, GetVisualizer().Height)
             Dim g_Image As Graphics = Graphics.FromImage(i_Bitmap)
             Dim log As Integer
             Dim Pen1 As New Pen(Color.Chocolate, 2)

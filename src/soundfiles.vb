@@ -951,7 +951,8 @@ Partial Public Class soundfiles
 
                     ' Absolute position is the window start plus the position inside the in-memory
                     ' stream.
-                    mCurrentPosPlayer = secsPos + CurrentSongTotalTime
+                    ' A stop may already have rewound the position while this pass was running.
+                    If Not _mStopped Then mCurrentPosPlayer = secsPos + CurrentSongTotalTime
 
 
                     ' Reaching the end marker ends this window and prevents the next one from
@@ -1015,6 +1016,8 @@ Partial Public Class soundfiles
             isRunning = False
             If Not mOut Is Nothing Then
                 mOut.DrawOverlay(True)
+                ' After a stop the head shows where the next play starts.
+                If _mStopped Then mOut.DrawWaveform("Play", mCurrentPosPlayer)
             End If
             Bass.BASS_Stop()
             mPlaying = False
@@ -1024,7 +1027,7 @@ Partial Public Class soundfiles
     End Sub
     ''' <summary>
     ''' _mStopped keeps the player from loading another window, and the reset below rewinds to the
-    ''' file start.
+    ''' start marker.
     ''' </summary>
     Public Sub sTopGoStart()
         Try
@@ -1043,13 +1046,13 @@ Partial Public Class soundfiles
     Private Sub StopGotostart()
         sLockedFilePos = 0
         doneEndPos = 0
-        startSamplePlayer = 0
+        startSamplePlayer = xStartSample
         endSamplePlayer = 0
         CurrentSongTotalTime = 0
-        mCurrentPosPlayer = 0
+        mCurrentPosPlayer = myDemuxer.demuxer.seekMSecFrames(xStartSample) / 1000
 
         If Not mOut Is Nothing Then
-            mOut.DrawWaveform("Play", 0.0)
+            mOut.DrawWaveform("Play", mCurrentPosPlayer)
         End If
     End Sub
     ''' <summary>
