@@ -684,6 +684,8 @@ Partial Public Class soundfiles
 
             musicThread = New Thread(AddressOf PlayMusic0)
             musicThread.Name = "Music Thread"
+            ' A player left waiting on a closed window must not keep the program alive.
+            musicThread.IsBackground = True
             musicThread.Start()
         End If
     End Sub
@@ -921,10 +923,11 @@ Partial Public Class soundfiles
 
                 isRunning = False
 
-                ' Polls every 50 ms. The loop ends when the channel finishes, when a seek sets
-                ' needPLay, or when the end marker is passed. A seek falls through to the outer
-                ' loop, which reloads from seekStartTime.
-                While Bass.BASS_ChannelIsActive(iStream) And Not needPLay
+                ' Polls every 50 ms. The loop ends when the channel finishes, on a stop (also one
+                ' made while the window was loading), when a seek sets needPLay, or when the end
+                ' marker is passed. A seek falls through to the outer loop, which reloads from
+                ' seekStartTime.
+                While Bass.BASS_ChannelIsActive(iStream) And Not needPLay And Not _mStopped
                     Dim chanLen As Long = Bass.BASS_ChannelGetLength(iStream)
                     Dim pos As Long = Bass.BASS_ChannelGetPosition(iStream)
                     Dim secs As Double = Bass.BASS_ChannelBytes2Seconds(iStream, chanLen)
