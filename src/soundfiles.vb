@@ -687,6 +687,8 @@ Partial Public Class soundfiles
 
             musicThread = New Thread(AddressOf PlayMusic0)
             musicThread.Name = "Music Thread"
+            ' A player left waiting on a closed window must not keep the program alive.
+            musicThread.IsBackground = True
             musicThread.Start()
         End If
     End Sub
@@ -924,10 +926,11 @@ Partial Public Class soundfiles
 
                 isRunning = False
 
-                ' Polls every 50 ms. The loop ends when the channel finishes, when a seek sets
-                ' needPLay, or when the end marker is passed. A seek falls through to the outer
-                ' loop, which reloads from seekStartTime.
-                While Bass.BASS_ChannelIsActive(iStream) And Not needPLay
+                ' Polls every 50 ms. The loop ends when the channel finishes, on a stop (also one
+                ' made while the window was loading), when a seek sets needPLay, or when the end
+                ' marker is passed. A seek falls through to the outer loop, which reloads from
+                ' seekStartTime.
+                While Bass.BASS_ChannelIsActive(iStream) And Not needPLay And Not _mStopped
                     Dim chanLen As Long = Bass.BASS_ChannelGetLength(iStream)
                     Dim pos As Long = Bass.BASS_ChannelGetPosition(iStream)
                     Dim secs As Double = Bass.BASS_ChannelBytes2Seconds(iStream, chanLen)
@@ -954,7 +957,8 @@ Partial Public Class soundfiles
 
                     ' Absolute position is the window start plus the position inside the in-memory
                     ' stream.
-                    mCurrentPosPlayer = secsPos + CurrentSongTotalTime
+                    ' A stop may already have rewound the position while this pass was running.
+                    If Not _mStopped Then mCurrentPosPlayer = secsPos + CurrentSongTotalTime
 
 
                     ' Reaching the end marker ends this window and prevents the next one from
@@ -1018,6 +1022,8 @@ Partial Public Class soundfiles
             isRunning = False
             If Not mOut Is Nothing Then
                 mOut.DrawOverlay(True)
+                ' After a stop the head shows where the next play starts.
+                If _mStopped Then mOut.DrawWaveform("Play", mCurrentPosPlayer)
             End If
             Bass.BASS_Stop()
             mPlaying = False
@@ -1027,7 +1033,7 @@ Partial Public Class soundfiles
     End Sub
     ''' <summary>
     ''' _mStopped keeps the player from loading another window, and the reset below rewinds to the
-    ''' file start.
+    ''' start marker.
     ''' </summary>
     Public Sub sTopGoStart()
         Try
@@ -1046,13 +1052,13 @@ Partial Public Class soundfiles
     Private Sub StopGotostart()
         sLockedFilePos = 0
         doneEndPos = 0
-        startSamplePlayer = 0
+        startSamplePlayer = xStartSample
         endSamplePlayer = 0
         CurrentSongTotalTime = 0
-        mCurrentPosPlayer = 0
+        mCurrentPosPlayer = myDemuxer.demuxer.seekMSecFrames(xStartSample) / 1000
 
         If Not mOut Is Nothing Then
-            mOut.DrawWaveform("Play", 0.0)
+            mOut.DrawWaveform("Play", mCurrentPosPlayer)
         End If
     End Sub
     ''' <summary>
