@@ -355,7 +355,7 @@ Partial Public Class soundfiles
                 extStr = ".wma"
             Else
                 ' Mode 0 keeps the container, and its extension comes from the first three
-                ' characters of MP4_ext, lowercased.
+                ' characters of the source's extension (layer), lowercased.
                 extStr = UiText.GiveLanguage.destPrefix & Left(Mid(myDemuxer.layer(), 2), 3).ToLower()
             End If
 
