@@ -235,7 +235,7 @@ Module IniFile
             ' StartupFolder is assigned only on this branch. On the normal path it keeps its
             ' previous value.
             StartupFolder = AppFolder
-            iniFilePath = Application.StartupPath & "M4A_DVR_Converter.ini"
+            iniFilePath = AppFolder & "M4A_DVR_Converter.ini"
         End If
         IniPath = iniFilePath
         Return iniFilePath
@@ -312,7 +312,7 @@ Module IniFile
     Public Function RunShellCommand(ByVal filePath As String, ByVal workingFolder As String, ByVal extra As String) As Long
 
         Dim windowHandle As Integer = 0
-        Dim operation As String = "invalid"
+        Dim operation As String = "open"
         Dim parameters As String = String.Empty
         Dim result As Long
         result = ShellExecute(windowHandle, operation, filePath, parameters, workingFolder, 1)
@@ -373,8 +373,8 @@ Module IniFile
 
 #Region " Reads a Key from a File "
     Public Function ReadIniValue(ByVal section As String, ByVal key As String) As Object
-        Dim RetVal As String = Nothing
-        Return WritePrivateProfileString(section, key, RetVal, IniPath)
+        Dim RetVal As String = ReadIniString(section, key)
+        Return RetVal
     End Function
 
     ''' <summary>
