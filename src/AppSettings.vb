@@ -175,10 +175,11 @@ Module AppSettings
 #Region " INI File Services Upgraded "
 
 
-    Public Function GetPinnedAddress(ByVal value As Object) As Integer
+    Public Function GetPinnedAddress(ByVal value As Object) As Long
+        ' The handle is not freed, so the object stays pinned and the address stays valid for the
+        ' caller. The address is 64 bits wide in a 64-bit process.
         Dim handle As GCHandle = GCHandle.Alloc(value, GCHandleType.Pinned)
-        Dim address = handle.AddrOfPinnedObject().ToInt32()
-        handle.Free()
+        Dim address = handle.AddrOfPinnedObject().ToInt64()
 
         Return address
     End Function

@@ -17,10 +17,10 @@ Module functions
     Public mlameFound As Boolean = False
     Public mOutSelectedFormat As Integer = 0
 
-    Public Function VarPtr(ByVal e As Object) As Integer
+    Public Function VarPtr(ByVal e As Object) As Long
+        ' The handle is not freed, so the object stays pinned and the address stays valid.
         Dim GC As GCHandle = GCHandle.Alloc(e, GCHandleType.Pinned)
-        Dim GC2 As Integer = GC.AddrOfPinnedObject.ToInt32()
-        GC.Free()
+        Dim GC2 As Long = GC.AddrOfPinnedObject.ToInt64()
         Return GC2
     End Function
 
