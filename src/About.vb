@@ -10,7 +10,7 @@ Partial Public Class About
     End Sub
     Private Sub LinkLabel2_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
         Dim execResult As Long
-        execResult = IniFile.RunShellCommand("mailto:" & LinkLabel2.Text & "?Subject=" & Application.ProductName, String.Empty, String.Empty)
+        execResult = IniFile.RunShellCommand(LinkLabel2.Text & "?Subject=" & Application.ProductName, String.Empty, String.Empty)
     End Sub
 
     ''' <summary>
