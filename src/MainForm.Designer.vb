@@ -357,7 +357,7 @@ Partial Class MainForm
         'RemoveMenuItem
         Me.RemoveMenuItem.Image = CType(resources.GetObject("ToolStripMenuItem4.Image"), System.Drawing.Image)
         Me.RemoveMenuItem.Name = "ToolStripMenuItem4"
-        Me.RemoveMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F10
+        Me.RemoveMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F11
         Me.RemoveMenuItem.Size = New System.Drawing.Size(180, 22)
         Me.RemoveMenuItem.Text = "Change image"
         'SecondSeparator

@@ -121,7 +121,8 @@ Partial Public Class Parameters
     End Sub
 
     ''' <summary>
-    ''' With VBR on, the minimum and maximum bitrate boxes are editable and the level box is not.
+    ''' With VBR on, the minimum and maximum bitrate boxes are editable and the level and fixed
+    ''' bitrate boxes are not.
     ''' </summary>
     Private Sub OnSecondModeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles FastStartCheckBox.CheckedChanged
         AppSettings.EncodeOptions.IsVbr = FastStartCheckBox.Checked
@@ -130,6 +131,7 @@ Partial Public Class Parameters
             DepthComboBox.Enabled = True
             ResamplerComboBox.Enabled = True
             ContainerComboBox.Enabled = False
+            ProfileComboBox.Enabled = False
         Else
             DepthComboBox.Enabled = False
             ResamplerComboBox.Enabled = False

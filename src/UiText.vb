@@ -34,6 +34,7 @@ Module UiText
             Lines(j) = fs1.ReadLine
             j = j + 1
         End While
+        fs1.Close()
     End Sub
 
     Public Sub ApplyLabels()
