@@ -50,6 +50,10 @@ Public NotInheritable Class DefaultMp3Configurator
     ''' Tries the System folder first, then searches Program Files recursively.
     ''' </summary>
     Private Sub InitializeAAC()
+        ' The search starts from no encoder, so a failed probe or an empty search leaves nothing
+        ' for the second probe below.
+        AppSettings.OutputFolder = String.Empty
+        AppSettings.IsRunning = False
         Dim filepath As String = Environment.GetFolderPath(Environment.SpecialFolder.System)
         If Right(filepath, 1) <> "\"c Then filepath += "\"c
         filepath += "lame_enc.dll"
@@ -92,7 +96,7 @@ Public NotInheritable Class DefaultMp3Configurator
             Next
         End If
 
-        ' Runs on both branches, with whatever path OutputFolder holds at this point.
+        ' Runs on both branches, with the path found or, when none was found, an empty one.
         Dim sampleRateNew As Long = 0
         Dim frameSizeNew As Long = 0
 
@@ -106,15 +110,15 @@ Public NotInheritable Class DefaultMp3Configurator
             Call Me.initializationInvokeCallback?.Invoke()
             Dim pathToMove As String = IniFile.AppFolder & StringTable.rt(-116412733)
             Try
-                ' OutputFolder moves to the copy only after the copy succeeds. A failed copy is
-                ' swallowed and leaves OutputFolder on the found path.
+                ' OutputFolder moves to the copy only after the copy succeeds. A failed copy leaves
+                ' OutputFolder on the found path, which is then made the default.
                 Call System.IO.File.Copy(AppSettings.OutputFolder, pathToMove, True)
                 AppSettings.OutputFolder = pathToMove
 
                 Call AppSettings.MainInstance.trySetDefaultMp3()
 
             Catch ex As Exception
-
+                Call AppSettings.MainInstance.trySetDefaultMp3()
             End Try
 
         End If

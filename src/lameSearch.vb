@@ -42,6 +42,10 @@ Public Class lameSearch
     ''' Program Files only when no file is there.
     ''' </summary>
     Private Sub DoSearch()
+        ' The search starts from no encoder, so a failed probe or an empty search leaves nothing
+        ' for the second probe below.
+        mlamePath = ""
+        mlameFound = False
         Dim mainDir As String = Environment.GetFolderPath(Environment.SpecialFolder.System)
         ' Adds one trailing backslash so the file name joins as a path.
         If Microsoft.VisualBasic.Right(mainDir, 1) <> "\" Then
@@ -94,13 +98,14 @@ Public Class lameSearch
         myLame.unloadBass()
         If checkV > -1 Then
             _EnableMP3()
-            ' A failed copy is ignored, and mlamePath keeps the path that was found.
+            ' After a failed copy mlamePath keeps the path that was found, which is then made the
+            ' default.
             Try
                 IO.File.Copy(mlamePath, defaultLocation + "\Lame_Enc.dll", True)
                 mlamePath = defaultLocation + "\Lame_Enc.dll"
                 myMain.trySetDefaultMp3()
             Catch ex As Exception
-
+                myMain.trySetDefaultMp3()
             End Try
         End If
     End Sub
