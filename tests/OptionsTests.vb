@@ -112,4 +112,45 @@ Public Class OptionsTests
             CloseMainForm()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ReadIniValueReadsTheKeyAndKeepsIt()
+        PrepareSettings()
+        IniFile.WriteIniString("ReadTest", "Key", "Value")
+        Assert.Equal("Value", IniFile.ReadIniValue("ReadTest", "Key"))
+        Assert.Equal("Value", IniFile.ReadIniString("ReadTest", "Key"))
+    End Sub
+
+    <Fact>
+    Public Sub PinnedAddressIsTheWholeAddress()
+        Dim data As Byte() = {7, 8}
+        Dim handle As Runtime.InteropServices.GCHandle = Runtime.InteropServices.GCHandle.Alloc(data, Runtime.InteropServices.GCHandleType.Pinned)
+        Try
+            Assert.Equal(handle.AddrOfPinnedObject().ToInt64(), AppSettings.GetPinnedAddress(data))
+        Finally
+            handle.Free()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SupportLinkGivesTheMailClientOneMailScheme()
+        ' A stand-in xdg-open first on the path writes down the address it is given.
+        Dim bin As String = Directory.CreateDirectory(Path.Combine(Work, "bin")).FullName
+        Dim opened As String = Path.Combine(Work, "opened.txt")
+        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & opened & """" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(bin, "xdg-open") & """").WaitForExit()
+        Dim oldPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & oldPath)
+        Try
+            Using about As New About
+                about.Show()
+                Application.DoEvents()
+                GetType(About).GetMethod("LinkLabel2_LinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(about, New Object() {about.LinkLabel2, New LinkLabelLinkClickedEventArgs(about.LinkLabel2.Links(0))})
+            End Using
+            Assert.True(WaitFor(Function() File.Exists(opened) AndAlso File.ReadAllText(opened).Contains("?"), 10))
+            Assert.StartsWith("mailto:support@audiotools.example?", File.ReadAllText(opened))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", oldPath)
+        End Try
+    End Sub
 End Class
