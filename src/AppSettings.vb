@@ -176,10 +176,9 @@ Module AppSettings
 
 
     Public Function GetPinnedAddress(ByVal value As Object) As Long
-        ' The handle is not freed, so the object stays pinned and the address stays valid for the
-        ' caller. The address is 64 bits wide in a 64-bit process.
         Dim handle As GCHandle = GCHandle.Alloc(value, GCHandleType.Pinned)
         Dim address = handle.AddrOfPinnedObject().ToInt64()
+        handle.Free()
 
         Return address
     End Function

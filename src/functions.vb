@@ -18,9 +18,9 @@ Module functions
     Public mOutSelectedFormat As Integer = 0
 
     Public Function VarPtr(ByVal e As Object) As Long
-        ' The handle is not freed, so the object stays pinned and the address stays valid.
         Dim GC As GCHandle = GCHandle.Alloc(e, GCHandleType.Pinned)
         Dim GC2 As Long = GC.AddrOfPinnedObject.ToInt64()
+        GC.Free()
         Return GC2
     End Function
 
