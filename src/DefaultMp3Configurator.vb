@@ -50,10 +50,6 @@ Public NotInheritable Class DefaultMp3Configurator
     ''' Tries the System folder first, then searches Program Files recursively.
     ''' </summary>
     Private Sub InitializeAAC()
-        ' The search starts from no encoder, so a failed probe or an empty search leaves nothing
-        ' for the second probe below.
-        AppSettings.OutputFolder = String.Empty
-        AppSettings.IsRunning = False
         Dim filepath As String = Environment.GetFolderPath(Environment.SpecialFolder.System)
         If Right(filepath, 1) <> "\"c Then filepath += "\"c
         filepath += "lame_enc.dll"
@@ -96,7 +92,7 @@ Public NotInheritable Class DefaultMp3Configurator
             Next
         End If
 
-        ' Runs on both branches, with the path found or, when none was found, an empty one.
+        ' Runs on both branches, with whatever path OutputFolder holds at this point.
         Dim sampleRateNew As Long = 0
         Dim frameSizeNew As Long = 0
 

@@ -42,10 +42,6 @@ Public Class lameSearch
     ''' Program Files only when no file is there.
     ''' </summary>
     Private Sub DoSearch()
-        ' The search starts from no encoder, so a failed probe or an empty search leaves nothing
-        ' for the second probe below.
-        mlamePath = ""
-        mlameFound = False
         Dim mainDir As String = Environment.GetFolderPath(Environment.SpecialFolder.System)
         ' Adds one trailing backslash so the file name joins as a path.
         If Microsoft.VisualBasic.Right(mainDir, 1) <> "\" Then
