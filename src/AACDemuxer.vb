@@ -34,7 +34,7 @@ Public Class AACDemuxer
     ''' </summary>
     Public Function isAACFormat(ByVal input As String) As Boolean
         Dim inFile As FileStream = Nothing
-        inFile = New FileStream(input, FileMode.Open)
+        inFile = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim myReader As BinaryReader = New BinaryReader(inFile)
         Dim header(7) As Byte
 
@@ -60,7 +60,7 @@ Public Class AACDemuxer
     ''' </summary>
     Private Sub getAudioStreamSamples(ByVal input As String)
         Dim inFile As FileStream = Nothing
-        inFile = New FileStream(input, FileMode.Open)
+        inFile = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim myReader As BinaryReader = New BinaryReader(inFile)
         Dim header(7) As Byte
 
@@ -95,7 +95,7 @@ Public Class AACDemuxer
         getAudioStreamSamples(input)
         audioFormat.setTotalFrames(mTotalAudioSamples)
         Dim inFile As FileStream = Nothing
-        inFile = New FileStream(input, FileMode.Open)
+        inFile = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim myReader As BinaryReader = New BinaryReader(inFile)
         Dim header(7) As Byte
         Try

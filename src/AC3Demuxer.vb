@@ -31,7 +31,7 @@ Public Class AC3Demuxer
     Public Function Open_File(ByVal input As String) As Boolean
         layer = LCase(IO.Path.GetExtension(input))
         Dim inFile As FileStream = Nothing
-        inFile = New FileStream(input, FileMode.Open)
+        inFile = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim myReader As BinaryReader = New BinaryReader(inFile)
         Dim header(4) As Byte
 
@@ -94,7 +94,7 @@ Public Class AC3Demuxer
 
         Dim successful As Boolean = True
         Dim inFile As FileStream = Nothing
-        inFile = New FileStream(input, FileMode.Open)
+        inFile = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim myReader As BinaryReader = New BinaryReader(inFile)
         Dim header(4) As Byte
         Try

@@ -136,7 +136,7 @@ Public Class AviDemuxer
         CurrentStream = -1
         scanRawboolean = False
         Try
-            fis = New IO.FileStream(input, IO.FileMode.Open)
+            fis = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
             bin = New IO.BinaryReader(fis)
             toRead = fis.Length
             len = toRead
@@ -179,7 +179,7 @@ Public Class AviDemuxer
         CurrentStream = -1
         scanRawboolean = True
         Try
-            fis = New IO.FileStream(input, IO.FileMode.Open)
+            fis = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
             bin = New IO.BinaryReader(fis)
             toRead = fis.Length
             len = toRead

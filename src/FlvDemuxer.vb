@@ -39,7 +39,7 @@ Public Class FlvDemuxer
     ''' </summary>
     Public Function isFLVFormat(ByVal input As String) As Boolean
         Dim fstreamIN As System.IO.FileStream = Nothing
-        fstreamIN = New System.IO.FileStream(input, System.IO.FileMode.Open)
+        fstreamIN = New System.IO.FileStream(input, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
         Dim breader As New System.IO.BinaryReader(fstreamIN)
 
@@ -145,7 +145,7 @@ Public Class FlvDemuxer
     Private Sub getAudioStreamSamples(ByVal input As String)
         'count total samples in audio stream
         Dim fstreamIN As System.IO.FileStream = Nothing
-        fstreamIN = New System.IO.FileStream(input, System.IO.FileMode.Open)
+        fstreamIN = New System.IO.FileStream(input, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
         Dim breader As New System.IO.BinaryReader(fstreamIN)
 
@@ -259,7 +259,7 @@ Public Class FlvDemuxer
         audioFormat.setTotalFrames(600000)
         counter = 0
         Dim fstreamIN As System.IO.FileStream = Nothing
-        fstreamIN = New System.IO.FileStream(input, System.IO.FileMode.Open)
+        fstreamIN = New System.IO.FileStream(input, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
         Dim breader As New System.IO.BinaryReader(fstreamIN)
 
@@ -405,7 +405,7 @@ Public Class FlvDemuxer
     ''' </summary>
     Public Overridable Function convert(ByVal input As String, ByVal output As String, ByRef formatRetour As String) As Integer
         Dim fstreamIN As System.IO.FileStream = Nothing
-        fstreamIN = New System.IO.FileStream(input, System.IO.FileMode.Open)
+        fstreamIN = New System.IO.FileStream(input, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
 
         Dim breader As New System.IO.BinaryReader(fstreamIN)

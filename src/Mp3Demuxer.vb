@@ -38,7 +38,7 @@ Public Class Mp3Demuxer
         If Mid(input, input.Length - 2, 3).ToLower() <> "mp3" And Mid(input, input.Length - 2, 3).ToLower() <> "mp2" Then Return False
         Dim file_stream As System.IO.FileStream = Nothing
         Dim StartChecking As Long = 0
-        file_stream = New System.IO.FileStream(input, System.IO.FileMode.Open)
+        file_stream = New System.IO.FileStream(input, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
         Dim breader As New System.IO.BinaryReader(file_stream)
 
@@ -137,7 +137,7 @@ Public Class Mp3Demuxer
         Dim file_stream As System.IO.FileStream = Nothing
         Dim totalsamples As Long = 0
 
-        file_stream = New System.IO.FileStream(input, System.IO.FileMode.Open)
+        file_stream = New System.IO.FileStream(input, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
         Dim breader As New System.IO.BinaryReader(file_stream)
 
@@ -202,7 +202,7 @@ Public Class Mp3Demuxer
         Dim i As Long = 0
         Dim counter As Long = 0
 
-        file_stream = New System.IO.FileStream(input, System.IO.FileMode.Open)
+        file_stream = New System.IO.FileStream(input, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
         Dim breader As New System.IO.BinaryReader(file_stream)
 

@@ -81,4 +81,30 @@ Public Class ReaderTests
         Scan(cut, status)
         Assert.Equal(101, status)
     End Sub
+
+    <Fact>
+    Public Sub FilesHeldOpenByAnotherReaderAreStillRead()
+        Dim status As Long
+        Dim files() As String = {Tone("held.mp3", 2, "-b:a 128k"), Tone("held.ac3", 2, "-c:a ac3"), Tone("held.aac", 2, "-c:a aac"), Tone("held.flv", 2, "-c:a aac"), Sample("held.avi", "-f lavfi -i testsrc=size=64x48:rate=5 -f lavfi -i sine=duration=2 -t 2 -c:v mjpeg -c:a libmp3lame")}
+        For Each file As String In files
+            Using other As New FileStream(file, FileMode.Open, FileAccess.Read, FileShare.Read)
+                Select Case Path.GetExtension(file)
+                    Case ".mp3", ".ac3"
+                        Scan(file, status)
+                        Assert.Equal(1, status)
+                    Case ".aac"
+                        Dim aacReader As New AACDemuxer
+                        Assert.True(aacReader.isAACFormat(file))
+                        Assert.True(aacReader.scanRaw(file))
+                    Case ".flv"
+                        Dim flvReader As New FlvDemuxer
+                        Assert.True(flvReader.isFLVFormat(file))
+                        Assert.True(flvReader.scanRaw(file))
+                    Case ".avi"
+                        Assert.True(New AviDemuxer().isfileAVI(file))
+                        Assert.True(New AviDemuxer().scanRaw(file))
+                End Select
+            End Using
+        Next
+    End Sub
 End Class
