@@ -361,7 +361,10 @@ Public Class AviDemuxer
             ElseIf MYSTREAMS(CurrentStream).fccHandler = 1 Then 'Wav  PCM
                 mOutFormat = "WAV"
                 audioFormat = New wav
-                audioFormat.setTotalFrames(2000000)
+                audioFormat.Allocate(2000000)
+                audioFormat.SampleRate = infom.dwSamplesPerSec
+                audioFormat.ChannelCount = infom.wChannels01
+                audioFormat.BitsPerSample = infom.wBitsPerSample01
 
             Else
                 Throw New Exception("Unssuported Audio format. Only MP3 in AVI file is supported")
@@ -452,6 +455,11 @@ Public Class AviDemuxer
                 frameStart = 0
                 Dim tester(0 To 12) As Byte
                 oldSeek = 0
+                ' Only MP3 chunks are walked frame by frame; an AAC or PCM chunk is analysed whole.
+                If mOutFormat <> "MP3" Then
+                    tester = recievedData
+                    GoTo AnalyzeTest
+                End If
                 If mFirstFrame Then
                     mFirstFrame = False
                     Dim foundFrame As Boolean = False
@@ -517,6 +525,10 @@ NextChank1:
                         Array.Copy(recievedData, seekPos + _bitReporter, tester, 0, 12)
                         If tester(0) <> &HFF Then
                             seekPos = FindLag(recievedData, size, seekPos + _bitReporter) - _bitReporter
+                            If seekPos + _bitReporter < 0 Then
+                                _bitReporter = 0
+                                GoTo AnalyzeTest
+                            End If
                             Array.Copy(recievedData, seekPos + _bitReporter, tester, 0, 12)
                         End If
                     End If
@@ -551,7 +563,11 @@ EndTest:
                     GoTo NextChank1
                 End If
 AnalyzeTest:
-                If audioFormat.AnalyzeFrame(tester, size, originalFilePos) = False Then
+                If mOutFormat = "WAV" Then
+                    If audioFormat.RecordBlock(tester, size, originalFilePos) = False Then
+                        Throw New Exception("Failed Analyze Frame")
+                    End If
+                ElseIf audioFormat.AnalyzeFrame(tester, size, originalFilePos) = False Then
 
                     Throw New Exception("Failed Analyze Frame")
                 End If
@@ -574,9 +590,9 @@ AnalyzeTest:
     ' Start Mp3 Header Test
 
     Private Function FindLag(ByRef xbdata() As Byte, ByVal paddedLength As Long, ByVal start As Long) As Long
-        Dim syncIndex As Long = 0
+        Dim syncIndex As Long = -1
         Dim i As Integer
-        For i = start To paddedLength
+        For i = start To paddedLength - 2
             If ((xbdata(0 + i) = &HFF) AndAlso ((xbdata(1 + i) = 250) Or (xbdata(1 + i) = 251) Or (xbdata(1 + i) = 253) Or (xbdata(1 + i) = 242) Or (xbdata(1 + i) = 243) Or (xbdata(1 + i) = 245))) Then
                 ' Synch word found
                 syncIndex = i

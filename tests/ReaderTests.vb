@@ -107,4 +107,14 @@ Public Class ReaderTests
             End Using
         Next
     End Sub
+
+    <Fact>
+    Public Sub AviWithAacOrPcmAudioIsScanned()
+        For Each codec As String In {"aac", "pcm_s16le"}
+            Dim file As String = Sample("avi-" & codec & ".avi", "-f lavfi -i testsrc=size=64x48:rate=5 -f lavfi -i sine=duration=3 -t 3 -c:v mjpeg -c:a " & codec)
+            Dim reader As New AviDemuxer
+            Assert.True(reader.scanRaw(file))
+            Assert.Equal(3, CLng(reader.audioFormat.DurationMs))
+        Next
+    End Sub
 End Class
