@@ -37,7 +37,7 @@ Public Class AC3Demuxer
 
         Try
             header = myReader.ReadBytes(8) 'read the header
-            If header(0) <> 11 And header(1) <> 119 Then
+            If header(0) <> 11 Or header(1) <> 119 Then
                 Dim xtemp As Long = 0
                 inFile.Seek(-xtemp - 8, SeekOrigin.Current)
                 ' Tests each offset from 1 to 2048 past the start, rewinding to the start after
@@ -105,8 +105,8 @@ Public Class AC3Demuxer
             ' successful turns False after a failed resync, which ends the walk.
             While inFile.Position < inFile.Length And successful = True
                 header = myReader.ReadBytes(5) 'read the header
-                If header(0) <> 11 And header(1) <> 119 Then
-                    inFile.Seek(-xTemp - 5, SeekOrigin.Current)
+                If header(0) <> 11 Or header(1) <> 119 Then
+                    inFile.Seek(-5, SeekOrigin.Current)
 
                     For i = 1 To 2048
                         xTemp = i

@@ -117,4 +117,17 @@ Public Class ReaderTests
             Assert.Equal(3, CLng(reader.audioFormat.DurationMs))
         Next
     End Sub
+
+    <Fact>
+    Public Sub Ac3WithAGapBetweenFramesKeepsItsFullLength()
+        Dim status As Long
+        Dim source As String = Tone("gapsource.ac3", 5, "-ac 6 -c:a ac3 -b:a 448k")
+        Dim middle As Integer = CInt(Probe(source, "packet=pos").Split(ControlChars.Lf)(80))
+        Dim whole As Byte() = File.ReadAllBytes(source)
+        Dim gap As String = Path.Combine(Work, "gap.ac3")
+        File.WriteAllBytes(gap, whole.Take(middle).Concat(New Byte(99) {}).Concat(whole.Skip(middle)).ToArray())
+        Dim sf As soundfiles = Scan(gap, status)
+        Assert.Equal(1, status)
+        Assert.Equal(5, sf.Duration)
+    End Sub
 End Class
