@@ -339,13 +339,17 @@ Public Class FlvDemuxer
                         ' forward by one to match.
                         If Left(audioFormat.mProfile, 3) = "AAC" And counter > 0 Then
                             thisPos += 1
-                            Dim buf4(taglen) As Byte
+                            Dim buf4(taglen - 2) As Byte
                             Array.Copy(buf3, 1, buf4, 0, taglen - 1)
-                            If (audioFormat.AnalyzeFrame(buf4, taglen, thisPos) = False) Then
+                            If (audioFormat.AnalyzeFrame(buf4, taglen - 1, thisPos) = False) Then
+                                breader.Close()
+                                fstreamIN.Close()
                                 Return False
                             End If
                         Else
                             If (audioFormat.AnalyzeFrame(buf3, taglen, thisPos) = False) Then
+                                breader.Close()
+                                fstreamIN.Close()
                                 Return False
                             End If
                         End If
@@ -447,7 +451,13 @@ Public Class FlvDemuxer
                 If (flagbyte And FLV_HEADER_FLAG_HASVIDEO) > 0 Then HASVideo = True
                 If (flagbyte And FLV_HEADER_FLAG_HASAUDIO) > 0 Then HASAudio = True
 
-                If Not HASAudio Then Return -1
+                If Not HASAudio Then
+                    bwriter.Close()
+                    fstreamOUT.Close()
+                    breader.Close()
+                    fstreamIN.Close()
+                    Return -1
+                End If
 
                 buf2 = breader.ReadBytes(4)
 
@@ -515,9 +525,11 @@ Public Class FlvDemuxer
                     Catch ex As Exception
                         bwriter.Close()
                         fstreamOUT.Close()
+                        breader.Close()
+                        fstreamIN.Close()
 
-                        ' A missing trailing size after a tag ends the copy with the output closed
-                        ' and 0 returned, as if it had completed.
+                        ' A missing trailing size after a tag ends the copy with the input and output
+                        ' closed and 0 returned, as if it had completed.
                         Return 0
                     End Try
 

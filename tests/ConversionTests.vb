@@ -180,4 +180,14 @@ Public Class ConversionTests
             Close(form)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub FlvWithoutAudioLeavesNoFileOpen()
+        Dim file As String = Sample("video.flv", "-f lavfi -i testsrc=size=64x48:rate=5 -t 1 -c:v flv1")
+        Dim output As String = Path.Combine(Work, "video-out.aac")
+        Assert.Equal(-1, New FlvDemuxer().convert(file, output, ""))
+        For Each used As String In {file, output}
+            IO.File.Open(used, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+        Next
+    End Sub
 End Class

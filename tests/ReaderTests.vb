@@ -130,4 +130,16 @@ Public Class ReaderTests
         Assert.Equal(1, status)
         Assert.Equal(5, sf.Duration)
     End Sub
+
+    <Fact>
+    Public Sub FlvAacFramesKeepTheirSizes()
+        Dim file As String = Tone("sizes.flv", 2, "-c:a aac")
+        Dim reader As New FlvDemuxer
+        Assert.True(reader.isFLVFormat(file))
+        Assert.True(reader.scanRaw(file))
+        Dim sizes() As String = Probe(file, "packet=size").Split(ControlChars.Lf)
+        For i As Integer = 0 To 2
+            Assert.Equal(CLng(sizes(i)), CLng(reader.audioFormat.Sizes(i + 1)))
+        Next
+    End Sub
 End Class
