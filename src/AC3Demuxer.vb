@@ -31,13 +31,13 @@ Public Class AC3Demuxer
     Public Function Open_File(ByVal input As String) As Boolean
         layer = LCase(IO.Path.GetExtension(input))
         Dim inFile As FileStream = Nothing
-        inFile = New FileStream(input, FileMode.Open)
+        inFile = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim myReader As BinaryReader = New BinaryReader(inFile)
         Dim header(4) As Byte
 
         Try
             header = myReader.ReadBytes(8) 'read the header
-            If header(0) <> 11 And header(1) <> 119 Then
+            If header(0) <> 11 Or header(1) <> 119 Then
                 Dim xtemp As Long = 0
                 inFile.Seek(-xtemp - 8, SeekOrigin.Current)
                 ' Tests each offset from 1 to 2048 past the start, rewinding to the start after
@@ -94,7 +94,7 @@ Public Class AC3Demuxer
 
         Dim successful As Boolean = True
         Dim inFile As FileStream = Nothing
-        inFile = New FileStream(input, FileMode.Open)
+        inFile = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim myReader As BinaryReader = New BinaryReader(inFile)
         Dim header(4) As Byte
         Try
@@ -105,8 +105,8 @@ Public Class AC3Demuxer
             ' successful turns False after a failed resync, which ends the walk.
             While inFile.Position < inFile.Length And successful = True
                 header = myReader.ReadBytes(5) 'read the header
-                If header(0) <> 11 And header(1) <> 119 Then
-                    inFile.Seek(-xTemp - 5, SeekOrigin.Current)
+                If header(0) <> 11 Or header(1) <> 119 Then
+                    inFile.Seek(-5, SeekOrigin.Current)
 
                     For i = 1 To 2048
                         xTemp = i

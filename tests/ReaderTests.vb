@@ -81,4 +81,65 @@ Public Class ReaderTests
         Scan(cut, status)
         Assert.Equal(101, status)
     End Sub
+
+    <Fact>
+    Public Sub FilesHeldOpenByAnotherReaderAreStillRead()
+        Dim status As Long
+        Dim files() As String = {Tone("held.mp3", 2, "-b:a 128k"), Tone("held.ac3", 2, "-c:a ac3"), Tone("held.aac", 2, "-c:a aac"), Tone("held.flv", 2, "-c:a aac"), Sample("held.avi", "-f lavfi -i testsrc=size=64x48:rate=5 -f lavfi -i sine=duration=2 -t 2 -c:v mjpeg -c:a libmp3lame")}
+        For Each file As String In files
+            Using other As New FileStream(file, FileMode.Open, FileAccess.Read, FileShare.Read)
+                Select Case Path.GetExtension(file)
+                    Case ".mp3", ".ac3"
+                        Scan(file, status)
+                        Assert.Equal(1, status)
+                    Case ".aac"
+                        Dim aacReader As New AACDemuxer
+                        Assert.True(aacReader.isAACFormat(file))
+                        Assert.True(aacReader.scanRaw(file))
+                    Case ".flv"
+                        Dim flvReader As New FlvDemuxer
+                        Assert.True(flvReader.isFLVFormat(file))
+                        Assert.True(flvReader.scanRaw(file))
+                    Case ".avi"
+                        Assert.True(New AviDemuxer().isfileAVI(file))
+                        Assert.True(New AviDemuxer().scanRaw(file))
+                End Select
+            End Using
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AviWithAacOrPcmAudioIsScanned()
+        For Each codec As String In {"aac", "pcm_s16le"}
+            Dim file As String = Sample("avi-" & codec & ".avi", "-f lavfi -i testsrc=size=64x48:rate=5 -f lavfi -i sine=duration=3 -t 3 -c:v mjpeg -c:a " & codec)
+            Dim reader As New AviDemuxer
+            Assert.True(reader.scanRaw(file))
+            Assert.Equal(3, CLng(reader.audioFormat.DurationMs))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Ac3WithAGapBetweenFramesKeepsItsFullLength()
+        Dim status As Long
+        Dim source As String = Tone("gapsource.ac3", 5, "-ac 6 -c:a ac3 -b:a 448k")
+        Dim middle As Integer = CInt(Probe(source, "packet=pos").Split(ControlChars.Lf)(80))
+        Dim whole As Byte() = File.ReadAllBytes(source)
+        Dim gap As String = Path.Combine(Work, "gap.ac3")
+        File.WriteAllBytes(gap, whole.Take(middle).Concat(New Byte(99) {}).Concat(whole.Skip(middle)).ToArray())
+        Dim sf As soundfiles = Scan(gap, status)
+        Assert.Equal(1, status)
+        Assert.Equal(5, sf.Duration)
+    End Sub
+
+    <Fact>
+    Public Sub FlvAacFramesKeepTheirSizes()
+        Dim file As String = Tone("sizes.flv", 2, "-c:a aac")
+        Dim reader As New FlvDemuxer
+        Assert.True(reader.isFLVFormat(file))
+        Assert.True(reader.scanRaw(file))
+        Dim sizes() As String = Probe(file, "packet=size").Split(ControlChars.Lf)
+        For i As Integer = 0 To 2
+            Assert.Equal(CLng(sizes(i)), CLng(reader.audioFormat.Sizes(i + 1)))
+        Next
+    End Sub
 End Class
