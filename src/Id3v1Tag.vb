@@ -65,7 +65,7 @@ Public NotInheritable Class Id3v1Tag
         FileOpen(FileNumber, strFile, OpenMode.Binary, OpenAccess.Read, OpenShare.LockWrite)
         lngFileLength = LOF(FileNumber)
 
-        ' A file of 128 bytes or less leaves bttag and all fields as they were.
+        ' A file of 128 bytes or less has no tag, so bttag is cleared and all fields are Nothing.
         If lngFileLength > 128 Then
             ' Positions are 1-based, so in a 1000-byte file the header starts at 873 and the tag
             ' fills 873 to 1000.
@@ -100,6 +100,9 @@ Public NotInheritable Class Id3v1Tag
                 aryFileTag(TagField.COMMENT) = strComment.TrimEnd(Chr(0), " "c)
                 aryFileTag(TagField.GENRE) = bgenre2
             End If
+        Else
+            bttag = False
+            ReDim aryFileTag(7)
         End If
         Dim FileNumberA(0) As Integer
         FileNumberA(0) = FileNumber
@@ -124,6 +127,8 @@ Public NotInheritable Class Id3v1Tag
         Dim strComment As String = New String(" ", 28)
         FileNumber = FreeFile()
         FileOpen(FileNumber, strFile, OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockWrite)
+        ' An error before On Error Resume Next closes the file at closeFile and is raised again.
+        On Error GoTo closeFile
         lngFileLength = LOF(FileNumber)
 
         If lngFileLength > 0 Then
@@ -144,8 +149,9 @@ Public NotInheritable Class Id3v1Tag
                 strArtist = LSet(aryFileTag(TagField.ARTIST), Len(strArtist))
                 strAlbum = LSet(aryFileTag(TagField.ALBUM), Len(strAlbum))
                 strYear = LSet(aryFileTag(TagField.YEAR), Len(strYear))
-                ' Nothing also equals String.Empty here, so an unset track number writes 0.
-                If aryFileTag(TagField.TRACKNR) = String.Empty Then
+                ' Nothing also equals String.Empty here, so an unset track number writes 0. CStr
+                ' lets a track number read from the file as a Byte be compared as text.
+                If CStr(aryFileTag(TagField.TRACKNR)) = String.Empty Then
                     lgenre = 0
                 Else
                     lgenre = Val(aryFileTag(TagField.TRACKNR))
@@ -153,8 +159,8 @@ Public NotInheritable Class Id3v1Tag
                 On Error Resume Next
                 strComment = LSet(aryFileTag(TagField.COMMENT), Len(strComment))
 
-                ' An empty or unset genre writes 12.
-                If aryFileTag(TagField.GENRE) = String.Empty Then
+                ' An empty or unset genre writes 12; a genre Byte read from the file is kept.
+                If CStr(aryFileTag(TagField.GENRE)) = String.Empty Then
                     bgenre2 = 12
                 Else
                     bgenre2 = Val(aryFileTag(TagField.GENRE))
@@ -173,6 +179,10 @@ Public NotInheritable Class Id3v1Tag
         Dim FileNumberA(0) As Integer
         FileNumberA(0) = FileNumber
         FileClose(FileNumberA)
+        Exit Sub
+closeFile:
+        FileClose(FileNumber)
+        Throw Err.GetException()
     End Sub
 
 #Region "Tag property"
