@@ -17,9 +17,10 @@ Public Class tagfrm
         albumText.Text = myFile.m_album
         artistText.Text = myFile.m_artist
         titleText.Text = myFile.m_title
-        ' Genre values of three characters or fewer are read as a list index. The save step always
-        ' writes an index, so this is the usual path.
-        If Len(myFile.m_genre) <= 3 Then
+        ' Genre values of up to three digits (an empty one as 0) that fall within the list are read
+        ' as a list index; others are names. The save step always writes an index, so this is the
+        ' usual path.
+        If Len(myFile.m_genre) <= 3 And Not myFile.m_genre Like "*[!0-9]*" And Val(myFile.m_genre) < genreText.Items.Count Then
             genreText.SelectedIndex = CInt(Val(myFile.m_genre))
         Else
             Dim foundGenre As Boolean = False
