@@ -25,8 +25,8 @@ Public Class bassTagRet
             ElseIf MyDemuxer.FORMATENTRY = "AC3" Then
                 stream = Un4seen.Bass.AddOn.Ac3.BassAc3.BASS_AC3_StreamCreateFile(filename, 0, lenght, BASSFlag.BASS_SAMPLE_FLOAT)
             ElseIf MyDemuxer.FORMATENTRY = "MP4" Then
-                ' MP4 input goes through the AAC add-on as well.
-                stream = Un4seen.Bass.AddOn.Aac.BassAac.BASS_AAC_StreamCreateFile(filename, 0, lenght, BASSFlag.BASS_SAMPLE_FLOAT)
+                ' MP4 input goes through the AAC add-on's MP4 container reader.
+                stream = Un4seen.Bass.AddOn.Aac.BassAac.BASS_MP4_StreamCreateFile(filename, 0, lenght, BASSFlag.BASS_SAMPLE_FLOAT)
             ElseIf Mid(MyDemuxer.FORMATENTRY, 1, 3) = "WMA" Or Mid(MyDemuxer.FORMATENTRY, 1, 3) = "WMV" Then
                 stream = Un4seen.Bass.AddOn.Wma.BassWma.BASS_WMA_StreamCreateFile(filename, 0, lenght, BASSFlag.BASS_SAMPLE_FLOAT)
             Else

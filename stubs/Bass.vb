@@ -380,6 +380,9 @@ Namespace Un4seen.Bass.AddOn.Aac
         Public Shared Function BASS_AAC_StreamCreateFile(ByVal file As String, ByVal offset As Long, ByVal length As Long, ByVal flags As BASSFlag) As Integer
             Return Bass.BASS_StreamCreateFile(file, offset, length, flags)
         End Function
+        Public Shared Function BASS_MP4_StreamCreateFile(ByVal file As String, ByVal offset As Long, ByVal length As Long, ByVal flags As BASSFlag) As Integer
+            Return Bass.BASS_StreamCreateFile(file, offset, length, flags)
+        End Function
     End Class
 End Namespace
 
