@@ -61,6 +61,8 @@ Public Class TagTests
     <InlineData("Rock", 17)>
     <InlineData("Jazz", 8)>
     <InlineData("No Such Genre", 12)>
+    <InlineData("Rap", 15)>
+    <InlineData("255", 12)>
     Public Sub GenreIsReadAsIndexOrNameAndSavedAsIndex(ByVal genre As String, ByVal index As Integer)
         PrepareSettings()
         Dim sf As New soundfiles With {.m_genre = genre}
@@ -71,5 +73,20 @@ Public Class TagTests
             dialog.Button1.PerformClick()
         End Using
         Assert.Equal(index.ToString(), sf.m_genre)
+    End Sub
+
+    ''' <summary>
+    ''' A file whose ID3v1 tag was read keeps its track number and genre when only the title is
+    ''' changed and the tag is written back.
+    ''' </summary>
+    <Fact>
+    Public Sub WriteTagKeepsTheTrackAndGenreReadFromTheFile()
+        Dim copy As String = Path.Combine(Work, "id3v1-" & Guid.NewGuid().ToString("N") & ".mp3")
+        File.Copy(Tone("id3v1.mp3", 3, "-metadata title=Old -metadata genre=Rock -metadata track=3 -write_id3v1 1 -c:a libmp3lame"), copy)
+        Dim tag As New Id3v1Tag(copy)
+        tag.SetField(Id3v1Tag.TagField.TITLE, "New Title")
+        tag.WriteTag()
+        Dim reread As New Id3v1Tag(copy)
+        Assert.Equal("New Title|3|17", String.Join("|", reread.GetField(Id3v1Tag.TagField.TITLE), reread.GetField(Id3v1Tag.TagField.TRACKNR), reread.GetField(Id3v1Tag.TagField.GENRE)))
     End Sub
 End Class
