@@ -471,6 +471,8 @@ DrawSamples:
             For i = 0 To ExtLen.GetLength(0) - 1
                 If ExtLen(i) > maximum Then maximum = ExtLen(i)
             Next
+            ' The ceiling search below indexes sampleCounts, so it starts at the top bucket at most.
+            If maximum > 255 Then maximum = 255
 
             Dim ausedBytes As Integer
             For i = 0 To ExtLen.GetLength(0) - 1

@@ -452,6 +452,8 @@ Public Class drawGain
                 End If
                 i += 1
             End While
+            ' The search for the highest value indexes histogram, so it starts at the top bin at most.
+            If max > 255 Then max = 255
 
             i = 0
             While i <= (smoothedGains.GetLength(0) - 1)
