@@ -180,16 +180,19 @@ Public NotInheritable Class WaveformView
         Dim position As New PointF
         Dim gRightRect As Rectangle
 
+        ' A call made while another one draws leaves before the Try, so its Finally does not clear
+        ' the other call's flag.
+        If eExistingShifting Then Exit Sub
         Try
             Dim cRight As Color
             Dim pRight As SolidBrush
             Dim cLeft As Color
             Dim pLeft As SolidBrush
             Dim Pen2 As Pen
+            Dim OldImage As Bitmap
 
             ' The flag is set before the ImgBackup check. Exit Sub inside Try still runs Finally,
             ' so the flag is always cleared again.
-            If eExistingShifting Then Exit Sub
             eExistingShifting = True
             If ImgBackup Is Nothing Then Exit Sub
 
@@ -198,6 +201,7 @@ Public NotInheritable Class WaveformView
                 myController.eMaxHead = Me.Width - 29
             End If
 
+            OldImage = Img3
             Img3 = Nothing
             Img3 = New Bitmap(Me.Width, Me.Height)
 
@@ -218,6 +222,7 @@ Public NotInheritable Class WaveformView
                 cRight = Color.FromArgb(120, Color.Black)
                 pRight = New SolidBrush(cRight)
                 GOImages.FillRectangle(pRight, gRightRect)
+                pRight.Dispose()
             End If
 
             If myController.eMaxHead >= Me.Width - 29 Then
@@ -235,6 +240,7 @@ Public NotInheritable Class WaveformView
                 cLeft = Color.FromArgb(120, Color.Black)
                 pLeft = New SolidBrush(cLeft)
                 GOImages.FillRectangle(pLeft, gRightRect)
+                pLeft.Dispose()
             End If
 
             If pExists Then
@@ -244,13 +250,17 @@ Public NotInheritable Class WaveformView
                 GOImages.DrawLine(Pen2, myController.eInitHead + 29, 33, myController.eInitHead + 29, Me.Height)
 
                 GOImages.DrawLine(Pen2, myController.eMaxHead + 29, 13, myController.eMaxHead + 29, Me.Height - 38)
+                Pen2.Dispose()
 
                 'draw sign..
                 GOImages.DrawImage(Me.imgDraw.Images(0), myController.eInitHead, 13)
                 GOImages.DrawImage(Me.imgDraw.Images(1), myController.eMaxHead, Me.Height - 38)
             End If
 
+            GOImages.Dispose()
             Me.picContain.Image = CType(Img3, Image)
+            ' The previous overlay is no longer shown once the new one is.
+            If OldImage IsNot Nothing Then OldImage.Dispose()
 
             System.GC.Collect()
 

@@ -166,15 +166,16 @@ Public Class drawGain
     ''' <summary>
     ''' Builds bmpFondMarkers from bmpFond and darkens everything outside the start..end selection
     ''' with black at alpha 120. When MarkersVisible is set it also draws the dotted lines and
-    ''' marker images. The Finally clears the busy flag on every exit, including the early return
-    ''' when bmpFond is missing.
+    ''' marker images. A call made while another one runs returns before the Try and leaves the
+    ''' busy flag alone; past that, the Finally clears the flag on every exit, including the early
+    ''' return when bmpFond is missing.
     ''' </summary>
     Sub drawStartEndMarkers(Optional ByVal MarkersVisible As Boolean = True)
 
 
+        If drawStartEndMarkersB Then Exit Sub
         Try
 
-            If drawStartEndMarkersB Then Exit Sub
             drawStartEndMarkersB = True
 
 
@@ -182,6 +183,7 @@ Public Class drawGain
 
             ' An end below -29 is treated as unset and placed at the right edge.
             If _mMyDemux.xEnd < -29 Then _mMyDemux.xEnd = Me.Width - 29
+            Dim oldMarkers As Bitmap = bmpFondMarkers
             bmpFondMarkers = Nothing
             bmpFondMarkers = New Bitmap(Me.Width, Me.Height)
 
@@ -207,6 +209,7 @@ Public Class drawGain
                 col = Color.FromArgb(120, Color.Black)
                 Dim Sld As New SolidBrush(col)
                 grafft.FillRectangle(Sld, RecV)
+                Sld.Dispose()
 
             End If
             ' Keeps the end line inside the bitmap.
@@ -225,6 +228,7 @@ Public Class drawGain
                 col = Color.FromArgb(120, Color.Black)
                 Dim Sld As New SolidBrush(col)
                 grafft.FillRectangle(Sld, RecV)
+                Sld.Dispose()
 
             End If
             If MarkersVisible = True Then
@@ -232,6 +236,7 @@ Public Class drawGain
                 dotPen.DashStyle = Drawing2D.DashStyle.Dot
                 grafft.DrawLine(dotPen, _mMyDemux.xStart + 29, 33, _mMyDemux.xStart + 29, Me.Height)
                 grafft.DrawLine(dotPen, _mMyDemux.xEnd + 29, 13, _mMyDemux.xEnd + 29, Me.Height - 38)
+                dotPen.Dispose()
 
                 ' The start marker sits in the top band at y 13, and the end marker 38 pixels
                 ' above the bottom. The hit tests use the same bands.
@@ -239,7 +244,10 @@ Public Class drawGain
                 grafft.DrawImage(imgDraw.Images(1), _mMyDemux.xEnd, Me.Height - 38)
             End If
 
+            grafft.Dispose()
             picContain.Image = bmpFondMarkers
+            ' The previous marker layer is no longer shown once the new one is.
+            If oldMarkers IsNot Nothing Then oldMarkers.Dispose()
 
             GC.Collect()
         Catch ex As Exception
