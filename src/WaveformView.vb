@@ -128,11 +128,11 @@ Public NotInheritable Class WaveformView
             If eExistingThumping Then Exit Sub
             eExistingThumping = True
 
+            Me.Width = CInt(pWidthPx)
+
             Dim BitmapDisp As New Bitmap(Me.Width, Me.Height)
 
             ImgBackup = New Bitmap(Me.Width, Me.Height)
-
-            Me.Width = CInt(pWidthPx)
 
             Dim OGraphics As Object = Graphics.FromImage(BitmapDisp)
             OGraphics.Clear(Color.White)

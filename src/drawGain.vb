@@ -114,10 +114,10 @@ Public Class drawGain
             DRAWINGMESSAGE = True
 
 
+            Me.Width = width
             Dim Bitmap_ As Bitmap = New Bitmap(Me.Width, Me.Height)
             bmpFond = New Bitmap(Me.Width, Me.Height)
 
-            Me.Width = width
             Dim g
             g = Graphics.FromImage(Bitmap_)
             g.Clear(Color.White)
