@@ -470,7 +470,7 @@ Public NotInheritable Class WaveformView
                 ExtLen(i) = CInt(ExtLen(i - 1) / 3 + ExtLen(i) / 3 + ExtLen(i + 1) / 3)
             Next
 
-            ExtLen(ExtLen.GetLength(0) - 2) = CInt(ExtLen(ExtLen.GetLength(0) - 2) / 2 + ExtLen(ExtLen.GetLength(0) - 1) / 2)
+            ExtLen(ExtLen.GetLength(0) - 1) = CInt(ExtLen(ExtLen.GetLength(0) - 2) / 2 + ExtLen(ExtLen.GetLength(0) - 1) / 2)
 
 DrawSamples:
 

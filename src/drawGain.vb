@@ -444,7 +444,7 @@ Public Class drawGain
                 For i = 1 To smoothedGains.GetLength(0) - 2
                     smoothedGains(i) = (smoothedGains(i - 1) / 3) + (smoothedGains(i) / 3) + (smoothedGains(i + 1) / 3)
                 Next
-                smoothedGains(smoothedGains.GetLength(0) - 2) = (smoothedGains(smoothedGains.GetLength(0) - 2) / 2) + (smoothedGains(smoothedGains.GetLength(0) - 1) / 2)
+                smoothedGains(smoothedGains.GetLength(0) - 1) = (smoothedGains(smoothedGains.GetLength(0) - 2) / 2) + (smoothedGains(smoothedGains.GetLength(0) - 1) / 2)
             End If
 
             ' Bins 0 to 256. Gains are clamped to 0..255 before counting.
