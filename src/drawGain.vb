@@ -673,12 +673,14 @@ Public Class drawGain
             picContain.Image = bmpFond
 
 
-            drawPlayPosition(mTimeStr, mTime)
-
-            System.Threading.Thread.Sleep(100)
+            ' The markers are drawn first, so that drawPlayPosition, which returns while
+            ' RAWDRAWING is set, can put the play position on top of them.
             drawStartEndMarkers(True)
 
+            System.Threading.Thread.Sleep(100)
+
             RAWDRAWING = False
+            drawPlayPosition(mTimeStr, mTime)
 
 
         Catch ex As Exception
