@@ -152,6 +152,9 @@ Partial Public Class MainForm
             ' Zero means the channel is stopped. No bars are drawn, and the outer Finally still
             ' clears _isDirty.
             If log = 0 Then
+                Pen1.Dispose()
+                g_Image.Dispose()
+                i_Bitmap.Dispose()
                 Exit Sub
             End If
 
@@ -173,7 +176,11 @@ Partial Public Class MainForm
                 g_Image.DrawLine(Pen1, ePosX + 2, GetVisualizer().Height, ePosX + 2, GetVisualizer().Height - I_height)
             Next
 
+            ' The previous frame is disposed once replaced; the idle image StopAllAndReset puts
+            ' back is the file count label's own and stays.
+            Dim oldFrame As Image = GetVisualizer().Image
             GetVisualizer().Image = i_Bitmap
+            If oldFrame IsNot Nothing AndAlso oldFrame IsNot GetLabelFileCount().Image Then oldFrame.Dispose()
 
             Try
                 Erase Level
