@@ -62,7 +62,8 @@ Partial Public Class MainForm
             sel.draw(TabDraw, ContentPanel().Width)
             Me.AdjustDrawPosition()
         Catch ex As Exception
-
+            ' The error takes the place of the waveform, so the strip does not stay cleared.
+            DirectCast(TabDraw, WaveformView).RenderMessage(ex.Message, ContentPanel().Width)
         End Try
     End Sub
 
@@ -215,7 +216,8 @@ Partial Public Class MainForm
             Me.ClearDraw()
             sel.zoomMax(TabDraw)
         Catch ex As Exception
-
+            ' As in DrawSelectedFile, the error takes the place of the waveform.
+            DirectCast(TabDraw, WaveformView).RenderMessage(ex.Message, ContentPanel().Width)
         End Try
     End Sub
 
