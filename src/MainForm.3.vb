@@ -62,7 +62,8 @@ Partial Public Class MainForm
             sel.draw(TabDraw, ContentPanel().Width)
             Me.AdjustDrawPosition()
         Catch ex As Exception
-
+            ' The error takes the place of the waveform, so the strip does not stay cleared.
+            DirectCast(TabDraw, WaveformView).RenderMessage(ex.Message, ContentPanel().Width)
         End Try
     End Sub
 
@@ -152,6 +153,9 @@ Partial Public Class MainForm
             ' Zero means the channel is stopped. No bars are drawn, and the outer Finally still
             ' clears _isDirty.
             If log = 0 Then
+                Pen1.Dispose()
+                g_Image.Dispose()
+                i_Bitmap.Dispose()
                 Exit Sub
             End If
 
@@ -173,7 +177,11 @@ Partial Public Class MainForm
                 g_Image.DrawLine(Pen1, ePosX + 2, GetVisualizer().Height, ePosX + 2, GetVisualizer().Height - I_height)
             Next
 
+            ' The previous frame is disposed once replaced; the idle image StopAllAndReset puts
+            ' back is the file count label's own and stays.
+            Dim oldFrame As Image = GetVisualizer().Image
             GetVisualizer().Image = i_Bitmap
+            If oldFrame IsNot Nothing AndAlso oldFrame IsNot GetLabelFileCount().Image Then oldFrame.Dispose()
 
             Try
                 Erase Level
@@ -208,7 +216,8 @@ Partial Public Class MainForm
             Me.ClearDraw()
             sel.zoomMax(TabDraw)
         Catch ex As Exception
-
+            ' As in DrawSelectedFile, the error takes the place of the waveform.
+            DirectCast(TabDraw, WaveformView).RenderMessage(ex.Message, ContentPanel().Width)
         End Try
     End Sub
 
