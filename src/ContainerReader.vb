@@ -146,8 +146,8 @@ Public NotInheritable Class ContainerReader
             reader.Close()
             stream.Close()
         Catch ex As Exception
-            reader.Close()
-            stream.Close()
+            If reader IsNot Nothing Then reader.Close()
+            If stream IsNot Nothing Then stream.Close()
             Return False
         End Try
 
@@ -225,8 +225,8 @@ Public NotInheritable Class ContainerReader
             reader.Close()
             stream.Close()
         Catch ex As Exception
-            reader.Close()
-            stream.Close()
+            If reader IsNot Nothing Then reader.Close()
+            If stream IsNot Nothing Then stream.Close()
             Return False
         End Try
 
@@ -451,8 +451,8 @@ Public NotInheritable Class ContainerReader
                 Return True
             End If
         Catch ex As Exception
-            reader.Close()
-            stream.Close()
+            If reader IsNot Nothing Then reader.Close()
+            If stream IsNot Nothing Then stream.Close()
             Return False
         End Try
 
@@ -508,8 +508,8 @@ Public NotInheritable Class ContainerReader
                 reader.Close()
                 stream.Close()
             Catch ex As Exception
-                reader.Close()
-                stream.Close()
+                If reader IsNot Nothing Then reader.Close()
+                If stream IsNot Nothing Then stream.Close()
             End Try
         End If
     End Sub
@@ -591,8 +591,8 @@ Public NotInheritable Class ContainerReader
                 stream.Close()
                 result = True
             Catch ex As Exception
-                reader.Close()
-                stream.Close()
+                If reader IsNot Nothing Then reader.Close()
+                If stream IsNot Nothing Then stream.Close()
                 result = False
             End Try
         Else
@@ -662,10 +662,10 @@ Public NotInheritable Class ContainerReader
                 sourceStream.Close()
                 result = 0
             Catch ex As Exception
-                writer.Close()
-                targetStream.Close()
-                reader.Close()
-                sourceStream.Close()
+                If writer IsNot Nothing Then writer.Close()
+                If targetStream IsNot Nothing Then targetStream.Close()
+                If reader IsNot Nothing Then reader.Close()
+                If sourceStream IsNot Nothing Then sourceStream.Close()
                 Return -1
             End Try
             Return result

@@ -81,4 +81,14 @@ Public Class ReaderTests
         Scan(cut, status)
         Assert.Equal(101, status)
     End Sub
+
+    <Fact>
+    Public Sub MissingMp4FileIsRefused()
+        Dim missing As String = Path.Combine(Work, "missing.m4a")
+        Dim reader As New ContainerReader
+        Assert.False(reader.CheckContainer(missing))
+        Assert.False(reader.FindSoundTrack(missing))
+        Assert.False(reader.ReadSampleTables(missing))
+    End Sub
+
 End Class
