@@ -389,7 +389,7 @@ Public NotInheritable Class ContainerReader
                     If atomSize - stcoRead > stream.Length - stream.Position Then
                         Throw New InvalidDataException()
                     End If
-                    ReDim SegmentOffsets(CInt(atomSize / 4))
+                    ReDim SegmentOffsets((atomSize - stcoRead) \ 4)
                     offsetIndex = 0
                     Do While stcoRead < atomSize
                         buffer = reader.ReadBytes(4)
@@ -484,7 +484,7 @@ Public NotInheritable Class ContainerReader
                 samplesPerChunk = MapValues(0)
                 sizeIndex = 0
 
-                For chunkIndex = 0 To SegmentOffsets.GetUpperBound(0) - 2
+                For chunkIndex = 0 To SegmentOffsets.GetUpperBound(0) - 1
                     consumed = SegmentOffsets(chunkIndex)
                     currentCount = samplesPerChunk
                     For mapIndex = 0 To MapKeys.GetUpperBound(0) - 1
@@ -634,7 +634,7 @@ Public NotInheritable Class ContainerReader
                 samplesPerChunk = MapValues(0)
                 sizeIndex = 0
 
-                For chunkIndex = 0 To SegmentOffsets.GetUpperBound(0) - 2
+                For chunkIndex = 0 To SegmentOffsets.GetUpperBound(0) - 1
                     consumed = SegmentOffsets(chunkIndex)
                     currentCount = samplesPerChunk
                     For mapIndex = 0 To MapKeys.GetUpperBound(0) - 1
