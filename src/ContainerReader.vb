@@ -515,6 +515,7 @@ Public NotInheritable Class ContainerReader
     End Sub
 
     Public Function Decode(ByVal FilePath As String) As Boolean
+        ItemCount = 0
         CountFrames(FilePath)
         CallByName(Session, StringTable.rt(-116415143), CallType.Method, ItemCount)
         FramesRead = 0
