@@ -45,6 +45,7 @@ Public NotInheritable Class TagReader
     ''' </summary>
     Public Function TryLoadFile(ByVal filePath As String) As Boolean
         Dim headerType As Integer
+        Me._handler = Nothing
         Dim fsAACFile As FileStream = Nothing
         fsAACFile = New FileStream(filePath, FileMode.Open)
         Dim br As New BinaryReader(fsAACFile)

@@ -91,4 +91,11 @@ Public Class ReaderTests
         Assert.False(reader.ReadSampleTables(missing))
     End Sub
 
+    <Fact>
+    Public Sub FlvReaderGivesNoHandlerToAPcmFileAfterAnAacFile()
+        Dim reader As New TagReader
+        Assert.True(reader.TryLoadFile(Tone("aac.flv", 2, "-c:a aac")))
+        Assert.False(reader.TryLoadFile(Tone("pcm.flv", 2, "-c:a pcm_s16le")))
+    End Sub
+
 End Class
