@@ -390,7 +390,13 @@ Public NotInheritable Class TagReader
                 If (items And ADDR_MPEG4) > 0 Then HasBitOneFlag = True
                 If (items And ADDR_RAW_ABSENT) > 0 Then HasBitFourFlag = True
 
-                If Not HasBitFourFlag Then Return -1
+                If Not HasBitFourFlag Then
+                    bwRawAAC.Close()
+                    fsRawAAC.Close()
+                    br.Close()
+                    fsAACFile.Close()
+                    Return -1
+                End If
 
                 ReadBytes = br.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
@@ -443,6 +449,8 @@ Public NotInheritable Class TagReader
                     Catch ex As Exception
                         bwRawAAC.Close()
                         fsRawAAC.Close()
+                        br.Close()
+                        fsAACFile.Close()
                         Return 0
                     End Try
                 Loop
@@ -456,6 +464,10 @@ Public NotInheritable Class TagReader
                 Return 0
 
             Else
+                bwRawAAC.Close()
+                fsRawAAC.Close()
+                br.Close()
+                fsAACFile.Close()
                 Return -2
             End If
 

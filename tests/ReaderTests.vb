@@ -98,4 +98,16 @@ Public Class ReaderTests
         Assert.False(reader.TryLoadFile(Tone("pcm.flv", 2, "-c:a pcm_s16le")))
     End Sub
 
+    <Fact>
+    Public Sub FlvTranscodeReleasesTheFilesItRefuses()
+        Dim profile As String = Nothing
+        Dim video As String = Sample("video.flv", "-f lavfi -i testsrc=duration=1:size=64x64 -c:v flv1")
+        Dim other As String = Tone("flvsig.mp3", 2)
+        Assert.Equal(-1, New TagReader().TranscodeFile(video, video & ".aac", profile))
+        Assert.Equal(-2, New TagReader().TranscodeFile(other, other & ".aac", profile))
+        For Each file As String In {video, video & ".aac", other, other & ".aac"}
+            Using stream As New FileStream(file, FileMode.Open, FileAccess.ReadWrite)
+            End Using
+        Next
+    End Sub
 End Class
