@@ -305,9 +305,9 @@ Public NotInheritable Class TagReader
                         ' and its offset moves up by one to match.
                         If Left(CStr(Me._handler.Profile), 3) = StringTable.rt(-116414803) And BytesCounter > 0 Then
                             currentAACFrameSizeOffset += 1
-                            Dim data3() As Byte = New Byte(frameSize) {}
+                            Dim data3() As Byte = New Byte(frameSize - 2) {}
                             Array.Copy(data2, 1, data3, 0, frameSize - 1)
-                            If Me._handler.AddFrame(data3, frameSize, currentAACFrameSizeOffset) = False Then
+                            If Me._handler.AddFrame(data3, frameSize - 1, currentAACFrameSizeOffset) = False Then
                                 Return False
                             End If
                         ElseIf Me._handler.AddFrame(data2, frameSize, currentAACFrameSizeOffset) = False Then
