@@ -203,6 +203,9 @@ Public NotInheritable Class TagReader
 
                 br.Close()
                 fsAACFile.Close()
+            Else
+                br.Close()
+                fsAACFile.Close()
             End If
         Catch ex As Exception
             br.Close()
@@ -308,9 +311,13 @@ Public NotInheritable Class TagReader
                             Dim data3() As Byte = New Byte(frameSize - 2) {}
                             Array.Copy(data2, 1, data3, 0, frameSize - 1)
                             If Me._handler.AddFrame(data3, frameSize - 1, currentAACFrameSizeOffset) = False Then
+                                br.Close()
+                                fsAACFile.Close()
                                 Return False
                             End If
                         ElseIf Me._handler.AddFrame(data2, frameSize, currentAACFrameSizeOffset) = False Then
+                            br.Close()
+                            fsAACFile.Close()
                             Return False
                         End If
 
@@ -342,6 +349,8 @@ Public NotInheritable Class TagReader
                 Call Me._handler.FirstPass()
                 Return True
             Else
+                br.Close()
+                fsAACFile.Close()
                 Return False
             End If
         Catch ex As Exception
