@@ -146,8 +146,8 @@ Public NotInheritable Class ContainerReader
             reader.Close()
             stream.Close()
         Catch ex As Exception
-            reader.Close()
-            stream.Close()
+            If reader IsNot Nothing Then reader.Close()
+            If stream IsNot Nothing Then stream.Close()
             Return False
         End Try
 
@@ -225,8 +225,8 @@ Public NotInheritable Class ContainerReader
             reader.Close()
             stream.Close()
         Catch ex As Exception
-            reader.Close()
-            stream.Close()
+            If reader IsNot Nothing Then reader.Close()
+            If stream IsNot Nothing Then stream.Close()
             Return False
         End Try
 
@@ -389,7 +389,7 @@ Public NotInheritable Class ContainerReader
                     If atomSize - stcoRead > stream.Length - stream.Position Then
                         Throw New InvalidDataException()
                     End If
-                    ReDim SegmentOffsets(CInt(atomSize / 4))
+                    ReDim SegmentOffsets((atomSize - stcoRead) \ 4)
                     offsetIndex = 0
                     Do While stcoRead < atomSize
                         buffer = reader.ReadBytes(4)
@@ -451,8 +451,8 @@ Public NotInheritable Class ContainerReader
                 Return True
             End If
         Catch ex As Exception
-            reader.Close()
-            stream.Close()
+            If reader IsNot Nothing Then reader.Close()
+            If stream IsNot Nothing Then stream.Close()
             Return False
         End Try
 
@@ -484,7 +484,7 @@ Public NotInheritable Class ContainerReader
                 samplesPerChunk = MapValues(0)
                 sizeIndex = 0
 
-                For chunkIndex = 0 To SegmentOffsets.GetUpperBound(0) - 2
+                For chunkIndex = 0 To SegmentOffsets.GetUpperBound(0) - 1
                     consumed = SegmentOffsets(chunkIndex)
                     currentCount = samplesPerChunk
                     For mapIndex = 0 To MapKeys.GetUpperBound(0) - 1
@@ -508,13 +508,14 @@ Public NotInheritable Class ContainerReader
                 reader.Close()
                 stream.Close()
             Catch ex As Exception
-                reader.Close()
-                stream.Close()
+                If reader IsNot Nothing Then reader.Close()
+                If stream IsNot Nothing Then stream.Close()
             End Try
         End If
     End Sub
 
     Public Function Decode(ByVal FilePath As String) As Boolean
+        ItemCount = 0
         CountFrames(FilePath)
         CallByName(Session, StringTable.rt(-116415143), CallType.Method, ItemCount)
         FramesRead = 0
@@ -591,8 +592,8 @@ Public NotInheritable Class ContainerReader
                 stream.Close()
                 result = True
             Catch ex As Exception
-                reader.Close()
-                stream.Close()
+                If reader IsNot Nothing Then reader.Close()
+                If stream IsNot Nothing Then stream.Close()
                 result = False
             End Try
         Else
@@ -634,7 +635,7 @@ Public NotInheritable Class ContainerReader
                 samplesPerChunk = MapValues(0)
                 sizeIndex = 0
 
-                For chunkIndex = 0 To SegmentOffsets.GetUpperBound(0) - 2
+                For chunkIndex = 0 To SegmentOffsets.GetUpperBound(0) - 1
                     consumed = SegmentOffsets(chunkIndex)
                     currentCount = samplesPerChunk
                     For mapIndex = 0 To MapKeys.GetUpperBound(0) - 1
@@ -662,10 +663,10 @@ Public NotInheritable Class ContainerReader
                 sourceStream.Close()
                 result = 0
             Catch ex As Exception
-                writer.Close()
-                targetStream.Close()
-                reader.Close()
-                sourceStream.Close()
+                If writer IsNot Nothing Then writer.Close()
+                If targetStream IsNot Nothing Then targetStream.Close()
+                If reader IsNot Nothing Then reader.Close()
+                If sourceStream IsNot Nothing Then sourceStream.Close()
                 Return -1
             End Try
             Return result
@@ -687,9 +688,9 @@ Public NotInheritable Class ContainerReader
         header = AppSettings.RotateLeft(header, 2, 0)
         header = AppSettings.RotateLeft(header, 1, 1)
         header = AppSettings.RotateLeft(header, 2, 1)
-        header = AppSettings.RotateLeft(header, 4, 4)
+        header = AppSettings.RotateLeft(header, 4, ((ConfigByte1 And 7) << 1) Or (ConfigByte2 >> 7))
         header = AppSettings.RotateLeft(header, 1, 0)
-        header = AppSettings.RotateLeft(header, 3, 2)
+        header = AppSettings.RotateLeft(header, 3, (ConfigByte2 >> 3) And 7)
         header = AppSettings.RotateLeft(header, 1, 0)
         header = AppSettings.RotateLeft(header, 1, 0)
         header = AppSettings.RotateLeft(header, 1, 0)

@@ -45,6 +45,7 @@ Public NotInheritable Class TagReader
     ''' </summary>
     Public Function TryLoadFile(ByVal filePath As String) As Boolean
         Dim headerType As Integer
+        Me._handler = Nothing
         Dim fsAACFile As FileStream = Nothing
         fsAACFile = New FileStream(filePath, FileMode.Open)
         Dim br As New BinaryReader(fsAACFile)
@@ -202,6 +203,9 @@ Public NotInheritable Class TagReader
 
                 br.Close()
                 fsAACFile.Close()
+            Else
+                br.Close()
+                fsAACFile.Close()
             End If
         Catch ex As Exception
             br.Close()
@@ -304,12 +308,16 @@ Public NotInheritable Class TagReader
                         ' and its offset moves up by one to match.
                         If Left(CStr(Me._handler.Profile), 3) = StringTable.rt(-116414803) And BytesCounter > 0 Then
                             currentAACFrameSizeOffset += 1
-                            Dim data3() As Byte = New Byte(frameSize) {}
+                            Dim data3() As Byte = New Byte(frameSize - 2) {}
                             Array.Copy(data2, 1, data3, 0, frameSize - 1)
-                            If Me._handler.AddFrame(data3, frameSize, currentAACFrameSizeOffset) = False Then
+                            If Me._handler.AddFrame(data3, frameSize - 1, currentAACFrameSizeOffset) = False Then
+                                br.Close()
+                                fsAACFile.Close()
                                 Return False
                             End If
                         ElseIf Me._handler.AddFrame(data2, frameSize, currentAACFrameSizeOffset) = False Then
+                            br.Close()
+                            fsAACFile.Close()
                             Return False
                         End If
 
@@ -341,6 +349,8 @@ Public NotInheritable Class TagReader
                 Call Me._handler.FirstPass()
                 Return True
             Else
+                br.Close()
+                fsAACFile.Close()
                 Return False
             End If
         Catch ex As Exception
@@ -389,7 +399,13 @@ Public NotInheritable Class TagReader
                 If (items And ADDR_MPEG4) > 0 Then HasBitOneFlag = True
                 If (items And ADDR_RAW_ABSENT) > 0 Then HasBitFourFlag = True
 
-                If Not HasBitFourFlag Then Return -1
+                If Not HasBitFourFlag Then
+                    bwRawAAC.Close()
+                    fsRawAAC.Close()
+                    br.Close()
+                    fsAACFile.Close()
+                    Return -1
+                End If
 
                 ReadBytes = br.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
@@ -442,6 +458,8 @@ Public NotInheritable Class TagReader
                     Catch ex As Exception
                         bwRawAAC.Close()
                         fsRawAAC.Close()
+                        br.Close()
+                        fsAACFile.Close()
                         Return 0
                     End Try
                 Loop
@@ -455,6 +473,10 @@ Public NotInheritable Class TagReader
                 Return 0
 
             Else
+                bwRawAAC.Close()
+                fsRawAAC.Close()
+                br.Close()
+                fsAACFile.Close()
                 Return -2
             End If
 

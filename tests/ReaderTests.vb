@@ -142,4 +142,33 @@ Public Class ReaderTests
             Assert.Equal(CLng(sizes(i)), CLng(reader.audioFormat.Sizes(i + 1)))
         Next
     End Sub
+
+    <Fact>
+    Public Sub MissingMp4FileIsRefused()
+        Dim missing As String = Path.Combine(Work, "missing.m4a")
+        Dim reader As New ContainerReader
+        Assert.False(reader.CheckContainer(missing))
+        Assert.False(reader.FindSoundTrack(missing))
+        Assert.False(reader.ReadSampleTables(missing))
+    End Sub
+
+    <Fact>
+    Public Sub FlvReaderGivesNoHandlerToAPcmFileAfterAnAacFile()
+        Dim reader As New TagReader
+        Assert.True(reader.TryLoadFile(Tone("aac.flv", 2, "-c:a aac")))
+        Assert.False(reader.TryLoadFile(Tone("pcm.flv", 2, "-c:a pcm_s16le")))
+    End Sub
+
+    <Fact>
+    Public Sub FlvTranscodeReleasesTheFilesItRefuses()
+        Dim profile As String = Nothing
+        Dim video As String = Sample("video.flv", "-f lavfi -i testsrc=duration=1:size=64x64 -c:v flv1")
+        Dim other As String = Tone("flvsig.mp3", 2)
+        Assert.Equal(-1, New TagReader().TranscodeFile(video, video & ".aac", profile))
+        Assert.Equal(-2, New TagReader().TranscodeFile(other, other & ".aac", profile))
+        For Each file As String In {video, video & ".aac", other, other & ".aac"}
+            Using stream As New FileStream(file, FileMode.Open, FileAccess.ReadWrite)
+            End Using
+        Next
+    End Sub
 End Class
