@@ -416,9 +416,9 @@ Public NotInheritable Class ItemExtractor
             While inStream.Position < inStream.Length And sectorCount > 0
                 If inStream.Position + blockSize > inStream.Length Then
                     ' Only whole sectors are read at the tail. With 3,000,000 bytes left, 1464.84
-                    ' - 0.5 rounds to 1464 sectors and the last 1,728 bytes are not read.
-                    remaining = (inStream.Length - inStream.Position) / sectorSize - 0.5
-                    sectorCount = CLng(Math.Round(remaining))
+                    ' rounds down to 1464 sectors and the last 1,728 bytes are not read.
+                    remaining = (inStream.Length - inStream.Position) / sectorSize
+                    sectorCount = CLng(Math.Floor(remaining))
                     blockSize = sectorSize * sectorCount
                     buffer = br.ReadBytes(CInt(blockSize))
                 Else

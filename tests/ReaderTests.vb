@@ -81,4 +81,19 @@ Public Class ReaderTests
         Scan(cut, status)
         Assert.Equal(101, status)
     End Sub
+
+    <Fact>
+    Public Sub SectorStreamExportKeepsTheLastSector()
+        ' 112 kbit/s for one second gives seven 2048-byte sectors, an odd number, the last one audio.
+        Dim file As String = Tone("odd.vob", 1, "-ar 48000 -c:a mp2 -b:a 112k -f vob")
+        Dim bytes As Byte() = System.IO.File.ReadAllBytes(file)
+        Dim audioSectors As Integer = 0
+        For i As Integer = 0 To bytes.Length \ 2048 - 1
+            If bytes(i * 2048 + 17) = &HC0 AndAlso bytes(i * 2048 + 28) = 255 Then audioSectors += 1
+        Next
+        Dim extractor As New ItemExtractor
+        Assert.True(extractor.ScanFile(file))
+        Dim exported As String = extractor.SelectAndExport(file)
+        Assert.Equal(CLng(audioSectors) * (2048 - 29), New FileInfo(exported).Length)
+    End Sub
 End Class
