@@ -45,7 +45,7 @@ Public NotInheritable Class StreamAnalyzer
         Dim fs As FileStream
         Dim pos As Long = 0
         fs = Nothing
-        fs = New FileStream(infilename, FileMode.Open)
+        fs = New FileStream(infilename, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(fs)
         ReDim x(3)
         Dim retries As Long = 0
@@ -127,7 +127,7 @@ NextPosition:
         Dim pos As Long = 0
         count = 0
         fs = Nothing
-        fs = New FileStream(infilename, FileMode.Open)
+        fs = New FileStream(infilename, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(fs)
         ReDim x(3)
         Dim parser As mp3
@@ -189,7 +189,7 @@ NextPosition:
         pos = 0
         count = 0
         fs = Nothing
-        fs = New FileStream(infilename, FileMode.Open)
+        fs = New FileStream(infilename, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(fs)
         ReDim x(3)
         Try
@@ -299,7 +299,7 @@ Public NotInheritable Class ItemExtractor
         Dim sectorSize, sectorCount, blockIndex As Long
         Dim found As Boolean = False
         fs = Nothing
-        fs = New FileStream(fileName, FileMode.Open)
+        fs = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(fs)
         Dim blockSize As Long = 0
         sectorSize = 2048
@@ -393,7 +393,7 @@ Public NotInheritable Class ItemExtractor
         outStream = New FileStream(outFile, FileMode.Create)
         bw = New BinaryWriter(outStream)
         inStream = Nothing
-        inStream = New FileStream(fileName, FileMode.Open)
+        inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(inStream)
         Dim sectorSize, sectorCount, kiloBytes As Long
         Dim blockSize As Long = 0

@@ -83,7 +83,7 @@ Public Class ReaderTests
     End Sub
 
     <Fact>
-    Public Sub SectorStreamExportKeepsTheLastSector()
+    Public Sub SectorStreamExportReadsAFileInUseToItsLastSector()
         ' 112 kbit/s for one second gives seven 2048-byte sectors, an odd number, the last one audio.
         Dim file As String = Tone("odd.vob", 1, "-ar 48000 -c:a mp2 -b:a 112k -f vob")
         Dim bytes As Byte() = System.IO.File.ReadAllBytes(file)
@@ -92,8 +92,12 @@ Public Class ReaderTests
             If bytes(i * 2048 + 17) = &HC0 AndAlso bytes(i * 2048 + 28) = 255 Then audioSectors += 1
         Next
         Dim extractor As New ItemExtractor
-        Assert.True(extractor.ScanFile(file))
-        Dim exported As String = extractor.SelectAndExport(file)
+        Dim exported As String
+        ' Another reader holds the file open and lets only readers in.
+        Using inUse As New FileStream(file, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.True(extractor.ScanFile(file))
+            exported = extractor.SelectAndExport(file)
+        End Using
         Assert.Equal(CLng(audioSectors) * (2048 - 29), New FileInfo(exported).Length)
     End Sub
 End Class
