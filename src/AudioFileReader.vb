@@ -26,7 +26,7 @@ Public NotInheritable Class AudioFileReader
         Dim FS As IO.FileStream = Nothing
         ' Opening happens before the Try, so a missing or locked file raises to the caller instead
         ' of returning False.
-        FS = New IO.FileStream(FileName, IO.FileMode.Open)
+        FS = New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
         Dim BR As New IO.BinaryReader(FS)
         Dim Bytes(3) As Byte
 
@@ -103,7 +103,7 @@ Public NotInheritable Class AudioFileReader
 
 
         Dim FS As IO.FileStream = Nothing
-        FS = New IO.FileStream(FileName, IO.FileMode.Open)
+        FS = New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
         Dim BR As New IO.BinaryReader(FS)
         Dim Bytes(3) As Byte
 
@@ -118,10 +118,10 @@ Public NotInheritable Class AudioFileReader
 
                 Data = BR.ReadBytes(Decoder.GetListCount)
 
-                Decoder.AddChunks(Data, Decoder.GetListCount, FS.Position - Decoder.GetListCount)
+                Decoder.AddChunks(Data, Data.Length, FS.Position - Data.Length)
 
                 If AppSettings.IsLoaded Then
-                    Throw New Exception("chap: " & ChunkCounter & "   start: " & CLng(Math.Abs(FS.Position - Decoder.GetListCount)))
+                    Throw New Exception("chap: " & ChunkCounter & "   start: " & CLng(Math.Abs(FS.Position - Data.Length)))
                 End If
 
                 ' Holds the 1-based block count: 300000 bytes in 131072-byte blocks gives 3.
