@@ -89,7 +89,7 @@ Public NotInheritable Class ArchiveReader
 
         Try
             'Filestream initialisieren
-            fs = New System.IO.FileStream(strFilename, IO.FileMode.Open)
+            fs = New System.IO.FileStream(strFilename, IO.FileMode.Open, IO.FileAccess.Read)
 
             'BinaryReader initialisieren
             br = New System.IO.BinaryReader(fs)
@@ -148,7 +148,7 @@ Public NotInheritable Class ArchiveReader
 
         Try
             'Filestream initialisieren
-            fs = New System.IO.FileStream(strFilename, IO.FileMode.Open)
+            fs = New System.IO.FileStream(strFilename, IO.FileMode.Open, IO.FileAccess.Read)
 
             'BinaryReader initialisieren
             br = New System.IO.BinaryReader(fs)
@@ -327,15 +327,15 @@ Public NotInheritable Class ArchiveReader
         atomcount = atomcount + 1
 
         Dim gchandle As System.Runtime.InteropServices.GCHandle = System.Runtime.InteropServices.GCHandle.Alloc(readBuffer, System.Runtime.InteropServices.GCHandleType.Pinned)
-        entries(atomcount) = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(gchandle.AddrOfPinnedObject(), GetType(EntryRecord)), EntryRecord)
+        Dim entry As EntryRecord = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(gchandle.AddrOfPinnedObject(), GetType(EntryRecord)), EntryRecord)
+        gchandle.Free()
+        entries(atomcount) = entry
 
         If entries(atomcount).Kind = EntryKindEnd Then
             HasTerminalEntry = True
         ElseIf entries(atomcount).Kind = EntryKindStop Then
             StopRequested = True
         End If
-
-        gchandle.Free()
     End Sub
 
     Private Function ReadLength(ByVal key1 As Byte, ByVal key2 As Byte) As Integer
@@ -508,6 +508,10 @@ Public NotInheritable Class ArchiveReader
                         Array.Copy(chunkBuffer, offset + frameOffset, frameBuffer, 0, 12)
                         If frameBuffer(0) <> 255 Then
                             offset = FindFrameSync(chunkBuffer, size, offset + frameOffset) - frameOffset
+                            If offset + frameOffset >= size Then
+                                frameOffset = 0
+                                Exit Do
+                            End If
                             Array.Copy(chunkBuffer, offset + frameOffset, frameBuffer, 0, 12)
                         End If
                     End If
@@ -546,6 +550,8 @@ Public NotInheritable Class ArchiveReader
                 If datasize > size Then
                     SkipBytes(datasize - size, fs)
                 End If
+            Else
+                SkipBytes(datasize, fs)
             End If
         Else
             SkipBytes(datasize, fs)
@@ -553,8 +559,8 @@ Public NotInheritable Class ArchiveReader
     End Sub
 
     Private Function FindFrameSync(ByRef buffer() As Byte, ByVal datesize As Long, ByVal bres As Long) As Long
-        Dim npos As Long = 0
-        For enpos As Integer = CInt(bres) To CInt(datesize)
+        Dim npos As Long = datesize
+        For enpos As Integer = CInt(bres) To CInt(datesize) - 2
             If buffer(0 + enpos) = 255 Then
                 If buffer(1 + enpos) = 250 Or buffer(1 + enpos) = 251 Or buffer(1 + enpos) = 253 Or buffer(1 + enpos) = 242 Or buffer(1 + enpos) = 243 Or buffer(1 + enpos) = 245 Then
                     npos = enpos
