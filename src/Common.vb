@@ -45,7 +45,7 @@ Public NotInheritable Class StreamAnalyzer
         Dim fs As FileStream
         Dim pos As Long = 0
         fs = Nothing
-        fs = New FileStream(infilename, FileMode.Open)
+        fs = New FileStream(infilename, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(fs)
         ReDim x(3)
         Dim retries As Long = 0
@@ -127,7 +127,7 @@ NextPosition:
         Dim pos As Long = 0
         count = 0
         fs = Nothing
-        fs = New FileStream(infilename, FileMode.Open)
+        fs = New FileStream(infilename, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(fs)
         ReDim x(3)
         Dim parser As mp3
@@ -189,7 +189,7 @@ NextPosition:
         pos = 0
         count = 0
         fs = Nothing
-        fs = New FileStream(infilename, FileMode.Open)
+        fs = New FileStream(infilename, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(fs)
         ReDim x(3)
         Try
@@ -299,7 +299,7 @@ Public NotInheritable Class ItemExtractor
         Dim sectorSize, sectorCount, blockIndex As Long
         Dim found As Boolean = False
         fs = Nothing
-        fs = New FileStream(fileName, FileMode.Open)
+        fs = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(fs)
         Dim blockSize As Long = 0
         sectorSize = 2048
@@ -393,7 +393,7 @@ Public NotInheritable Class ItemExtractor
         outStream = New FileStream(outFile, FileMode.Create)
         bw = New BinaryWriter(outStream)
         inStream = Nothing
-        inStream = New FileStream(fileName, FileMode.Open)
+        inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(inStream)
         Dim sectorSize, sectorCount, kiloBytes As Long
         Dim blockSize As Long = 0
@@ -416,9 +416,9 @@ Public NotInheritable Class ItemExtractor
             While inStream.Position < inStream.Length And sectorCount > 0
                 If inStream.Position + blockSize > inStream.Length Then
                     ' Only whole sectors are read at the tail. With 3,000,000 bytes left, 1464.84
-                    ' - 0.5 rounds to 1464 sectors and the last 1,728 bytes are not read.
-                    remaining = (inStream.Length - inStream.Position) / sectorSize - 0.5
-                    sectorCount = CLng(Math.Round(remaining))
+                    ' rounds down to 1464 sectors and the last 1,728 bytes are not read.
+                    remaining = (inStream.Length - inStream.Position) / sectorSize
+                    sectorCount = CLng(Math.Floor(remaining))
                     blockSize = sectorSize * sectorCount
                     buffer = br.ReadBytes(CInt(blockSize))
                 Else
