@@ -264,8 +264,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
             dis.Close()
             sourceAAC.Close()
         Catch ex As Exception
-            dis.Close()
-            sourceAAC.Close()
+            If dis IsNot Nothing Then dis.Close()
+            If sourceAAC IsNot Nothing Then sourceAAC.Close()
             Return False
         End Try
         Return False
@@ -426,7 +426,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     If CLng(size) - ATOM_PREAMBLE_SIZE * 2 > sourceAAC.Length - sourceAAC.Position Then
                         Throw New IO.InvalidDataException("Invalid stco size")
                     End If
-                    ReDim listChunksAddress(CInt(size / 4))
+                    ReDim listChunksAddress((size - ATOM_PREAMBLE_SIZE * 2) \ 4 - 1)
                     Dim X As Integer = 0
                     While stcoSize < size
                         word = dis.ReadBytes(4)
@@ -482,8 +482,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                 Return True
             End If
         Catch ex As Exception
-            dis.Close()
-            sourceAAC.Close()
+            If dis IsNot Nothing Then dis.Close()
+            If sourceAAC IsNot Nothing Then sourceAAC.Close()
             Return False
         End Try
         Return False
@@ -507,7 +507,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     Dim X As Integer = 0
                     Dim samplesCount As Integer = listChunkSize(0)
                     Dim currentSample As Integer = 0
-                    For X = 0 To listChunksAddress.GetUpperBound(0) - 2
+                    For X = 0 To listChunksAddress.GetUpperBound(0)
                         addy = listChunksAddress(X)
                         Dim xSamplesCount As Integer = samplesCount
                         For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
@@ -532,8 +532,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     dis.Close()
                     sourceAAC.Close()
                 Catch ex As Exception
-                    dis.Close()
-                    sourceAAC.Close()
+                    If dis IsNot Nothing Then dis.Close()
+                    If sourceAAC IsNot Nothing Then sourceAAC.Close()
                 End Try
             End If
         End If
@@ -610,8 +610,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     sourceAAC.Close()
                     Return True
                 Catch ex As Exception
-                    dis.Close()
-                    sourceAAC.Close()
+                    If dis IsNot Nothing Then dis.Close()
+                    If sourceAAC IsNot Nothing Then sourceAAC.Close()
                     Return False
                 End Try
             Else
@@ -660,7 +660,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
             Dim X As Integer = 0
             Dim samplesCount As Integer = listChunkSize(0)
             Dim currentSample As Integer = 0
-            For X = 0 To listChunksAddress.GetUpperBound(0) - 2
+            For X = 0 To listChunksAddress.GetUpperBound(0)
                 addy = listChunksAddress(X)
                 Dim xSamplesCount As Integer = samplesCount
                 For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
@@ -715,11 +715,11 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
         '2-bit profile, 1 is Low Complexity
         data = AppSettings.RotateLeft(data, 2, 1)
         '4-bit sampling frequency index
-        data = AppSettings.RotateLeft(data, 4, 4)
+        data = AppSettings.RotateLeft(data, 4, ((byteSpecificFormat1 And 7) << 1) Or (byteSpecificFormat2 >> 7))
         'private bit, always 0
         data = AppSettings.RotateLeft(data, 1, 0)
         '3-bit channel configuration
-        data = AppSettings.RotateLeft(data, 3, 2)
+        data = AppSettings.RotateLeft(data, 3, (byteSpecificFormat2 >> 3) And 7)
         'original/copy, always zero
         data = AppSettings.RotateLeft(data, 1, 0)
         'home, always zero
@@ -743,7 +743,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
             inDos.Write(dataArray, 1, 7)
             inDos.Write(chunk, 0, lengthLen)
         Catch e As IO.IOException
-
+            Throw
         End Try
     End Sub
 End Class
