@@ -155,20 +155,20 @@ Public NotInheritable Class ac3
             'calculated bitrate
             Me.BitrateSum = Me.BitrateSum + Me.Bitrate
             If Me.tDataIndex > 0 Then
-                Me.Bitrate = Me.BitrateSum / Me.tDataIndex
+                Me.Bitrate = Me.BitrateSum / (Me.tDataIndex + 1)
             End If
 
             Me.TotalBytes = Me.TotalBytes + DataSize
 
-            ' There is no bound check. Past index Capacity the store throws, the exception is
-            ' swallowed, and the caller is not told.
+            ' There is no bound check. Past index Capacity the store throws, and the exception
+            ' goes on to the caller.
             Me.Positions(Me.tDataIndex) = SourcePosition
             Me.Sizes(Me.tDataIndex) = DataSize
             Me.Levels(Me.tDataIndex) = Me.FrameLevel
 
             ' At 448 kbit/s, 5,600,000 bytes give 100,000 ms in Times and 100 here, which is
-            ' seconds. If Bitrate is 0, the Int64 conversion throws and the exception is
-            ' swallowed.
+            ' seconds. If Bitrate is 0, the Int64 conversion throws and the exception goes on to
+            ' the caller.
             Me.DurationMs = (Me.TotalBytes) / (Me.Bitrate / 8) / 1000
 
             Me.Times(Me.tDataIndex) = (Me.TotalBytes) / (Me.Bitrate / 8)
@@ -184,6 +184,7 @@ Public NotInheritable Class ac3
             End If
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 End Class

@@ -250,7 +250,7 @@ Public NotInheritable Class mp3
                 If Me.tDataIndex > 0 Then
                     ' From the second frame on, Bitrate is replaced by the averaged value, and the
                     ' timings below use that value.
-                    Me.Bitrate = Me.BitrateSum / Me.tDataIndex
+                    Me.Bitrate = Me.BitrateSum / (Me.tDataIndex + 1)
                 End If
                 Me.TotalBytes = Me.TotalBytes + DataSize
                 ' Slots run from 0 to Capacity. A frame past that throws, and the call returns
