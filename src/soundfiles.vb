@@ -95,6 +95,8 @@ Partial Public Class soundfiles
         Dim tmpBaac As Boolean = True
         Dim sbw As System.IO.BinaryWriter
         Dim fsout As System.IO.FileStream
+        ' The conversion's own source stream: playback opens and closes the field of this name.
+        Dim fsWAV As System.IO.FileStream
         Dim Buf() As Byte
 
         Dim tmpvalout As Integer
@@ -212,7 +214,7 @@ Partial Public Class soundfiles
                     sbw.Write(Buf, 1, 7)
                 End If
 
-                If myDemuxer.demuxer.GetSample(xloop) > myByteArray.GetLength(0) Then
+                If myDemuxer.demuxer.GetSample(xloop) >= myByteArray.GetLength(0) Then
                     If myDemuxer.layer() = ".aac" Then
                         tmpvalout = myDemuxer.demuxer.GetSample(xloop) + 1
                     Else
@@ -236,8 +238,9 @@ Partial Public Class soundfiles
                 sbw.Write(myByteArray, 0, outsize)
 
                 ' Extraction progress in percent. Example: start 0, end 200, frame 50 gives 25.
+                ' Markers on one frame give 100.
                 tmpposition = xloop - xStartSample
-                tmpposition = tmpposition / (xEndSample - xStartSample)
+                If xEndSample > xStartSample Then tmpposition = tmpposition / (xEndSample - xStartSample) Else tmpposition = 1
                 tmpposition = tmpposition * 100
 
                 ConverterCurValue = CLng(Math.Round(tmpposition))
