@@ -113,15 +113,11 @@ Public NotInheritable Class wav
             Me.DataBytes = Me.DataBytes + DataSize
             Me.Positions(Me.tDataIndex) = SourcePosition
             Me.Sizes(Me.tDataIndex) = DataSize
-            ' The peak stored here comes from the previous block, because PeakLevel is only
-            ' recomputed below. The first entry holds 0.
-            Me.Peaks(Me.tDataIndex) = Me.PeakLevel
 
             Dim tSeconds As Double = Me.DataBytes
             tSeconds /= (Me.SampleRate * Me.ChannelCount * Me.BitsPerSample) / 8
             Me.DurationMs = (Me.DataBytes / (Me.SampleRate * Me.ChannelCount * Me.BitsPerSample / 8))
             Me.Times(Me.tDataIndex) = tSeconds * 1000
-            Me.tDataIndex = Me.tDataIndex + 1
 
             'Peak level of the block
             Me.PeakLevel = 0
@@ -141,6 +137,9 @@ Public NotInheritable Class wav
                 End If
                 c = c + 4 * Me.ChannelCount
             End While
+            ' The peak of this block, stored once it is known.
+            Me.Peaks(Me.tDataIndex) = Me.PeakLevel
+            Me.tDataIndex = Me.tDataIndex + 1
 
             bReturn = True
         Catch ex As Exception
