@@ -180,4 +180,55 @@ Public Class ConversionTests
             Close(form)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Mp4ToAdtsKeepsEveryFrameAndTheStreamRateAndChannels()
+        Dim m4a As String = Tone("adts48.m4a", 5, "-ar 48000 -ac 1 -c:a aac")
+        Dim output As String = Path.Combine(Work, "adts48.aac")
+        Assert.Equal(0, New Mp4Demuxer().convert(m4a, output))
+        Assert.Equal("48000" & vbLf & "1", Probe(output, "stream=sample_rate,channels"))
+        Assert.Equal(Probe(m4a, "stream=nb_frames"), Probe(output, "stream=nb_read_packets -count_packets"))
+    End Sub
+
+    <Fact>
+    Public Sub MarkersOnOneFrameConvertThatFrame()
+        Dim form As MainForm = Open()
+        Try
+            Dim row As ListViewItem = AddCopy(form, Tone("oneframe.m4a", 4, "-c:a aac"))
+            Dim output As String = ConvertRow(form, row, ".aac", 2, 2)
+            ' One ADTS header and the frame (its table size counts one byte more).
+            Dim sf As soundfiles = AppSettings.FileList(row.Index)
+            Assert.Equal(6 + sf.myDemuxer.demuxer.GetSample(sf.xStartSample), New FileInfo(output).Length)
+        Finally
+            Close(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PlayingDuringAConversionLeavesItsSourceStreamAlone()
+        Dim form As MainForm = Open()
+        Try
+            form.ComboFormat.SelectedIndex = 2
+            Dim row As ListViewItem = AddCopy(form, Tone("playconv.m4a", 300, "-c:a aac"))
+            Dim sf As soundfiles = AppSettings.FileList(row.Index)
+            row.Selected = True
+            Assert.True(WaitFor(Function() form.AddButton.Enabled, 30))
+            sf.mCurrentPosPlayer = 1
+            sf.setStartToCurrentPos()
+            sf.mCurrentPosPlayer = 299
+            sf.setEndToCurrentPos()
+            form.MenuLicense.PerformClick()
+            Assert.True(WaitFor(Function() sf.ConverterCurValue >= 1))
+            sf.PLayMusicParameter(0, 0, False)
+            sf.PlayMusic()
+            Assert.True(WaitFor(Function() sf.isPLaying(), 10))
+            Assert.True(sf.mCONVERTING)
+            Assert.True(WaitFor(Function() form.ButtonConvert.Visible AndAlso Not sf.mCONVERTING, 120))
+            sf.stopPlay()
+            Assert.True(WaitFor(Function() form.AddButton.Enabled AndAlso Not sf.isPLaying(), 5))
+            Assert.InRange(Val(Probe(Path.ChangeExtension(sf.FileName, ".wav"), "format=duration")), 297, 299)
+        Finally
+            Close(form)
+        End Try
+    End Sub
 End Class

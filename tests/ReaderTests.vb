@@ -81,4 +81,21 @@ Public Class ReaderTests
         Scan(cut, status)
         Assert.Equal(101, status)
     End Sub
+
+    <Fact>
+    Public Sub FrameTimesFollowTheStreamBitrateFromTheSecondFrame()
+        ' Two frames of 1152 samples (MP3) last 52 ms at 44.1 kHz, two of 1536 (AC-3) 70 ms.
+        Dim status As Long
+        Dim mp3 As soundfiles = Scan(Tone("t128.mp3", 5, "-b:a 128k"), status)
+        Assert.InRange(CLng(mp3.myDemuxer.demuxer.seekMSecFrames(1)), 51, 53)
+        Dim ac3 As soundfiles = Scan(Tone("surround.ac3", 5, "-ac 6 -c:a ac3 -b:a 448k"), status)
+        Assert.InRange(CLng(ac3.myDemuxer.demuxer.seekMSecFrames(1)), 69, 71)
+    End Sub
+
+    <Fact>
+    Public Sub Mp4TrackReadersAnswerFalseForAMissingFile()
+        Dim missing As String = Path.Combine(Work, "missing.m4a")
+        Assert.False(New Mp4Demuxer().getAudioTrakInfo(missing))
+        Assert.False(New Mp4Demuxer().fillAudioTrakInfo(missing))
+    End Sub
 End Class
