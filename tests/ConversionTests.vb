@@ -194,6 +194,7 @@ Public Class ConversionTests
     Public Sub MarkersOnOneFrameConvertThatFrame()
         Dim form As MainForm = Open()
         Try
+            form.ComboFormat.SelectedIndex = 0
             Dim row As ListViewItem = AddCopy(form, Tone("oneframe.m4a", 4, "-c:a aac"))
             Dim output As String = ConvertRow(form, row, ".aac", 2, 2)
             ' One ADTS header and the frame (its table size counts one byte more).
