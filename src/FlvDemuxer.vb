@@ -391,6 +391,8 @@ Public Class FlvDemuxer
 
             End If
 
+            breader.Close()
+            fstreamIN.Close()
             Return False
         Catch ex As Exception
             breader.Close()
@@ -541,6 +543,10 @@ Public Class FlvDemuxer
                 breader.Close()
                 fstreamIN.Close()
             Else
+                bwriter.Close()
+                fstreamOUT.Close()
+                breader.Close()
+                fstreamIN.Close()
                 Return -2
             End If
 

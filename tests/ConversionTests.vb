@@ -185,8 +185,11 @@ Public Class ConversionTests
     Public Sub FlvWithoutAudioLeavesNoFileOpen()
         Dim file As String = Sample("noaudio.flv", "-f lavfi -i testsrc=size=64x48:rate=5 -t 1 -c:v flv1")
         Dim output As String = Path.Combine(Work, "video-out.aac")
+        Dim other As String = Tone("notflv.mp3", 1)
+        Dim otherOutput As String = Path.Combine(Work, "notflv-out.aac")
         Assert.Equal(-1, New FlvDemuxer().convert(file, output, ""))
-        For Each used As String In {file, output}
+        Assert.Equal(-2, New FlvDemuxer().convert(other, otherOutput, ""))
+        For Each used As String In {file, output, other, otherOutput}
             IO.File.Open(used, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
         Next
     End Sub
