@@ -150,6 +150,8 @@ Public Class ReaderTests
         Assert.False(reader.CheckContainer(missing))
         Assert.False(reader.FindSoundTrack(missing))
         Assert.False(reader.ReadSampleTables(missing))
+        Assert.False(New Mp4Demuxer().getAudioTrakInfo(missing))
+        Assert.False(New Mp4Demuxer().fillAudioTrakInfo(missing))
     End Sub
 
     <Fact>
@@ -199,12 +201,5 @@ Public Class ReaderTests
         Assert.InRange(CLng(mp3.myDemuxer.demuxer.seekMSecFrames(1)), 51, 53)
         Dim ac3 As soundfiles = Scan(Tone("surround.ac3", 5, "-ac 6 -c:a ac3 -b:a 448k"), status)
         Assert.InRange(CLng(ac3.myDemuxer.demuxer.seekMSecFrames(1)), 69, 71)
-    End Sub
-
-    <Fact>
-    Public Sub Mp4TrackReadersAnswerFalseForAMissingFile()
-        Dim missing As String = Path.Combine(Work, "missing.m4a")
-        Assert.False(New Mp4Demuxer().getAudioTrakInfo(missing))
-        Assert.False(New Mp4Demuxer().fillAudioTrakInfo(missing))
     End Sub
 End Class
