@@ -435,7 +435,7 @@ continue_running:
         If value <> String.Empty Then
             UiText.LoadLines(value)
         Else
-            My.Forms.apy.ShowDialog()
+            My.Forms.FirstLanguage.ShowDialog()
             GoTo continue_running
         End If
 

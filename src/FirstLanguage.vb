@@ -2,7 +2,7 @@
 ''' The language choice dialog of the first start: lists the interface text files that the program
 ''' ships and stores the chosen one under "InputPath".
 ''' </summary>
-Public Class apy
+Public Class FirstLanguage
     Inherits Form
 
     Private WithEvents LanguageList As New ListBox With {.Dock = DockStyle.Fill}
