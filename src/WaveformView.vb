@@ -38,8 +38,8 @@ Public NotInheritable Class WaveformView
     Private eExistingScaling As Boolean = False
 
 
-    Private myFileName As String
-    Private myFileSize As Double
+    Private myTimeText As String
+    Private myTimeSeconds As Double
 
     Private ebAutoLoadPosition As Long
     Private myController As Object
@@ -103,21 +103,21 @@ Public NotInheritable Class WaveformView
         End Try
     End Sub
     ''' <summary>
-    ''' myFileSize is what Timer_Tick passes to DrawWaveform as the playhead value.
+    ''' myTimeSeconds is what Timer_Tick passes to DrawPlayhead as the playhead value.
     ''' </summary>
-    Public Sub SetLabel(ByVal pFileName As String, ByVal pSizeMB As Double)
-        myFileName = pFileName
-        myFileSize = pSizeMB
+    Public Sub SetLabel(ByVal pTimeText As String, ByVal pSeconds As Double)
+        myTimeText = pTimeText
+        myTimeSeconds = pSeconds
     End Sub
     Public Sub SetPosition(ByVal pPosition As Integer)
         eLastProg = pPosition
     End Sub
 
     ''' <summary>
-    ''' Shows pFileName centred on a white strip in place of a waveform. ImgBackup becomes an empty
+    ''' Shows pMessage centred on a white strip in place of a waveform. ImgBackup becomes an empty
     ''' bitmap, so a later DrawOverlay shades a blank strip.
     ''' </summary>
-    Public Sub RenderMessage(ByVal pFileName As String, ByVal pWidthPx As Long)
+    Public Sub RenderMessage(ByVal pMessage As String, ByVal pWidthPx As Long)
 
         Try
 
@@ -138,9 +138,9 @@ Public NotInheritable Class WaveformView
             OGraphics.Clear(Color.White)
 
             Dim TextDims As New SizeF
-            TextDims = OGraphics.MeasureString(pFileName, fText)
+            TextDims = OGraphics.MeasureString(pMessage, fText)
 
-            OGraphics.DrawString(pFileName, fText, Brushes.Chocolate, Me.Width / 2 - TextDims.Width / 2, Me.Height / 2 - TextDims.Height / 2)
+            OGraphics.DrawString(pMessage, fText, Brushes.Chocolate, Me.Width / 2 - TextDims.Width / 2, Me.Height / 2 - TextDims.Height / 2)
 
             Me.picContain.Image = CType(BitmapDisp, Image)
 
@@ -274,7 +274,7 @@ Public NotInheritable Class WaveformView
 
     End Sub
 
-    Public Sub DrawWaveform(ByVal pText As String, ByVal pPercent As Double)
+    Public Sub DrawPlayhead(ByVal pText As String, ByVal pSeconds As Double)
         Dim GOImages As Object
         Dim position As New PointF
         Dim bThePos As Point
@@ -298,9 +298,9 @@ Public NotInheritable Class WaveformView
 
             For ebIndex As Integer = 0 To ExtUnknown.GetLength(0) - 1
 
-                ' The playhead is the first column whose time / 1000 reaches pPercent. Only that
+                ' The playhead is the first column whose time / 1000 reaches pSeconds. Only that
                 ' column is drawn, then the loop exits.
-                If ExtUnknown(ebIndex) / 1000 >= pPercent Then
+                If ExtUnknown(ebIndex) / 1000 >= pSeconds Then
 
                     TextDims = New SizeF
                     TextDims = GOImages.MeasureString(pText, f1)
@@ -702,14 +702,14 @@ DrawSamples:
 
             Me.picContain.Image = CType(ImgBackup, Image)
 
-            ' The overlay (shading and handles) is drawn first, so that DrawWaveform can put the
+            ' The overlay (shading and handles) is drawn first, so that DrawPlayhead can put the
             ' playhead and its time on top of it.
             DrawOverlay(True)
 
             System.Threading.Thread.Sleep(100)
 
             eExistingDrawing = False
-            DrawWaveform(myFileName, myFileSize)
+            DrawPlayhead(myTimeText, myTimeSeconds)
             Exit Sub
 
         Catch ex As Exception
@@ -909,7 +909,7 @@ DrawSamples:
 
 
             If AppSettings.MainInstance.isPlaying() Then
-                DrawWaveform(myFileName, myFileSize)
+                DrawPlayhead(myTimeText, myTimeSeconds)
                 System.GC.Collect()
             End If
 
@@ -918,7 +918,7 @@ DrawSamples:
         End Try
     End Sub
     ''' <summary>
-    ''' Suspends auto-scroll in DrawWaveform for peLen milliseconds from now.
+    ''' Suspends auto-scroll in DrawPlayhead for peLen milliseconds from now.
     ''' </summary>
     Public Sub StartHold(ByVal peLen As Long)
         ebNow = Now
@@ -968,7 +968,7 @@ DrawSamples:
 
             ' The handles are drawn again at their new columns, with the playhead on top.
             DrawOverlay(True)
-            DrawWaveform(myFileName, myFileSize)
+            DrawPlayhead(myTimeText, myTimeSeconds)
 
         Catch ex As Exception
 

@@ -1026,7 +1026,7 @@ Partial Public Class soundfiles
             If Not mOut Is Nothing Then
                 mOut.DrawOverlay(True)
                 ' After a stop the head shows where the next play starts.
-                If _mStopped Then mOut.DrawWaveform("Play", mCurrentPosPlayer)
+                If _mStopped Then mOut.DrawPlayhead("Play", mCurrentPosPlayer)
             End If
             Bass.BASS_Stop()
             mPlaying = False
@@ -1061,7 +1061,7 @@ Partial Public Class soundfiles
         mCurrentPosPlayer = myDemuxer.demuxer.seekMSecFrames(xStartSample) / 1000
 
         If Not mOut Is Nothing Then
-            mOut.DrawWaveform("Play", mCurrentPosPlayer)
+            mOut.DrawPlayhead("Play", mCurrentPosPlayer)
         End If
     End Sub
     ''' <summary>
