@@ -29,7 +29,7 @@ Public NotInheritable Class WaveformView
     Private eLastPosition As Long = 0
 
     Private ExtLen() As Integer
-    Private ExtUnknown() As Long
+    Private ExtTimes() As Long
     Private pPos() As Point
 
     Private eExistingDrawing As Boolean = False
@@ -41,7 +41,7 @@ Public NotInheritable Class WaveformView
     Private myTimeText As String
     Private myTimeSeconds As Double
 
-    Private ebAutoLoadPosition As Long
+    Private myContainerWidth As Long
     Private myController As Object
     Private eLGlbShift As Boolean = False
     Private eExistingDragging As Boolean = False
@@ -296,11 +296,11 @@ Public NotInheritable Class WaveformView
             position.X = 0 : position.Y = 0
             GOImages.DrawImage(Img3, position)
 
-            For ebIndex As Integer = 0 To ExtUnknown.GetLength(0) - 1
+            For ebIndex As Integer = 0 To ExtTimes.GetLength(0) - 1
 
                 ' The playhead is the first column whose time / 1000 reaches pSeconds. Only that
                 ' column is drawn, then the loop exits.
-                If ExtUnknown(ebIndex) / 1000 >= pSeconds Then
+                If ExtTimes(ebIndex) / 1000 >= pSeconds Then
 
                     TextDims = New SizeF
                     TextDims = GOImages.MeasureString(pText, f1)
@@ -309,14 +309,14 @@ Public NotInheritable Class WaveformView
                         If AppSettings.MainInstance IsNot Nothing Then
                             ' Auto-scroll is skipped while a StartHold period is running. Past
                             ' that, it shifts the control left so the playhead column sits near
-                            ' ebAutoLoadPosition - 50.
-                            If ebIndex > ebAutoLoadPosition Then
-                                If Me.Left + ebIndex > ebAutoLoadPosition - 50 Then
-                                    Dim difference As Long = CLng(Me.Left + ebIndex - ebAutoLoadPosition - 50)
-                                    If difference < 0 Then difference = CLng(difference * -1)
+                            ' myContainerWidth - 50.
+                            If ebIndex > myContainerWidth Then
+                                If Me.Left + ebIndex > myContainerWidth - 50 Then
+                                    Dim difference As Long = Me.Left + ebIndex - myContainerWidth - 50
+                                    If difference < 0 Then difference = difference * -1
                                     Dim i As Integer = 1
                                     Dim targetPosition As Long
-                                    targetPosition = CLng(ebIndex * -1 + ebAutoLoadPosition - 50)
+                                    targetPosition = ebIndex * -1 + myContainerWidth - 50
                                     targetPosition = targetPosition + difference
                                     ' The step size grows with the distance so long jumps take few
                                     ' redraws. A difference of 1200 moves in steps of 60, which is
@@ -341,7 +341,7 @@ Public NotInheritable Class WaveformView
                                             i = i + 8
                                         Loop
                                     Else
-                                        Me.Invoke(New MoveLeftDelegate(AddressOf SetLeft), CLng(ebIndex * -1 + ebAutoLoadPosition - 50))
+                                        Me.Invoke(New MoveLeftDelegate(AddressOf SetLeft), ebIndex * -1 + myContainerWidth - 50)
                                     End If
                                 End If
                             End If
@@ -400,59 +400,59 @@ Public NotInheritable Class WaveformView
 
     End Function
 
-    Public Sub LoadWaveform(ByVal eController As Object, ByVal pTimeInSeconds As Long, ByVal pLength_MS As Long)
+    Public Sub LoadWaveform(ByVal eController As Object, ByVal pMaxColumns As Long, ByVal pContainerWidth As Long)
         Try
 
-            Dim blogScalar() As Double
+            Dim heights() As Double
             Dim i As Integer
             Dim maximum As Double
             Dim pValue As Long
 
-            ebAutoLoadPosition = pLength_MS
+            myContainerWidth = pContainerWidth
 
             myController = eController
 
             eExistingDrawing = True
 
             ' Caps the target number of columns at 32767.
-            If pTimeInSeconds > 32767 Then pTimeInSeconds = 32767
-            Dim pTargetLen As Long = pTimeInSeconds
+            If pMaxColumns > 32767 Then pMaxColumns = 32767
+            Dim pTargetLen As Long = pMaxColumns
 
             ReDim ExtLen(myController.myWaveform.Peaks.GetLength(0) - 1)
-            ReDim ExtUnknown(myController.myWaveform.Peaks.GetLength(0) - 1)
+            ReDim ExtTimes(myController.myWaveform.Peaks.GetLength(0) - 1)
 
             Dim samplesPerPixel As Double = 1
-            Dim byteLengthInBytes As Long = myController.myWaveform.Peaks.GetLength(0) - 1
+            Dim peakUpperBound As Long = myController.myWaveform.Peaks.GetLength(0) - 1
 
             ' With more peaks than target columns, the peaks are resampled. Column i reads index i
             ' * samplesPerPixel. For example, 100000 peaks (upper index 99999) and 1000 target
             ' columns give 99.999, and column 1000 reads index 99999.
-            If byteLengthInBytes > pTargetLen Then
+            If peakUpperBound > pTargetLen Then
                 ImgBackup = New Bitmap(Me.Width, Me.Height)
 
                 ReDim ExtLen(0)
 
                 ReDim ExtLen(CInt(pTargetLen))
-                ReDim ExtUnknown(CInt(pTargetLen))
+                ReDim ExtTimes(CInt(pTargetLen))
 
-                samplesPerPixel = byteLengthInBytes / pTargetLen
+                samplesPerPixel = peakUpperBound / pTargetLen
 
                 For i = 0 To CInt(pTargetLen)
 
                     ExtLen(i) = myController.myWaveform.Peaks(i * samplesPerPixel)
-                    ExtUnknown(i) = myController.myWaveform.Times(i * samplesPerPixel)
+                    ExtTimes(i) = myController.myWaveform.Times(i * samplesPerPixel)
 
                 Next
             Else
                 ' Otherwise there is one column per peak, and the control is resized to the peak
                 ' count. Invoke runs SetWidth on the UI thread.
-                pTimeInSeconds = byteLengthInBytes
-                pTargetLen = byteLengthInBytes
+                pMaxColumns = peakUpperBound
+                pTargetLen = peakUpperBound
                 Dim pWidth As Integer = CInt(pTargetLen)
                 ImgBackup = New Bitmap(pWidth, Me.Height)
                 Me.Invoke(New ResizeDelegate(AddressOf SetWidth), pWidth)
-                For i = 0 To CInt(byteLengthInBytes)
-                    ExtUnknown(i) = myController.myWaveform.Times(i)
+                For i = 0 To CInt(peakUpperBound)
+                    ExtTimes(i) = myController.myWaveform.Times(i)
                     ExtLen(i) = myController.myWaveform.Peaks(i)
                 Next
             End If
@@ -484,22 +484,22 @@ DrawSamples:
             ' The ceiling search below indexes sampleCounts, so it starts at the top bucket at most.
             If maximum > 255 Then maximum = 255
 
-            Dim ausedBytes As Integer
+            Dim level As Integer
             For i = 0 To ExtLen.GetLength(0) - 1
                 'Make sure the sample can index into our array
-                ausedBytes = ExtLen(i)
+                level = ExtLen(i)
                 ' Clamped to 0..255 so the value can index sampleCounts. Columns above 255 are
                 ' counted in the top bucket.
-                If ausedBytes < 0 Then
-                    ausedBytes = 0
-                ElseIf ausedBytes > 255 Then
-                    ausedBytes = 255
+                If level < 0 Then
+                    level = 0
+                ElseIf level > 255 Then
+                    level = 255
                 End If
 
-                If ausedBytes > maximum Then maximum = ausedBytes
+                If level > maximum Then maximum = level
 
                 'Count it
-                sampleCounts(ausedBytes) += 1
+                sampleCounts(level) += 1
             Next
 
             'Find the 5th percentile
@@ -525,7 +525,7 @@ DrawSamples:
             End While
 
             'This is our sample scalar
-            ReDim blogScalar(ExtLen.GetLength(0) - 1)
+            ReDim heights(ExtLen.GetLength(0) - 1)
 
             Dim difference As Double
 
@@ -544,7 +544,7 @@ DrawSamples:
                 If Scaled > 1 Then Scaled = 1
 
                 'Set the sample to it's scalar
-                blogScalar(i) = Scaled * Scaled
+                heights(i) = Scaled * Scaled
             Next
 
             'Time to draw it.
@@ -557,7 +557,7 @@ DrawSamples:
 
             If sampleCount > 250 Then sampleCount = 256
 
-            Dim monitor As Integer = 0
+            Dim nextLabelSecond As Integer = 0
             ' h is half the height left between the 11 px time ruler at the top and the 18 px
             ' strip at the bottom. With Height 109, h = 40 and the centre row is h + 11 = 51.
             Dim h As Long = CLng((Me.Height - 18 - 11) / 2)
@@ -568,19 +568,19 @@ DrawSamples:
 
             For i = 0 To ExtLen.GetLength(0) - 1
 
-                ' A label is drawn once the column's time / 1000 passes monitor, and then monitor
-                ' jumps ahead by a step. This leaves labels spaced by that step rather than one
-                ' per column.
-                Dim e1 As Long = CLng(ExtUnknown(i) / 1000)
-                If e1 > monitor Then
+                ' A label is drawn once the column's time / 1000 passes nextLabelSecond, and then
+                ' nextLabelSecond jumps ahead by a step. This leaves labels spaced by that step
+                ' rather than one per column.
+                Dim columnSecond As Long = CLng(ExtTimes(i) / 1000)
+                If columnSecond > nextLabelSecond Then
                     'draw time
                     Dim linePen As New Pen(Color.FromArgb(100, 0, 0, 0), 1)
                     If i > 0 Then g3.DrawLine(linePen, i, 16, i, Me.Height - 23)
                     Dim MyString As String
                     If myController.myWaveform.DurationSeconds >= 3600 Then
-                        MyString = AppSettings.FormatDuration(monitor)
+                        MyString = AppSettings.FormatDuration(nextLabelSecond)
                     Else
-                        MyString = AppSettings.FormatMinutesSeconds(monitor)
+                        MyString = AppSettings.FormatMinutesSeconds(nextLabelSecond)
                     End If
 
                     Dim eWidthNew As System.Drawing.SizeF
@@ -611,22 +611,22 @@ DrawSamples:
                     ' CInt(16.67) = 17. At 1 sample per pixel it is 10 or 5.
                     If samplesPerPixel > 5 Then
                         If Mid(myController.TimeFormat, 1, 3) = "ss:" Then
-                            monitor = CInt(monitor + 5 * (samplesPerPixel / 2))
+                            nextLabelSecond = CInt(nextLabelSecond + 5 * (samplesPerPixel / 2))
                         Else
-                            monitor = CInt(monitor + 5 * (samplesPerPixel / 3))
+                            nextLabelSecond = CInt(nextLabelSecond + 5 * (samplesPerPixel / 3))
                         End If
                     Else
                         If Mid(myController.TimeFormat, 1, 3) = "ss:" Then
-                            monitor = CInt(monitor + samplesPerPixel * 10)
+                            nextLabelSecond = CInt(nextLabelSecond + samplesPerPixel * 10)
                         Else
-                            monitor = CInt(monitor + samplesPerPixel * 5)
+                            nextLabelSecond = CInt(nextLabelSecond + samplesPerPixel * 5)
                         End If
 
                     End If
                 End If
 
 
-                Dim last As Long = CLng(h * blogScalar(i))
+                Dim last As Long = CLng(h * heights(i))
                 'green
 
                 'make it negative - we're displaying upside-down
@@ -647,7 +647,7 @@ DrawSamples:
             ' Handle positions are stored 29 px left of the column they mark. The start head goes
             ' to the first column whose time is at or after the time of eExistingPosition.
             For i = 0 To ExtLen.GetLength(0) - 1
-                If ExtUnknown(i) >= myController.myWaveform.Times(myController.eExistingPosition) Then
+                If ExtTimes(i) >= myController.myWaveform.Times(myController.eExistingPosition) Then
                     myController.eInitHead = i - 29
                     Exit For
                 End If
@@ -671,22 +671,22 @@ DrawSamples:
                 ' Finds the last column with a positive time. An end time at or beyond it pins the
                 ' end head to that column. Otherwise the end head goes to the first column at or
                 ' after the end time.
-                Dim pMyPosLn As Integer = 1
-                pValue = ExtUnknown(ExtLen.GetLength(0) - pMyPosLn)
+                Dim stepsFromEnd As Integer = 1
+                pValue = ExtTimes(ExtLen.GetLength(0) - stepsFromEnd)
                 While pValue <= 0
-                    pMyPosLn += 1
-                    pValue = ExtUnknown(ExtLen.GetLength(0) - pMyPosLn)
+                    stepsFromEnd += 1
+                    pValue = ExtTimes(ExtLen.GetLength(0) - stepsFromEnd)
                 End While
 
-                If myController.myWaveform.Times(myController.beginPosition) >= ExtUnknown(ExtLen.GetLength(0) - pMyPosLn) Then
-                    myController.eMaxHead = ExtLen.GetLength(0) - pMyPosLn - 29
+                If myController.myWaveform.Times(myController.beginPosition) >= ExtTimes(ExtLen.GetLength(0) - stepsFromEnd) Then
+                    myController.eMaxHead = ExtLen.GetLength(0) - stepsFromEnd - 29
 
                 Else
 
                     For i = 0 To ExtLen.GetLength(0) - 1
                         If myController.beginPosition <= myController.myWaveform.Times.GetUpperBound(0) Then
 
-                            If ExtUnknown(i) >= myController.myWaveform.Times(myController.beginPosition) Then
+                            If ExtTimes(i) >= myController.myWaveform.Times(myController.beginPosition) Then
 
                                 myController.eMaxHead = i - 29
                                 Exit For
@@ -940,7 +940,7 @@ DrawSamples:
                     myController.eExistingPosition = myController.myWaveform.Times.Length - 1
                 End If
 
-                If ExtUnknown(index2) >= myController.myWaveform.Times(myController.eExistingPosition) Then
+                If ExtTimes(index2) >= myController.myWaveform.Times(myController.eExistingPosition) Then
 
                     myController.eInitHead = index2 - 29
                     Exit For
@@ -956,7 +956,7 @@ DrawSamples:
                 End If
 
                 For index2 = 0 To ExtLen.GetLength(0) - 1
-                    If ExtUnknown(index2) >= myController.myWaveform.Times(myController.beginPosition) Then
+                    If ExtTimes(index2) >= myController.myWaveform.Times(myController.beginPosition) Then
 
                         myController.eMaxHead = index2 - 29
                         Exit For
