@@ -33,7 +33,7 @@ Public NotInheritable Class WaveformView
     Private pPos() As Point
 
     Private eExistingDrawing As Boolean = False
-    Private eExistingThumping As Boolean = False
+    Private eExistingMessage As Boolean = False
     Private eExistingTracking As Boolean = False
     Private eExistingScaling As Boolean = False
 
@@ -43,14 +43,14 @@ Public NotInheritable Class WaveformView
 
     Private myContainerWidth As Long
     Private myController As Object
-    Private eLGlbShift As Boolean = False
+    Private eDraggingStart As Boolean = False
     Private eExistingDragging As Boolean = False
     Private eTrackPos As Long
     Private eExistingShifting As Boolean = False
     Private eExistingMoving As Boolean = False
-    Private eExistingAutoLoad As Boolean = False
-    Private ebAutoLoadTimeLength As Long
-    Private ebNow As DateTime
+    Private eExistingHold As Boolean = False
+    Private ebHoldLength As Long
+    Private ebHoldStart As DateTime
     Private ebTimeDifference As TimeSpan
 
     Public Sub New()
@@ -125,8 +125,8 @@ Public NotInheritable Class WaveformView
 
             If eExistingShifting Then Exit Sub
 
-            If eExistingThumping Then Exit Sub
-            eExistingThumping = True
+            If eExistingMessage Then Exit Sub
+            eExistingMessage = True
 
             Me.Width = CInt(pWidthPx)
 
@@ -148,11 +148,11 @@ Public NotInheritable Class WaveformView
         Catch ex As Exception
 
         Finally
-            eExistingThumping = False
+            eExistingMessage = False
         End Try
 
     End Sub
-    Private Function MakeGrayscale(ByVal original As Image) As System.Drawing.Image
+    Private Function InvertColors(ByVal original As Image) As System.Drawing.Image
         Dim newBitmap
 
         Dim imgAttributes As System.Drawing.Imaging.ImageAttributes = New System.Drawing.Imaging.ImageAttributes
@@ -305,7 +305,7 @@ Public NotInheritable Class WaveformView
                     TextDims = New SizeF
                     TextDims = GOImages.MeasureString(pText, f1)
 
-                    If Not eExistingAutoLoad And AppSettings.MainInstance.isPlaying() Then
+                    If Not eExistingHold And AppSettings.MainInstance.isPlaying() Then
                         If AppSettings.MainInstance IsNot Nothing Then
                             ' Auto-scroll is skipped while a StartHold period is running. Past
                             ' that, it shifts the control left so the playhead column sits near
@@ -724,7 +724,7 @@ DrawSamples:
             Dim pClickLoc As Long
             Dim pClickPercent, oClickPercent As Double
             If AppSettings.MainInstance IsNot Nothing Then
-                If CType(AppSettings.MainInstance.myListBox, ListView).Items.Count = 0 Then Exit Sub
+                If AppSettings.MainInstance.myListBox.Items.Count = 0 Then Exit Sub
                 If AppSettings.MainInstance.mIsConverting Then Exit Sub
             End If
             pClickLoc = e.X
@@ -738,11 +738,11 @@ DrawSamples:
             oClickPercent = oClickPercent * (myController.myWaveform.Peaks.GetLength(0) - 1)
 
             ' A hit on a handle starts a drag, which is refused while playing. Any other click is
-            ' reported as a seek position. eLGlbShift records whether the start handle was hit.
+            ' reported as a seek position. eDraggingStart records whether the start handle was hit.
             If CheckTrackHead(e.X, e.Y) Or CheckTrack(e.X, e.Y) Then
                 If AppSettings.MainInstance.isPlaying() Then Exit Sub
                 eExistingDragging = True
-                eLGlbShift = CheckTrackHead(e.X, e.Y)
+                eDraggingStart = CheckTrackHead(e.X, e.Y)
                 eTrackPos = e.X
 
             Else
@@ -806,7 +806,7 @@ DrawSamples:
         Dim pClickPercent, oClickPercent As Double
 
         If AppSettings.MainInstance IsNot Nothing Then
-            If CType(AppSettings.MainInstance.myListBox, ListView).Items.Count = 0 Then Exit Sub
+            If AppSettings.MainInstance.myListBox.Items.Count = 0 Then Exit Sub
         End If
 
         ' eExistingMoving drops move events that arrive while a previous one is still being
@@ -828,7 +828,7 @@ DrawSamples:
             ' raises SelectionChanged.
             If eTrackPos <> e.X Then
 
-                If eLGlbShift Then 'Left button pressed was used for event
+                If eDraggingStart Then 'Left button pressed was used for event
 
                     ' e.X - 29 < -29 means e.X < 0. The start head is kept within -29..Width - 29.
                     If e.X - 29 < -29 Then
@@ -891,10 +891,10 @@ DrawSamples:
         Try
             ' A hold set by StartHold expires once peLen milliseconds have passed, checked on each
             ' tick.
-            If eExistingAutoLoad Then
-                ebTimeDifference = Now.Subtract(ebNow)
-                If ebTimeDifference.TotalMilliseconds >= ebAutoLoadTimeLength Then
-                    eExistingAutoLoad = False
+            If eExistingHold Then
+                ebTimeDifference = Now.Subtract(ebHoldStart)
+                If ebTimeDifference.TotalMilliseconds >= ebHoldLength Then
+                    eExistingHold = False
                 End If
             End If
 
@@ -903,7 +903,7 @@ DrawSamples:
             ' progress.
             If eExistingTracking Or eExistingDrawing Then Exit Sub
             If eExistingShifting Then Exit Sub
-            If eExistingThumping Then Exit Sub
+            If eExistingMessage Then Exit Sub
 
             If AppSettings.MainInstance Is Nothing Then Exit Sub
 
@@ -921,9 +921,9 @@ DrawSamples:
     ''' Suspends auto-scroll in DrawPlayhead for peLen milliseconds from now.
     ''' </summary>
     Public Sub StartHold(ByVal peLen As Long)
-        ebNow = Now
-        eExistingAutoLoad = True
-        ebAutoLoadTimeLength = peLen
+        ebHoldStart = Now
+        eExistingHold = True
+        ebHoldLength = peLen
     End Sub
     Public Sub UpdateTimelineIndex()
         Dim index2 As Integer
