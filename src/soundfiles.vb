@@ -45,7 +45,7 @@ Partial Public Class soundfiles
     Private mWAVData() As Byte
     Private fsWAV As FileStream
     Private counterNeedScan As Long
-    Private countertmp As Long
+    Private mWAVDataLength As Long
     Private iStream As Integer
     Private mSeekLong As SeekLongHandler
     Private mSeekInt As SeekIntHandler
@@ -92,7 +92,7 @@ Partial Public Class soundfiles
         Dim xloop As Integer
         Dim tmpB As Boolean
         Dim tmpcmp As Boolean = False 'If it's set true the destination file will be converted
-        Dim tmpBaac As Boolean = True
+        Dim tmpDelete As Boolean = True
         Dim sbw As System.IO.BinaryWriter
         Dim fsout As System.IO.FileStream
         ' The conversion's own source stream: playback opens and closes the field of this name.
@@ -112,26 +112,26 @@ Partial Public Class soundfiles
         tmpB = False
         mProgressPourcentage = 0
         ' A whole-file m4a, mp4, aac or spx conversion skips extraction and hands the source file
-        ' straight to mConvert. tmpBaac is False so the source is never deleted afterwards. An end
+        ' straight to mConvert. tmpDelete is False so the source is never deleted afterwards. An end
         ' marker within the last 10 frames counts as the end of the file.
         If myDemuxer.layer() = ".m4a" And xStartSample = 0 And (xEndSample <= 0 Or xEndSample > myDemuxer.numFrames() - 10) Then
             'if it'a an m4a (aac) raw values and all files converted
-            tmpBaac = False
+            tmpDelete = False
             tmpcmp = True
             tmpfile = FileName
         ElseIf myDemuxer.layer() = ".mp4" And xStartSample = 0 And (xEndSample <= 0 Or xEndSample > myDemuxer.numFrames() - 10) Then
             'if it'a an mp4 (aac) raw values and all files converted
-            tmpBaac = False
+            tmpDelete = False
             tmpcmp = True
             tmpfile = FileName
         ElseIf myDemuxer.layer() = ".aac" And xStartSample = 0 And (xEndSample <= 0 Or xEndSample > myDemuxer.numFrames() - 10) Then
             'if it'a an aac raw values and all files converted
-            tmpBaac = False
+            tmpDelete = False
             tmpcmp = True
             tmpfile = FileName
         ElseIf myDemuxer.layer() = ".spx" And xStartSample = 0 And (xEndSample <= 0 Or xEndSample > myDemuxer.numFrames() - 10) Then
             'if it'a an spx (speex) raw values and all files converted
-            tmpBaac = False
+            tmpDelete = False
             tmpcmp = True
             tmpfile = FileName
         Else
@@ -268,7 +268,7 @@ Partial Public Class soundfiles
 
         ' Checking mCONVERTING here means a cancel during extraction skips the conversion.
         If tmpcmp And mCONVERTING Then
-            mConvert(tmpfile, CInt(ConverterCurValue), tmpBaac)
+            mConvert(tmpfile, CInt(ConverterCurValue), tmpDelete)
         End If
 
         'add iTunes tag
@@ -344,7 +344,7 @@ Partial Public Class soundfiles
     ''' e is the input for the encoder. mTmpDelete is True only for the temporary extraction file,
     ''' which is deleted once the output is written.
     ''' </summary>
-    Private Sub mConvert(ByVal e As String, ByVal myUpgradeCount As Integer, ByVal mTmpDelete As Boolean)
+    Private Sub mConvert(ByVal e As String, ByVal progress As Integer, ByVal mTmpDelete As Boolean)
         If mCONVERTING = False Then Exit Sub
         Dim extStr As String
         If mMode = 2 Then extStr = ".wav"
@@ -390,15 +390,15 @@ Partial Public Class soundfiles
             myConverter.toFLAC(e, newFileName, 1)
         ElseIf mMode = 3 Then 'OGG
 
-            Dim oa As Long = 0
-            Dim oc As Long = 0
+            Dim vbrFlag As Long = 0
+            Dim monoFlag As Long = 0
             ' The OGG encoder takes the VBR and mono choices as byte flags, 1 or 0.
-            If AppSettings.EncodeOptions.IsVbr Then oa = 1
-            If AppSettings.EncodeOptions.IsMono Then oc = 1
+            If AppSettings.EncodeOptions.IsVbr Then vbrFlag = 1
+            If AppSettings.EncodeOptions.IsMono Then monoFlag = 1
 
 
             myConverter.setTaginfo(m_album, m_artist, m_comment, m_genre, m_title, m_track, m_year)
-            myConverter.setOggParameter(AppSettings.EncodeOptions.Channels, AppSettings.EncodeOptions.Bitrate, AppSettings.EncodeOptions.SampleRate, AppSettings.EncodeOptions.Level, CByte(oa), CByte(oc), AppSettings.EncodeOptions.MinBitrate, AppSettings.EncodeOptions.MaxBitrate)
+            myConverter.setOggParameter(AppSettings.EncodeOptions.Channels, AppSettings.EncodeOptions.Bitrate, AppSettings.EncodeOptions.SampleRate, AppSettings.EncodeOptions.Level, CByte(vbrFlag), CByte(monoFlag), AppSettings.EncodeOptions.MinBitrate, AppSettings.EncodeOptions.MaxBitrate)
 
             myConverter.toOgg(e, newFileName, 1)
 
@@ -452,14 +452,14 @@ Partial Public Class soundfiles
     ''' Converter progress is offset by the extraction share. After extraction (50) a count of 40
     ''' becomes 50 + 20 = 70.
     ''' </summary>
-    Private Sub mConvert(ByVal myUpgradeCount As Integer) Handles myConverter.Progress
+    Private Sub mConvert(ByVal progress As Integer) Handles myConverter.Progress
 
 
         If mProgressPourcentage = 50 Then
-            myUpgradeCount = CInt(myUpgradeCount / 2)
+            progress = CInt(progress / 2)
         End If
 
-        ConverterCurValue = mProgressPourcentage + myUpgradeCount
+        ConverterCurValue = mProgressPourcentage + progress
         AppSettings.MainInstance.updateProgress()
 
     End Sub
@@ -525,7 +525,7 @@ Partial Public Class soundfiles
     ''' with 1000 entries the start is at most 998, the end at most 997, and the shown end time
     ''' comes from frame 995.
     ''' </summary>
-    Private Sub initScroller(ByVal e As Object) Handles mOut.SelectionChanged
+    Private Sub takeSelection(ByVal e As Object) Handles mOut.SelectionChanged
         Try
             If e.Equals(myDemuxer) Then
                 xStartSample = e.startsample
@@ -553,7 +553,7 @@ Partial Public Class soundfiles
         End Try
     End Sub
 
-    Private Sub increaseStarEnd(ByVal e As Double, ByVal e1 As Object) Handles mOut.PositionChanged
+    Private Sub seekToPosition(ByVal e As Double, ByVal e1 As Object) Handles mOut.PositionChanged
 
         Try
             Dim mySample As Double
@@ -773,8 +773,8 @@ Partial Public Class soundfiles
     End Sub
     ''' <summary>
     ''' Copies the frames from startSamplePlayer up to the end of the current window into mWAVData,
-    ''' so BASS can play them from memory. countertmp ends as the number of bytes actually filled,
-    ''' and that is the stream length passed to BASS.
+    ''' so BASS can play them from memory. mWAVDataLength ends as the number of bytes actually
+    ''' filled, and that is the stream length passed to BASS.
     ''' </summary>
     Private Sub LoadWaveM4aScan()
         fsWAV = System.IO.File.OpenRead(FileName)
@@ -835,7 +835,7 @@ Partial Public Class soundfiles
             ' gives n + 1 bytes.
             ReDim mWAVData(tmptotwarray)
             mWAVDataIndex = 0
-            countertmp = 0
+            mWAVDataLength = 0
             If myDemuxer.SupportedFormats() = ".mp4" Then
                 writewav(mWAVData, tmptotwarray)
                 mWAVDataIndex = mWAVDataIndex + 44
@@ -859,7 +859,7 @@ Partial Public Class soundfiles
                 ' The index advances by the bytes actually read, so a short read at end of file
                 ' does not leave a gap.
                 mWAVDataIndex = mWAVDataIndex + tmpByteRead
-                countertmp = mWAVDataIndex
+                mWAVDataLength = mWAVDataIndex
                 icount = icount + 1
                 tmpFilePos = myDemuxer.demuxer.GetLenSample(icount)
             End While
@@ -898,11 +898,11 @@ Partial Public Class soundfiles
                 End If
                 If myDemuxer.SupportedFormats() = ".aac" Then
 
-                    iStream = Un4seen.Bass.AddOn.Aac.BassAac.BASS_AAC_StreamCreateFile(gchStream.AddrOfPinnedObject(), 0, countertmp, BASSFlag.BASS_SAMPLE_FLOAT)
+                    iStream = Un4seen.Bass.AddOn.Aac.BassAac.BASS_AAC_StreamCreateFile(gchStream.AddrOfPinnedObject(), 0, mWAVDataLength, BASSFlag.BASS_SAMPLE_FLOAT)
                 ElseIf myDemuxer.SupportedFormats() = ".ac3" Then
-                    iStream = Un4seen.Bass.AddOn.Ac3.BassAc3.BASS_AC3_StreamCreateFile(gchStream.AddrOfPinnedObject(), 0, countertmp, BASSFlag.BASS_SAMPLE_FLOAT)
+                    iStream = Un4seen.Bass.AddOn.Ac3.BassAc3.BASS_AC3_StreamCreateFile(gchStream.AddrOfPinnedObject(), 0, mWAVDataLength, BASSFlag.BASS_SAMPLE_FLOAT)
                 ElseIf Mid(myDemuxer.SupportedFormats(), 1, 3) = ".wm" Then
-                    iStream = Un4seen.Bass.AddOn.Wma.BassWma.BASS_WMA_StreamCreateFile(FileName, 0, countertmp, BASSFlag.BASS_SAMPLE_FLOAT)
+                    iStream = Un4seen.Bass.AddOn.Wma.BassWma.BASS_WMA_StreamCreateFile(FileName, 0, mWAVDataLength, BASSFlag.BASS_SAMPLE_FLOAT)
                     ' A WMA stream plays the whole file, so it is positioned directly.
                     ' CurrentSongTotalTime is zeroed because the channel position is already
                     ' absolute.
@@ -911,7 +911,7 @@ Partial Public Class soundfiles
                     Bass.BASS_ChannelSetPosition(iStream, tma)
                 Else
 
-                    iStream = Un4seen.Bass.Bass.BASS_StreamCreateFile(gchStream.AddrOfPinnedObject(), 0, countertmp, BASSFlag.BASS_SAMPLE_FLOAT)
+                    iStream = Un4seen.Bass.Bass.BASS_StreamCreateFile(gchStream.AddrOfPinnedObject(), 0, mWAVDataLength, BASSFlag.BASS_SAMPLE_FLOAT)
                 End If
 
                 ' On failure the thread ends and the BASS error code is shown on the waveform
@@ -969,11 +969,11 @@ Partial Public Class soundfiles
                     If xEndSample > 0 Then
 
 
-                        Dim mycorrectCount As Double
-                        mycorrectCount = myDemuxer.demuxer.seekMSecFrames(xEndSample) / 1000
+                        Dim endMarkerSecond As Double
+                        endMarkerSecond = myDemuxer.demuxer.seekMSecFrames(xEndSample) / 1000
 
 
-                        If mCurrentPosPlayer >= mycorrectCount Then
+                        If mCurrentPosPlayer >= endMarkerSecond Then
                             CurrentSpeckIsPartial = False
                             Exit While
                         End If
@@ -1195,40 +1195,40 @@ Partial Public Class soundfiles
     ''' </summary>
     Public Function scanInfo(ByVal inFile As String) As Long
 
-        Dim tmpregion As String
-        Dim tmpregionClassic As Boolean
+        Dim extension As String
+        Dim opened As Boolean
 
-        tmpregionClassic = False
+        opened = False
         ' Every successful open leaves through Exit While, and the end of the body returns 0, so
         ' the body runs once.
-        While tmpregionClassic = False
+        While opened = False
 
 
             ' The last three characters include the dot for two-letter extensions such as .xm, .it
             ' and .wv.
-            tmpregion = Right(inFile, 3).ToLower()
+            extension = Right(inFile, 3).ToLower()
 
-            If tmpregion = "m4a" Or tmpregion = "m4b" Or Right(inFile, 4).ToLower() = ".mp4" Or Right(inFile, 5).ToLower() = ".m4v3" Then
+            If extension = "m4a" Or extension = "m4b" Or Right(inFile, 4).ToLower() = ".mp4" Or Right(inFile, 5).ToLower() = ".m4v3" Then
                 myDemuxer = New Mp4Demuxer
-                tmpregionClassic = myDemuxer.Open_File(inFile)
-                If tmpregionClassic = True Then Exit While
+                opened = myDemuxer.Open_File(inFile)
+                If opened = True Then Exit While
 
             End If
 
             ' No reader in the project reads the module formats (.xm, .mod, .mtm, .s3m, .it),
             ' Musepack (.mpc), WavPack (.wv) or ASF (.wma, .asf): they end in Return 0 below.
-            If tmpregion = "ac3" Then
+            If extension = "ac3" Then
                 myDemuxer = New AC3Demuxer
 
 
-                tmpregionClassic = myDemuxer.Open_File(inFile)
-                If tmpregionClassic = True Then Exit While
+                opened = myDemuxer.Open_File(inFile)
+                If opened = True Then Exit While
             End If
-            If tmpregion = "mp3" Or tmpregion = "mp2" Then
+            If extension = "mp3" Or extension = "mp2" Then
                 myDemuxer = New Mp3Demuxer
-                tmpregionClassic = myDemuxer.Open_File(inFile)
+                opened = myDemuxer.Open_File(inFile)
 
-                If tmpregionClassic = True Then Exit While
+                If opened = True Then Exit While
             End If
 
             Return 0
