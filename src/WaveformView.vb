@@ -384,19 +384,19 @@ Public NotInheritable Class WaveformView
     ''' Returns the label span whose interior strictly contains the column, or (-1, -1) when the
     ''' column falls between labels.
     ''' </summary>
-    Private Function pointerPosition(ByVal eIsPlayTime As Long) As Point
+    Private Function pointerPosition(ByVal pColumn As Long) As Point
 
-        Dim pIntegPosition As Point
-        pIntegPosition.X = -1 : pIntegPosition.Y = -1
+        Dim labelSpan As Point
+        labelSpan.X = -1 : labelSpan.Y = -1
 
         For i As Integer = 0 To pPos.GetLength(0) - 1
-            If eIsPlayTime > pPos(i).X And eIsPlayTime < pPos(i).X + pPos(i).Y Then
-                pIntegPosition = pPos(i)
+            If pColumn > pPos(i).X And pColumn < pPos(i).X + pPos(i).Y Then
+                labelSpan = pPos(i)
                 Exit For
             End If
         Next
 
-        Return pIntegPosition
+        Return labelSpan
 
     End Function
 
