@@ -76,7 +76,7 @@ Partial Public Class Parameters
         ThreadCountComboBox.Text = AppSettings.OutputOptions.OutBitrate.ToString
         VbrModeComboBox.Text = AppSettings.OutputOptions.OutFormat.ToString
         ' These options are stored as integers, and any nonzero value counts as checked. The
-        ' checkbox handlers store CInt(Boolean), which is -1 for True, while OnOptionGroupToggled
+        ' checkbox handlers store CInt(Boolean), which is -1 for True, while OnMp3VbrToggled
         ' stores 1. Both read back as checked.
         KeepDateCheckBox.Checked = AppSettings.OutputOptions.OutChannels <> 0
         DeleteSourceCheckBox.Checked = AppSettings.OutputOptions.OutQuality <> 0
@@ -89,12 +89,12 @@ Partial Public Class Parameters
         SampleRateComboBox.Text = AppSettings.OutputOptions.OutFolderPattern
         BitrateComboBox.Text = AppSettings.OutputOptions.OutSampleRate.ToString
         NormalizeCheckBox.Checked = AppSettings.OutputOptions.OutDelay <> 0
-        ' The same range rule as the format index applies here. OnDeviceIndexChanged also passes
+        ' The same range rule as the FLAC quality index applies here. OnOutputFormatChanged also passes
         ' this value on to MainForm.ComboFormat.
         DitherComboBox.SelectedIndex = AppSettings.MaxRetries
     End Sub
 
-    Private Sub OnFormatIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FormatComboBox.SelectedIndexChanged
+    Private Sub OnFlacQualityChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FormatComboBox.SelectedIndexChanged
         AppSettings.ThreadCount = FormatComboBox.SelectedIndex
     End Sub
 
@@ -102,7 +102,7 @@ Partial Public Class Parameters
     ''' Mono and VBR exclude each other, so checking one clears the other. With mono on, only the
     ''' level box is editable. With neither on, the fixed bitrate box is editable again.
     ''' </summary>
-    Private Sub OnFirstModeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles MonoMixCheckBox.CheckedChanged
+    Private Sub OnOggMonoToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles MonoMixCheckBox.CheckedChanged
         AppSettings.EncodeOptions.IsMono = MonoMixCheckBox.Checked
         If MonoMixCheckBox.Checked Then
             FastStartCheckBox.Checked = False
@@ -124,7 +124,7 @@ Partial Public Class Parameters
     ''' With VBR on, the minimum and maximum bitrate boxes are editable and the level and fixed
     ''' bitrate boxes are not.
     ''' </summary>
-    Private Sub OnSecondModeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles FastStartCheckBox.CheckedChanged
+    Private Sub OnOggVbrToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles FastStartCheckBox.CheckedChanged
         AppSettings.EncodeOptions.IsVbr = FastStartCheckBox.Checked
         If FastStartCheckBox.Checked Then
             MonoMixCheckBox.Checked = False
@@ -164,30 +164,30 @@ Partial Public Class Parameters
         Close()
     End Sub
 
-    Private Sub OnValueNChanged(ByVal sender As Object, ByVal e As EventArgs) Handles GainComboBox.SelectedIndexChanged
+    Private Sub OnOggSampleRateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles GainComboBox.SelectedIndexChanged
         ' CInt throws InvalidCastException on empty or non-numeric text, such as while the user is
         ' typing, and nothing catches it here. Fractional text is rounded to even, so "128.5"
         ' gives 128 and "129.5" gives 130.
         AppSettings.EncodeOptions.SampleRate = CInt(GainComboBox.Text)
     End Sub
 
-    Private Sub OnValueLChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelMapComboBox.SelectedIndexChanged
+    Private Sub OnOggChannelsChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelMapComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.Channels = CInt(ChannelMapComboBox.Text)
     End Sub
 
-    Private Sub OnValueMChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ProfileComboBox.SelectedIndexChanged
+    Private Sub OnOggBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ProfileComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.Bitrate = CInt(ProfileComboBox.Text)
     End Sub
 
-    Private Sub OnValueOChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ContainerComboBox.SelectedIndexChanged
+    Private Sub OnOggQualityChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ContainerComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.Level = CInt(ContainerComboBox.Text)
     End Sub
 
-    Private Sub OnValueRChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DepthComboBox.SelectedIndexChanged
+    Private Sub OnOggMinBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DepthComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.MinBitrate = CInt(DepthComboBox.Text)
     End Sub
 
-    Private Sub OnValueSChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ResamplerComboBox.SelectedIndexChanged
+    Private Sub OnOggMaxBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ResamplerComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.MaxBitrate = CInt(ResamplerComboBox.Text)
     End Sub
 
@@ -195,7 +195,7 @@ Partial Public Class Parameters
     ''' This box gates the six output detail controls handled below. Its own flag is stored as 1 or
     ''' 0.
     ''' </summary>
-    Private Sub OnOptionGroupToggled(ByVal sender As Object, ByVal e As EventArgs) Handles CopyTagsCheckBox.CheckedChanged
+    Private Sub OnMp3VbrToggled(ByVal sender As Object, ByVal e As EventArgs) Handles CopyTagsCheckBox.CheckedChanged
         If CopyTagsCheckBox.Checked Then
             AppSettings.OutputOptions.OutEndTime = 1
             CodecComboBox.Enabled = True
@@ -215,52 +215,52 @@ Partial Public Class Parameters
         End If
     End Sub
 
-    Private Sub OnCountTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ThreadCountComboBox.SelectedIndexChanged
+    Private Sub OnMp3BitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ThreadCountComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutBitrate = CInt(ThreadCountComboBox.Text)
     End Sub
 
-    Private Sub OnNameTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles VbrModeComboBox.SelectedIndexChanged
+    Private Sub OnChannelModeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles VbrModeComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutFormat = VbrModeComboBox.Text
     End Sub
 
-    Private Sub OnOptionWChecked(ByVal sender As Object, ByVal e As EventArgs) Handles KeepDateCheckBox.CheckedChanged
+    Private Sub OnPrivateFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles KeepDateCheckBox.CheckedChanged
         ' CInt(True) is -1 in Visual Basic, so the stored flag is -1 or 0.
         AppSettings.OutputOptions.OutChannels = CInt(KeepDateCheckBox.Checked)
     End Sub
 
-    Private Sub OnOptionXChecked(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteSourceCheckBox.CheckedChanged
+    Private Sub OnCrcChecked(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteSourceCheckBox.CheckedChanged
         AppSettings.OutputOptions.OutQuality = CInt(DeleteSourceCheckBox.Checked)
     End Sub
 
-    Private Sub OnOptionYChecked(ByVal sender As Object, ByVal e As EventArgs) Handles OverwriteCheckBox.CheckedChanged
+    Private Sub OnCopyrightFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles OverwriteCheckBox.CheckedChanged
         AppSettings.OutputOptions.OutGain = CInt(OverwriteCheckBox.Checked)
     End Sub
 
-    Private Sub OnOptionZChecked(ByVal sender As Object, ByVal e As EventArgs) Handles ReplaceOriginalCheckBox.CheckedChanged
+    Private Sub OnOriginalFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles ReplaceOriginalCheckBox.CheckedChanged
         AppSettings.OutputOptions.OutStartTime = CInt(ReplaceOriginalCheckBox.Checked)
     End Sub
 
-    Private Sub OnTitleTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CodecComboBox.SelectedIndexChanged
+    Private Sub OnVbrMethodChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CodecComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutExtension = CodecComboBox.Text
     End Sub
 
-    Private Sub OnSizeTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles QualityComboBox.SelectedIndexChanged
+    Private Sub OnMp3MaxBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles QualityComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.FallbackBitrate = CInt(QualityComboBox.Text)
     End Sub
 
-    Private Sub OnPathTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsComboBox.SelectedIndexChanged
+    Private Sub OnMp3QualityChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutNamePattern = ChannelsComboBox.Text
     End Sub
 
-    Private Sub OnNoteTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SampleRateComboBox.SelectedIndexChanged
+    Private Sub OnVbrQualityChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SampleRateComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutFolderPattern = SampleRateComboBox.Text
     End Sub
 
-    Private Sub OnDelayTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles BitrateComboBox.SelectedIndexChanged
+    Private Sub OnMp3SampleRateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles BitrateComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutSampleRate = CInt(BitrateComboBox.Text)
     End Sub
 
-    Private Sub OnExtraChecked(ByVal sender As Object, ByVal e As EventArgs) Handles NormalizeCheckBox.CheckedChanged
+    Private Sub OnVbrHeaderChecked(ByVal sender As Object, ByVal e As EventArgs) Handles NormalizeCheckBox.CheckedChanged
         AppSettings.OutputOptions.OutDelay = CInt(NormalizeCheckBox.Checked)
     End Sub
 
@@ -268,7 +268,7 @@ Partial Public Class Parameters
     ''' The same index also selects the format in MainForm.ComboFormat, so it must be valid for both
     ''' controls.
     ''' </summary>
-    Private Sub OnDeviceIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DitherComboBox.SelectedIndexChanged
+    Private Sub OnOutputFormatChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DitherComboBox.SelectedIndexChanged
         AppSettings.MaxRetries = DitherComboBox.SelectedIndex
         My.Forms.MainForm.ComboFormat.SelectedIndex = AppSettings.MaxRetries
     End Sub
@@ -316,16 +316,16 @@ Partial Public Class Parameters
         End Try
     End Sub
 
-    Private Sub OnLevelKChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox3.SelectedIndexChanged
+    Private Sub OnWmaSampleRateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox3.SelectedIndexChanged
         ' The same CInt rule holds here: empty or non-numeric text throws.
         AppSettings.StreamOptions.SampleRate = CInt(ChoiceBox3.Text)
     End Sub
 
-    Private Sub OnLevelIChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox2.SelectedIndexChanged
+    Private Sub OnWmaChannelsChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox2.SelectedIndexChanged
         AppSettings.StreamOptions.Channels = CInt(ChoiceBox2.Text)
     End Sub
 
-    Private Sub OnLevelJChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox1.SelectedIndexChanged
+    Private Sub OnWmaBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox1.SelectedIndexChanged
         AppSettings.StreamOptions.Bitrate = CInt(ChoiceBox1.Text)
     End Sub
 
