@@ -26,33 +26,33 @@ Partial Class Parameters
     Friend WithEvents GeneralTab As System.Windows.Forms.TabPage
     Friend WithEvents LogoPicture As System.Windows.Forms.PictureBox
     Friend WithEvents TitleLabel As System.Windows.Forms.Label
-    Friend WithEvents FormatComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents comboFlac As System.Windows.Forms.ComboBox
     Friend WithEvents BitrateTab As System.Windows.Forms.TabPage
     Friend WithEvents ChannelsTab As System.Windows.Forms.TabPage
     Friend WithEvents BitrateComboBox As System.Windows.Forms.ComboBox
     Friend WithEvents SampleRateComboBox As System.Windows.Forms.ComboBox
     Friend WithEvents ChannelsComboBox As System.Windows.Forms.ComboBox
     Friend WithEvents QualityComboBox As System.Windows.Forms.ComboBox
-    Friend WithEvents CodecComboBox As System.Windows.Forms.ComboBox
-    Friend WithEvents NormalizeCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents comboMp3Method As System.Windows.Forms.ComboBox
+    Friend WithEvents chkWriteVbrHeader As System.Windows.Forms.CheckBox
     Friend WithEvents BitrateLabel As System.Windows.Forms.Label
     Friend WithEvents SampleRateLabel As System.Windows.Forms.Label
     Friend WithEvents ChannelsLabel As System.Windows.Forms.Label
     Friend WithEvents QualityLabel As System.Windows.Forms.Label
     Friend WithEvents CodecLabel As System.Windows.Forms.Label
-    Friend WithEvents CopyTagsCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents VbrModeComboBox As System.Windows.Forms.ComboBox
-    Friend WithEvents ThreadCountComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents chkMp3Vbr As System.Windows.Forms.CheckBox
+    Friend WithEvents comboMp3Channel As System.Windows.Forms.ComboBox
+    Friend WithEvents comboMp3Bitrate As System.Windows.Forms.ComboBox
     Friend WithEvents VbrModeLabel As System.Windows.Forms.Label
     Friend WithEvents ThreadCountLabel As System.Windows.Forms.Label
-    Friend WithEvents OutputPathTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents lamePathTextBox As System.Windows.Forms.TextBox
     Friend WithEvents OutputPathLabel As System.Windows.Forms.Label
     Friend WithEvents AdvancedTab As System.Windows.Forms.TabPage
-    Friend WithEvents TrimSilenceCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents DitherComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents chkSourceFolder As System.Windows.Forms.CheckBox
+    Friend WithEvents comboFormat As System.Windows.Forms.ComboBox
     Friend WithEvents DitherLabel As System.Windows.Forms.Label
     Friend WithEvents BrowseButton As System.Windows.Forms.Button
-    Friend WithEvents FileNameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents outputFolderTextBox As System.Windows.Forms.TextBox
     Friend WithEvents FileNameLabel As System.Windows.Forms.Label
     Friend WithEvents SettingsTabControl As System.Windows.Forms.TabControl
     Friend WithEvents PreviewPicture As System.Windows.Forms.PictureBox
@@ -69,7 +69,7 @@ Partial Class Parameters
     Friend WithEvents ResamplerLabel As System.Windows.Forms.Label
     Friend WithEvents DepthComboBox As System.Windows.Forms.ComboBox
     Friend WithEvents DepthLabel As System.Windows.Forms.Label
-    Friend WithEvents FastStartCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents chkVbrOgg As System.Windows.Forms.CheckBox
     Friend WithEvents ContainerComboBox As System.Windows.Forms.ComboBox
     Friend WithEvents ContainerLabel As System.Windows.Forms.Label
     Friend WithEvents ReplaceOriginalCheckBox As System.Windows.Forms.CheckBox

@@ -13,7 +13,7 @@ Partial Public Class Parameters
         SettingsTabControl.TabPages(2).Text = UiText.Lines(123)
         SettingsTabControl.TabPages(3).Text = UiText.Lines(92)
         SettingsTabControl.TabPages(4).Text = UiText.Lines(93)
-        TrimSilenceCheckBox.Text = UiText.Lines(94)
+        chkSourceFolder.Text = UiText.Lines(94)
         FileNameLabel.Text = UiText.Lines(95)
         DitherLabel.Text = UiText.Lines(96)
         OutputPathLabel.Text = UiText.Lines(97)
@@ -23,13 +23,13 @@ Partial Public Class Parameters
         DeleteSourceCheckBox.Text = UiText.Lines(101)
         OverwriteCheckBox.Text = UiText.Lines(102)
         ReplaceOriginalCheckBox.Text = UiText.Lines(103)
-        CopyTagsCheckBox.Text = UiText.Lines(104)
+        chkMp3Vbr.Text = UiText.Lines(104)
         CodecLabel.Text = UiText.Lines(105)
         QualityLabel.Text = UiText.Lines(106)
         ChannelsLabel.Text = UiText.Lines(107)
         SampleRateLabel.Text = UiText.Lines(108)
         BitrateLabel.Text = UiText.Lines(109)
-        NormalizeCheckBox.Text = UiText.Lines(110)
+        chkWriteVbrHeader.Text = UiText.Lines(110)
         GainLabel.Text = UiText.Lines(111)
         ChannelMapLabel.Text = UiText.Lines(112)
         CaptionLabel4.Text = UiText.Lines(113)
@@ -37,7 +37,7 @@ Partial Public Class Parameters
         MonoMixCheckBox.Text = UiText.Lines(115)
         ContainerLabel.Text = UiText.Lines(116)
         EncoderGroupBox.Text = UiText.Lines(117)
-        FastStartCheckBox.Text = UiText.Lines(118)
+        chkVbrOgg.Text = UiText.Lines(118)
         DepthLabel.Text = UiText.Lines(119)
         ResamplerLabel.Text = UiText.Lines(120)
         ' This label reuses index 116, the ContainerLabel caption. The three labels below likewise
@@ -47,34 +47,34 @@ Partial Public Class Parameters
         CaptionLabel3.Text = UiText.Lines(111)
         CaptionLabel2.Text = UiText.Lines(112)
         CaptionLabel1.Text = UiText.Lines(113)
-        OutputPathTextBox.Text = AppSettings.OutputFolder
-        TrimSilenceCheckBox.Checked = AppSettings.UseSourceFolder
+        lamePathTextBox.Text = AppSettings.OutputFolder
+        chkSourceFolder.Checked = AppSettings.UseSourceFolder
         ' Keep this in step with OnUseSourceFolderChanged, which applies the same enable rule when
         ' the box is toggled.
         If AppSettings.UseSourceFolder Then
-            FileNameTextBox.Enabled = False
+            outputFolderTextBox.Enabled = False
             BrowseButton.Enabled = False
         Else
-            FileNameTextBox.Enabled = True
+            outputFolderTextBox.Enabled = True
             BrowseButton.Enabled = True
         End If
-        FileNameTextBox.Text = AppSettings.SettingsFolder
+        outputFolderTextBox.Text = AppSettings.SettingsFolder
         ' The stored value is used as a list position. It must lie between -1 and Items.Count - 1,
         ' or the assignment throws ArgumentOutOfRangeException.
-        FormatComboBox.SelectedIndex = CInt(AppSettings.ThreadCount)
+        comboFlac.SelectedIndex = CInt(AppSettings.ThreadCount)
         ChannelMapComboBox.Text = AppSettings.EncodeOptions.Channels.ToString
         GainComboBox.Text = AppSettings.EncodeOptions.SampleRate.ToString
         ProfileComboBox.Text = AppSettings.EncodeOptions.Bitrate.ToString
         MonoMixCheckBox.Checked = AppSettings.EncodeOptions.IsMono
-        FastStartCheckBox.Checked = AppSettings.EncodeOptions.IsVbr
+        chkVbrOgg.Checked = AppSettings.EncodeOptions.IsVbr
         ContainerComboBox.Text = AppSettings.EncodeOptions.Level.ToString
         DepthComboBox.Text = AppSettings.EncodeOptions.MinBitrate.ToString
         ResamplerComboBox.Text = AppSettings.EncodeOptions.MaxBitrate.ToString
         ChoiceBox2.Text = CStr(AppSettings.StreamOptions.Channels)
         ChoiceBox1.Text = CStr(AppSettings.StreamOptions.Bitrate)
         ChoiceBox3.Text = CStr(AppSettings.StreamOptions.SampleRate)
-        ThreadCountComboBox.Text = AppSettings.OutputOptions.OutBitrate.ToString
-        VbrModeComboBox.Text = AppSettings.OutputOptions.OutFormat.ToString
+        comboMp3Bitrate.Text = AppSettings.OutputOptions.OutBitrate.ToString
+        comboMp3Channel.Text = AppSettings.OutputOptions.OutFormat.ToString
         ' These options are stored as integers, and any nonzero value counts as checked. The
         ' checkbox handlers store CInt(Boolean), which is -1 for True, while OnMp3VbrToggled
         ' stores 1. Both read back as checked.
@@ -82,20 +82,20 @@ Partial Public Class Parameters
         DeleteSourceCheckBox.Checked = AppSettings.OutputOptions.OutQuality <> 0
         OverwriteCheckBox.Checked = AppSettings.OutputOptions.OutGain <> 0
         ReplaceOriginalCheckBox.Checked = AppSettings.OutputOptions.OutStartTime <> 0
-        CopyTagsCheckBox.Checked = AppSettings.OutputOptions.OutEndTime <> 0
-        CodecComboBox.Text = AppSettings.OutputOptions.OutExtension
+        chkMp3Vbr.Checked = AppSettings.OutputOptions.OutEndTime <> 0
+        comboMp3Method.Text = AppSettings.OutputOptions.OutExtension
         QualityComboBox.Text = AppSettings.OutputOptions.FallbackBitrate.ToString
         ChannelsComboBox.Text = AppSettings.OutputOptions.OutNamePattern
         SampleRateComboBox.Text = AppSettings.OutputOptions.OutFolderPattern
         BitrateComboBox.Text = AppSettings.OutputOptions.OutSampleRate.ToString
-        NormalizeCheckBox.Checked = AppSettings.OutputOptions.OutDelay <> 0
+        chkWriteVbrHeader.Checked = AppSettings.OutputOptions.OutDelay <> 0
         ' The same range rule as the FLAC quality index applies here. OnOutputFormatChanged also passes
         ' this value on to MainForm.ComboFormat.
-        DitherComboBox.SelectedIndex = AppSettings.MaxRetries
+        comboFormat.SelectedIndex = AppSettings.MaxRetries
     End Sub
 
-    Private Sub OnFlacQualityChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FormatComboBox.SelectedIndexChanged
-        AppSettings.ThreadCount = FormatComboBox.SelectedIndex
+    Private Sub OnFlacQualityChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles comboFlac.SelectedIndexChanged
+        AppSettings.ThreadCount = comboFlac.SelectedIndex
     End Sub
 
     ''' <summary>
@@ -105,7 +105,7 @@ Partial Public Class Parameters
     Private Sub OnOggMonoToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles MonoMixCheckBox.CheckedChanged
         AppSettings.EncodeOptions.IsMono = MonoMixCheckBox.Checked
         If MonoMixCheckBox.Checked Then
-            FastStartCheckBox.Checked = False
+            chkVbrOgg.Checked = False
             DepthComboBox.Enabled = False
             ResamplerComboBox.Enabled = False
             ContainerComboBox.Enabled = True
@@ -114,7 +114,7 @@ Partial Public Class Parameters
             ContainerComboBox.Enabled = False
             ' Within this branch mono is already off, so the fixed bitrate box comes back only
             ' when VBR is off too.
-            If Not MonoMixCheckBox.Checked And Not FastStartCheckBox.Checked Then
+            If Not MonoMixCheckBox.Checked And Not chkVbrOgg.Checked Then
                 ProfileComboBox.Enabled = True
             End If
         End If
@@ -124,9 +124,9 @@ Partial Public Class Parameters
     ''' With VBR on, the minimum and maximum bitrate boxes are editable and the level and fixed
     ''' bitrate boxes are not.
     ''' </summary>
-    Private Sub OnOggVbrToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles FastStartCheckBox.CheckedChanged
-        AppSettings.EncodeOptions.IsVbr = FastStartCheckBox.Checked
-        If FastStartCheckBox.Checked Then
+    Private Sub OnOggVbrToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkVbrOgg.CheckedChanged
+        AppSettings.EncodeOptions.IsVbr = chkVbrOgg.Checked
+        If chkVbrOgg.Checked Then
             MonoMixCheckBox.Checked = False
             DepthComboBox.Enabled = True
             ResamplerComboBox.Enabled = True
@@ -149,15 +149,15 @@ Partial Public Class Parameters
     ''' </summary>
     Private Sub OnSaveAndClose(ByVal sender As Object, ByVal e As EventArgs) Handles StartButton.Click
         Dim configurator As New DefaultMp3Configurator
-        configurator.ConvertFile(OutputPathTextBox.Text)
+        configurator.ConvertFile(lamePathTextBox.Text)
         If Not AppSettings.IsRunning Then
             MsgBox(UiText.Lines(39), MsgBoxStyle.Exclamation, Application.ProductName)
             Dim strEncoderPath As String
             strEncoderPath = IniFile.ReadIniString(UiText.Lines(40), UiText.Lines(41))
             If strEncoderPath <> String.Empty Then
-                OutputPathTextBox.Text = strEncoderPath
+                lamePathTextBox.Text = strEncoderPath
                 AppSettings.OutputFolder = strEncoderPath
-                configurator.ConvertFile(OutputPathTextBox.Text)
+                configurator.ConvertFile(lamePathTextBox.Text)
             End If
         End If
         configurator = Nothing
@@ -195,32 +195,32 @@ Partial Public Class Parameters
     ''' This box gates the six output detail controls handled below. Its own flag is stored as 1 or
     ''' 0.
     ''' </summary>
-    Private Sub OnMp3VbrToggled(ByVal sender As Object, ByVal e As EventArgs) Handles CopyTagsCheckBox.CheckedChanged
-        If CopyTagsCheckBox.Checked Then
+    Private Sub OnMp3VbrToggled(ByVal sender As Object, ByVal e As EventArgs) Handles chkMp3Vbr.CheckedChanged
+        If chkMp3Vbr.Checked Then
             AppSettings.OutputOptions.OutEndTime = 1
-            CodecComboBox.Enabled = True
+            comboMp3Method.Enabled = True
             QualityComboBox.Enabled = True
             ChannelsComboBox.Enabled = True
             SampleRateComboBox.Enabled = True
             BitrateComboBox.Enabled = True
-            NormalizeCheckBox.Enabled = True
+            chkWriteVbrHeader.Enabled = True
         Else
             AppSettings.OutputOptions.OutEndTime = 0
-            CodecComboBox.Enabled = False
+            comboMp3Method.Enabled = False
             QualityComboBox.Enabled = False
             ChannelsComboBox.Enabled = False
             SampleRateComboBox.Enabled = False
             BitrateComboBox.Enabled = False
-            NormalizeCheckBox.Enabled = False
+            chkWriteVbrHeader.Enabled = False
         End If
     End Sub
 
-    Private Sub OnMp3BitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ThreadCountComboBox.SelectedIndexChanged
-        AppSettings.OutputOptions.OutBitrate = CInt(ThreadCountComboBox.Text)
+    Private Sub OnMp3BitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboMp3Bitrate.SelectedIndexChanged
+        AppSettings.OutputOptions.OutBitrate = CInt(comboMp3Bitrate.Text)
     End Sub
 
-    Private Sub OnChannelModeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles VbrModeComboBox.SelectedIndexChanged
-        AppSettings.OutputOptions.OutFormat = VbrModeComboBox.Text
+    Private Sub OnChannelModeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboMp3Channel.SelectedIndexChanged
+        AppSettings.OutputOptions.OutFormat = comboMp3Channel.Text
     End Sub
 
     Private Sub OnPrivateFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles KeepDateCheckBox.CheckedChanged
@@ -240,8 +240,8 @@ Partial Public Class Parameters
         AppSettings.OutputOptions.OutStartTime = CInt(ReplaceOriginalCheckBox.Checked)
     End Sub
 
-    Private Sub OnVbrMethodChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CodecComboBox.SelectedIndexChanged
-        AppSettings.OutputOptions.OutExtension = CodecComboBox.Text
+    Private Sub OnVbrMethodChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboMp3Method.SelectedIndexChanged
+        AppSettings.OutputOptions.OutExtension = comboMp3Method.Text
     End Sub
 
     Private Sub OnMp3MaxBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles QualityComboBox.SelectedIndexChanged
@@ -260,16 +260,16 @@ Partial Public Class Parameters
         AppSettings.OutputOptions.OutSampleRate = CInt(BitrateComboBox.Text)
     End Sub
 
-    Private Sub OnVbrHeaderChecked(ByVal sender As Object, ByVal e As EventArgs) Handles NormalizeCheckBox.CheckedChanged
-        AppSettings.OutputOptions.OutDelay = CInt(NormalizeCheckBox.Checked)
+    Private Sub OnVbrHeaderChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkWriteVbrHeader.CheckedChanged
+        AppSettings.OutputOptions.OutDelay = CInt(chkWriteVbrHeader.Checked)
     End Sub
 
     ''' <summary>
     ''' The same index also selects the format in MainForm.ComboFormat, so it must be valid for both
     ''' controls.
     ''' </summary>
-    Private Sub OnOutputFormatChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DitherComboBox.SelectedIndexChanged
-        AppSettings.MaxRetries = DitherComboBox.SelectedIndex
+    Private Sub OnOutputFormatChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboFormat.SelectedIndexChanged
+        AppSettings.MaxRetries = comboFormat.SelectedIndex
         My.Forms.MainForm.ComboFormat.SelectedIndex = AppSettings.MaxRetries
     End Sub
 
@@ -283,26 +283,26 @@ Partial Public Class Parameters
             If FolderDialog.SelectedPath <> String.Empty Then
                 AppSettings.SettingsFolder = FolderDialog.SelectedPath
                 AppSettings.AppendBackslash(AppSettings.SettingsFolder)
-                FileNameTextBox.Text = AppSettings.SettingsFolder
+                outputFolderTextBox.Text = AppSettings.SettingsFolder
             End If
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub OnUseSourceFolderChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TrimSilenceCheckBox.CheckedChanged
-        AppSettings.UseSourceFolder = TrimSilenceCheckBox.Checked
+    Private Sub OnUseSourceFolderChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkSourceFolder.CheckedChanged
+        AppSettings.UseSourceFolder = chkSourceFolder.Checked
         If AppSettings.UseSourceFolder Then
-            FileNameTextBox.Enabled = False
+            outputFolderTextBox.Enabled = False
             BrowseButton.Enabled = False
         Else
-            FileNameTextBox.Enabled = True
+            outputFolderTextBox.Enabled = True
             BrowseButton.Enabled = True
         End If
     End Sub
 
     ''' <summary>
     ''' These are the same steps as OnBrowseFolderClicked, and both handlers update SettingsFolder
-    ''' and FileNameTextBox.
+    ''' and outputFolderTextBox.
     ''' </summary>
     Private Sub OnBrowseOutputFolderClicked(ByVal sender As Object, ByVal e As EventArgs) Handles ActionButton.Click
         Try
@@ -310,7 +310,7 @@ Partial Public Class Parameters
             If FolderDialog.SelectedPath <> String.Empty Then
                 AppSettings.SettingsFolder = FolderDialog.SelectedPath
                 AppSettings.AppendBackslash(AppSettings.SettingsFolder)
-                FileNameTextBox.Text = AppSettings.SettingsFolder
+                outputFolderTextBox.Text = AppSettings.SettingsFolder
             End If
         Catch ex As Exception
         End Try

@@ -11,7 +11,7 @@ Partial Class Parameters
         Me.GeneralTab = New System.Windows.Forms.TabPage()
         Me.LogoPicture = New System.Windows.Forms.PictureBox()
         Me.TitleLabel = New System.Windows.Forms.Label()
-        Me.FormatComboBox = New System.Windows.Forms.ComboBox()
+        Me.comboFlac = New System.Windows.Forms.ComboBox()
         Me.BitrateTab = New System.Windows.Forms.TabPage()
         Me.OutputGroupBox = New System.Windows.Forms.GroupBox()
         Me.ContainerComboBox = New System.Windows.Forms.ComboBox()
@@ -22,7 +22,7 @@ Partial Class Parameters
         Me.ResamplerLabel = New System.Windows.Forms.Label()
         Me.DepthComboBox = New System.Windows.Forms.ComboBox()
         Me.DepthLabel = New System.Windows.Forms.Label()
-        Me.FastStartCheckBox = New System.Windows.Forms.CheckBox()
+        Me.chkVbrOgg = New System.Windows.Forms.CheckBox()
         Me.ProfileComboBox = New System.Windows.Forms.ComboBox()
         Me.ProfileLabel = New System.Windows.Forms.Label()
         Me.ChannelMapComboBox = New System.Windows.Forms.ComboBox()
@@ -39,26 +39,26 @@ Partial Class Parameters
         Me.SampleRateComboBox = New System.Windows.Forms.ComboBox()
         Me.ChannelsComboBox = New System.Windows.Forms.ComboBox()
         Me.QualityComboBox = New System.Windows.Forms.ComboBox()
-        Me.CodecComboBox = New System.Windows.Forms.ComboBox()
-        Me.NormalizeCheckBox = New System.Windows.Forms.CheckBox()
+        Me.comboMp3Method = New System.Windows.Forms.ComboBox()
+        Me.chkWriteVbrHeader = New System.Windows.Forms.CheckBox()
         Me.BitrateLabel = New System.Windows.Forms.Label()
         Me.SampleRateLabel = New System.Windows.Forms.Label()
         Me.ChannelsLabel = New System.Windows.Forms.Label()
         Me.QualityLabel = New System.Windows.Forms.Label()
         Me.CodecLabel = New System.Windows.Forms.Label()
-        Me.CopyTagsCheckBox = New System.Windows.Forms.CheckBox()
-        Me.VbrModeComboBox = New System.Windows.Forms.ComboBox()
-        Me.ThreadCountComboBox = New System.Windows.Forms.ComboBox()
+        Me.chkMp3Vbr = New System.Windows.Forms.CheckBox()
+        Me.comboMp3Channel = New System.Windows.Forms.ComboBox()
+        Me.comboMp3Bitrate = New System.Windows.Forms.ComboBox()
         Me.VbrModeLabel = New System.Windows.Forms.Label()
         Me.ThreadCountLabel = New System.Windows.Forms.Label()
-        Me.OutputPathTextBox = New System.Windows.Forms.TextBox()
+        Me.lamePathTextBox = New System.Windows.Forms.TextBox()
         Me.OutputPathLabel = New System.Windows.Forms.Label()
         Me.AdvancedTab = New System.Windows.Forms.TabPage()
-        Me.TrimSilenceCheckBox = New System.Windows.Forms.CheckBox()
-        Me.DitherComboBox = New System.Windows.Forms.ComboBox()
+        Me.chkSourceFolder = New System.Windows.Forms.CheckBox()
+        Me.comboFormat = New System.Windows.Forms.ComboBox()
         Me.DitherLabel = New System.Windows.Forms.Label()
         Me.BrowseButton = New System.Windows.Forms.Button()
-        Me.FileNameTextBox = New System.Windows.Forms.TextBox()
+        Me.outputFolderTextBox = New System.Windows.Forms.TextBox()
         Me.FileNameLabel = New System.Windows.Forms.Label()
         Me.SettingsTabControl = New System.Windows.Forms.TabControl()
         Me.FolderDialog = New System.Windows.Forms.FolderBrowserDialog()
@@ -162,7 +162,7 @@ Partial Class Parameters
         '
         Me.GeneralTab.Controls.Add(Me.LogoPicture)
         Me.GeneralTab.Controls.Add(Me.TitleLabel)
-        Me.GeneralTab.Controls.Add(Me.FormatComboBox)
+        Me.GeneralTab.Controls.Add(Me.comboFlac)
         Me.GeneralTab.Location = New System.Drawing.Point(4, 22)
         Me.GeneralTab.Name = StringTable.rt(-116420811)
         Me.GeneralTab.Size = New System.Drawing.Size(371, 256)
@@ -188,15 +188,15 @@ Partial Class Parameters
         Me.TitleLabel.TabIndex = 10
         Me.TitleLabel.Text = StringTable.rt(-116420826)
         '
-        'FormatComboBox
+        'comboFlac
         '
-        Me.FormatComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.FormatComboBox.FormattingEnabled = True
-        Me.FormatComboBox.Items.AddRange(New Object() {StringTable.rt(-116420777), StringTable.rt(-116420742), StringTable.rt(-116420748), StringTable.rt(-116420762), StringTable.rt(-116420720), StringTable.rt(-116420734), StringTable.rt(-116420690), StringTable.rt(-116420648), StringTable.rt(-116420662)})
-        Me.FormatComboBox.Location = New System.Drawing.Point(86, 206)
-        Me.FormatComboBox.Name = StringTable.rt(-116420611)
-        Me.FormatComboBox.Size = New System.Drawing.Size(253, 21)
-        Me.FormatComboBox.TabIndex = 9
+        Me.comboFlac.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.comboFlac.FormattingEnabled = True
+        Me.comboFlac.Items.AddRange(New Object() {StringTable.rt(-116420777), StringTable.rt(-116420742), StringTable.rt(-116420748), StringTable.rt(-116420762), StringTable.rt(-116420720), StringTable.rt(-116420734), StringTable.rt(-116420690), StringTable.rt(-116420648), StringTable.rt(-116420662)})
+        Me.comboFlac.Location = New System.Drawing.Point(86, 206)
+        Me.comboFlac.Name = StringTable.rt(-116420611)
+        Me.comboFlac.Size = New System.Drawing.Size(253, 21)
+        Me.comboFlac.TabIndex = 9
         '
         'BitrateTab
         '
@@ -264,7 +264,7 @@ Partial Class Parameters
         Me.EncoderGroupBox.Controls.Add(Me.ResamplerLabel)
         Me.EncoderGroupBox.Controls.Add(Me.DepthComboBox)
         Me.EncoderGroupBox.Controls.Add(Me.DepthLabel)
-        Me.EncoderGroupBox.Controls.Add(Me.FastStartCheckBox)
+        Me.EncoderGroupBox.Controls.Add(Me.chkVbrOgg)
         Me.EncoderGroupBox.Location = New System.Drawing.Point(187, 153)
         Me.EncoderGroupBox.Name = StringTable.rt(-116421428)
         Me.EncoderGroupBox.Size = New System.Drawing.Size(162, 89)
@@ -312,15 +312,15 @@ Partial Class Parameters
         Me.DepthLabel.TabIndex = 28
         Me.DepthLabel.Text = StringTable.rt(-116421126)
         '
-        'FastStartCheckBox
+        'chkVbrOgg
         '
-        Me.FastStartCheckBox.AutoSize = True
-        Me.FastStartCheckBox.Location = New System.Drawing.Point(17, 19)
-        Me.FastStartCheckBox.Name = StringTable.rt(-116421137)
-        Me.FastStartCheckBox.Size = New System.Drawing.Size(65, 17)
-        Me.FastStartCheckBox.TabIndex = 11
-        Me.FastStartCheckBox.Text = StringTable.rt(-116421422)
-        Me.FastStartCheckBox.UseVisualStyleBackColor = True
+        Me.chkVbrOgg.AutoSize = True
+        Me.chkVbrOgg.Location = New System.Drawing.Point(17, 19)
+        Me.chkVbrOgg.Name = StringTable.rt(-116421137)
+        Me.chkVbrOgg.Size = New System.Drawing.Size(65, 17)
+        Me.chkVbrOgg.TabIndex = 11
+        Me.chkVbrOgg.Text = StringTable.rt(-116421422)
+        Me.chkVbrOgg.UseVisualStyleBackColor = True
         '
         'ProfileComboBox
         '
@@ -398,19 +398,19 @@ Partial Class Parameters
         Me.ChannelsTab.Controls.Add(Me.SampleRateComboBox)
         Me.ChannelsTab.Controls.Add(Me.ChannelsComboBox)
         Me.ChannelsTab.Controls.Add(Me.QualityComboBox)
-        Me.ChannelsTab.Controls.Add(Me.CodecComboBox)
-        Me.ChannelsTab.Controls.Add(Me.NormalizeCheckBox)
+        Me.ChannelsTab.Controls.Add(Me.comboMp3Method)
+        Me.ChannelsTab.Controls.Add(Me.chkWriteVbrHeader)
         Me.ChannelsTab.Controls.Add(Me.BitrateLabel)
         Me.ChannelsTab.Controls.Add(Me.SampleRateLabel)
         Me.ChannelsTab.Controls.Add(Me.ChannelsLabel)
         Me.ChannelsTab.Controls.Add(Me.QualityLabel)
         Me.ChannelsTab.Controls.Add(Me.CodecLabel)
-        Me.ChannelsTab.Controls.Add(Me.CopyTagsCheckBox)
-        Me.ChannelsTab.Controls.Add(Me.VbrModeComboBox)
-        Me.ChannelsTab.Controls.Add(Me.ThreadCountComboBox)
+        Me.ChannelsTab.Controls.Add(Me.chkMp3Vbr)
+        Me.ChannelsTab.Controls.Add(Me.comboMp3Channel)
+        Me.ChannelsTab.Controls.Add(Me.comboMp3Bitrate)
         Me.ChannelsTab.Controls.Add(Me.VbrModeLabel)
         Me.ChannelsTab.Controls.Add(Me.ThreadCountLabel)
-        Me.ChannelsTab.Controls.Add(Me.OutputPathTextBox)
+        Me.ChannelsTab.Controls.Add(Me.lamePathTextBox)
         Me.ChannelsTab.Controls.Add(Me.OutputPathLabel)
         Me.ChannelsTab.Location = New System.Drawing.Point(4, 22)
         Me.ChannelsTab.Name = StringTable.rt(-116421873)
@@ -504,27 +504,27 @@ Partial Class Parameters
         Me.QualityComboBox.Size = New System.Drawing.Size(82, 21)
         Me.QualityComboBox.TabIndex = 18
         '
-        'CodecComboBox
+        'comboMp3Method
         '
-        Me.CodecComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.CodecComboBox.Enabled = False
-        Me.CodecComboBox.FormattingEnabled = True
-        Me.CodecComboBox.Items.AddRange(New Object() {StringTable.rt(-116422270), StringTable.rt(-116422212), StringTable.rt(-116422230), StringTable.rt(-116422240), StringTable.rt(-116422416)})
-        Me.CodecComboBox.Location = New System.Drawing.Point(83, 158)
-        Me.CodecComboBox.Name = StringTable.rt(-116422179)
-        Me.CodecComboBox.Size = New System.Drawing.Size(82, 21)
-        Me.CodecComboBox.TabIndex = 17
+        Me.comboMp3Method.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.comboMp3Method.Enabled = False
+        Me.comboMp3Method.FormattingEnabled = True
+        Me.comboMp3Method.Items.AddRange(New Object() {StringTable.rt(-116422270), StringTable.rt(-116422212), StringTable.rt(-116422230), StringTable.rt(-116422240), StringTable.rt(-116422416)})
+        Me.comboMp3Method.Location = New System.Drawing.Point(83, 158)
+        Me.comboMp3Method.Name = StringTable.rt(-116422179)
+        Me.comboMp3Method.Size = New System.Drawing.Size(82, 21)
+        Me.comboMp3Method.TabIndex = 17
         '
-        'NormalizeCheckBox
+        'chkWriteVbrHeader
         '
-        Me.NormalizeCheckBox.AutoSize = True
-        Me.NormalizeCheckBox.Enabled = False
-        Me.NormalizeCheckBox.Location = New System.Drawing.Point(190, 216)
-        Me.NormalizeCheckBox.Name = StringTable.rt(-116422208)
-        Me.NormalizeCheckBox.Size = New System.Drawing.Size(114, 17)
-        Me.NormalizeCheckBox.TabIndex = 16
-        Me.NormalizeCheckBox.Text = StringTable.rt(-116422168)
-        Me.NormalizeCheckBox.UseVisualStyleBackColor = True
+        Me.chkWriteVbrHeader.AutoSize = True
+        Me.chkWriteVbrHeader.Enabled = False
+        Me.chkWriteVbrHeader.Location = New System.Drawing.Point(190, 216)
+        Me.chkWriteVbrHeader.Name = StringTable.rt(-116422208)
+        Me.chkWriteVbrHeader.Size = New System.Drawing.Size(114, 17)
+        Me.chkWriteVbrHeader.TabIndex = 16
+        Me.chkWriteVbrHeader.Text = StringTable.rt(-116422168)
+        Me.chkWriteVbrHeader.UseVisualStyleBackColor = True
         '
         'BitrateLabel
         '
@@ -571,35 +571,35 @@ Partial Class Parameters
         Me.CodecLabel.TabIndex = 11
         Me.CodecLabel.Text = StringTable.rt(-116419028)
         '
-        'CopyTagsCheckBox
+        'chkMp3Vbr
         '
-        Me.CopyTagsCheckBox.AutoSize = True
-        Me.CopyTagsCheckBox.Location = New System.Drawing.Point(23, 132)
-        Me.CopyTagsCheckBox.Name = StringTable.rt(-116418978)
-        Me.CopyTagsCheckBox.Size = New System.Drawing.Size(89, 17)
-        Me.CopyTagsCheckBox.TabIndex = 10
-        Me.CopyTagsCheckBox.Text = StringTable.rt(-116418994)
-        Me.CopyTagsCheckBox.UseVisualStyleBackColor = True
+        Me.chkMp3Vbr.AutoSize = True
+        Me.chkMp3Vbr.Location = New System.Drawing.Point(23, 132)
+        Me.chkMp3Vbr.Name = StringTable.rt(-116418978)
+        Me.chkMp3Vbr.Size = New System.Drawing.Size(89, 17)
+        Me.chkMp3Vbr.TabIndex = 10
+        Me.chkMp3Vbr.Text = StringTable.rt(-116418994)
+        Me.chkMp3Vbr.UseVisualStyleBackColor = True
         '
-        'VbrModeComboBox
+        'comboMp3Channel
         '
-        Me.VbrModeComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.VbrModeComboBox.FormattingEnabled = True
-        Me.VbrModeComboBox.Items.AddRange(New Object() {StringTable.rt(-116418948), StringTable.rt(-116418967), StringTable.rt(-116418972), StringTable.rt(-116418935)})
-        Me.VbrModeComboBox.Location = New System.Drawing.Point(81, 73)
-        Me.VbrModeComboBox.Name = StringTable.rt(-116418882)
-        Me.VbrModeComboBox.Size = New System.Drawing.Size(253, 21)
-        Me.VbrModeComboBox.TabIndex = 9
+        Me.comboMp3Channel.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.comboMp3Channel.FormattingEnabled = True
+        Me.comboMp3Channel.Items.AddRange(New Object() {StringTable.rt(-116418948), StringTable.rt(-116418967), StringTable.rt(-116418972), StringTable.rt(-116418935)})
+        Me.comboMp3Channel.Location = New System.Drawing.Point(81, 73)
+        Me.comboMp3Channel.Name = StringTable.rt(-116418882)
+        Me.comboMp3Channel.Size = New System.Drawing.Size(253, 21)
+        Me.comboMp3Channel.TabIndex = 9
         '
-        'ThreadCountComboBox
+        'comboMp3Bitrate
         '
-        Me.ThreadCountComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ThreadCountComboBox.FormattingEnabled = True
-        Me.ThreadCountComboBox.Items.AddRange(New Object() {StringTable.rt(-116421533), StringTable.rt(-116421398), StringTable.rt(-116421407), StringTable.rt(-116421352), StringTable.rt(-116421353), StringTable.rt(-116421362), StringTable.rt(-116421371), StringTable.rt(-116421316), StringTable.rt(-116421333), StringTable.rt(-116421342), StringTable.rt(-116421287), StringTable.rt(-116421289), StringTable.rt(-116421299), StringTable.rt(-116421253), StringTable.rt(-116421263), StringTable.rt(-116421265), StringTable.rt(-116421275)})
-        Me.ThreadCountComboBox.Location = New System.Drawing.Point(81, 46)
-        Me.ThreadCountComboBox.Name = StringTable.rt(-116418912)
-        Me.ThreadCountComboBox.Size = New System.Drawing.Size(253, 21)
-        Me.ThreadCountComboBox.TabIndex = 8
+        Me.comboMp3Bitrate.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.comboMp3Bitrate.FormattingEnabled = True
+        Me.comboMp3Bitrate.Items.AddRange(New Object() {StringTable.rt(-116421533), StringTable.rt(-116421398), StringTable.rt(-116421407), StringTable.rt(-116421352), StringTable.rt(-116421353), StringTable.rt(-116421362), StringTable.rt(-116421371), StringTable.rt(-116421316), StringTable.rt(-116421333), StringTable.rt(-116421342), StringTable.rt(-116421287), StringTable.rt(-116421289), StringTable.rt(-116421299), StringTable.rt(-116421253), StringTable.rt(-116421263), StringTable.rt(-116421265), StringTable.rt(-116421275)})
+        Me.comboMp3Bitrate.Location = New System.Drawing.Point(81, 46)
+        Me.comboMp3Bitrate.Name = StringTable.rt(-116418912)
+        Me.comboMp3Bitrate.Size = New System.Drawing.Size(253, 21)
+        Me.comboMp3Bitrate.TabIndex = 8
         '
         'VbrModeLabel
         '
@@ -619,12 +619,12 @@ Partial Class Parameters
         Me.ThreadCountLabel.TabIndex = 6
         Me.ThreadCountLabel.Text = StringTable.rt(-116418832)
         '
-        'OutputPathTextBox
+        'lamePathTextBox
         '
-        Me.OutputPathTextBox.Location = New System.Drawing.Point(81, 19)
-        Me.OutputPathTextBox.Name = StringTable.rt(-116418847)
-        Me.OutputPathTextBox.Size = New System.Drawing.Size(253, 20)
-        Me.OutputPathTextBox.TabIndex = 4
+        Me.lamePathTextBox.Location = New System.Drawing.Point(81, 19)
+        Me.lamePathTextBox.Name = StringTable.rt(-116418847)
+        Me.lamePathTextBox.Size = New System.Drawing.Size(253, 20)
+        Me.lamePathTextBox.TabIndex = 4
         '
         'OutputPathLabel
         '
@@ -637,11 +637,11 @@ Partial Class Parameters
         '
         'AdvancedTab
         '
-        Me.AdvancedTab.Controls.Add(Me.TrimSilenceCheckBox)
-        Me.AdvancedTab.Controls.Add(Me.DitherComboBox)
+        Me.AdvancedTab.Controls.Add(Me.chkSourceFolder)
+        Me.AdvancedTab.Controls.Add(Me.comboFormat)
         Me.AdvancedTab.Controls.Add(Me.DitherLabel)
         Me.AdvancedTab.Controls.Add(Me.BrowseButton)
-        Me.AdvancedTab.Controls.Add(Me.FileNameTextBox)
+        Me.AdvancedTab.Controls.Add(Me.outputFolderTextBox)
         Me.AdvancedTab.Controls.Add(Me.FileNameLabel)
         Me.AdvancedTab.Location = New System.Drawing.Point(4, 22)
         Me.AdvancedTab.Name = StringTable.rt(-116418767)
@@ -651,25 +651,25 @@ Partial Class Parameters
         Me.AdvancedTab.Text = StringTable.rt(-116418782)
         Me.AdvancedTab.UseVisualStyleBackColor = True
         '
-        'TrimSilenceCheckBox
+        'chkSourceFolder
         '
-        Me.TrimSilenceCheckBox.AutoSize = True
-        Me.TrimSilenceCheckBox.Location = New System.Drawing.Point(9, 16)
-        Me.TrimSilenceCheckBox.Name = StringTable.rt(-116418724)
-        Me.TrimSilenceCheckBox.Size = New System.Drawing.Size(146, 17)
-        Me.TrimSilenceCheckBox.TabIndex = 5
-        Me.TrimSilenceCheckBox.Text = StringTable.rt(-116418740)
-        Me.TrimSilenceCheckBox.UseVisualStyleBackColor = True
+        Me.chkSourceFolder.AutoSize = True
+        Me.chkSourceFolder.Location = New System.Drawing.Point(9, 16)
+        Me.chkSourceFolder.Name = StringTable.rt(-116418724)
+        Me.chkSourceFolder.Size = New System.Drawing.Size(146, 17)
+        Me.chkSourceFolder.TabIndex = 5
+        Me.chkSourceFolder.Text = StringTable.rt(-116418740)
+        Me.chkSourceFolder.UseVisualStyleBackColor = True
         '
-        'DitherComboBox
+        'comboFormat
         '
-        Me.DitherComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.DitherComboBox.FormattingEnabled = True
-        Me.DitherComboBox.Items.AddRange(New Object() {StringTable.rt(-116418719), StringTable.rt(-116408506), StringTable.rt(-116408452), StringTable.rt(-116421602), StringTable.rt(-116408480), StringTable.rt(-116408419)})
-        Me.DitherComboBox.Location = New System.Drawing.Point(89, 124)
-        Me.DitherComboBox.Name = StringTable.rt(-116418684)
-        Me.DitherComboBox.Size = New System.Drawing.Size(236, 21)
-        Me.DitherComboBox.TabIndex = 4
+        Me.comboFormat.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.comboFormat.FormattingEnabled = True
+        Me.comboFormat.Items.AddRange(New Object() {StringTable.rt(-116418719), StringTable.rt(-116408506), StringTable.rt(-116408452), StringTable.rt(-116421602), StringTable.rt(-116408480), StringTable.rt(-116408419)})
+        Me.comboFormat.Location = New System.Drawing.Point(89, 124)
+        Me.comboFormat.Name = StringTable.rt(-116418684)
+        Me.comboFormat.Size = New System.Drawing.Size(236, 21)
+        Me.comboFormat.TabIndex = 4
         '
         'DitherLabel
         '
@@ -689,12 +689,12 @@ Partial Class Parameters
         Me.BrowseButton.Text = StringTable.rt(-116418566)
         Me.BrowseButton.UseVisualStyleBackColor = True
         '
-        'FileNameTextBox
+        'outputFolderTextBox
         '
-        Me.FileNameTextBox.Location = New System.Drawing.Point(9, 61)
-        Me.FileNameTextBox.Name = StringTable.rt(-116420935)
-        Me.FileNameTextBox.Size = New System.Drawing.Size(316, 20)
-        Me.FileNameTextBox.TabIndex = 1
+        Me.outputFolderTextBox.Location = New System.Drawing.Point(9, 61)
+        Me.outputFolderTextBox.Name = StringTable.rt(-116420935)
+        Me.outputFolderTextBox.Size = New System.Drawing.Size(316, 20)
+        Me.outputFolderTextBox.TabIndex = 1
         '
         'FileNameLabel
         '

@@ -30,8 +30,8 @@ Public Class OptionsTests
             Dim shown As String = Nothing
             WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.Parameters, Sub()
                                                                                      Dim p As Parameters = Free_M4A_Audio_Converter.My.Forms.Parameters
-                                                                                     shown = p.OutputPathTextBox.Text & "|" & p.TrimSilenceCheckBox.Checked & "|" & p.FileNameTextBox.Enabled
-                                                                                     p.OutputPathTextBox.Text = "/usr/bin/lame"
+                                                                                     shown = p.lamePathTextBox.Text & "|" & p.chkSourceFolder.Checked & "|" & p.outputFolderTextBox.Enabled
+                                                                                     p.lamePathTextBox.Text = "/usr/bin/lame"
                                                                                      p.StartButton.PerformClick()
                                                                                  End Sub)
             form.MoveUpButton.PerformClick()
@@ -40,7 +40,7 @@ Public Class OptionsTests
             Assert.Equal("/usr/bin/lame", AppSettings.OutputFolder)
             ' The dialog is opened again and shows the settings as they are now.
             AppSettings.OutputFolder = "/usr/bin/lame-other"
-            WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.Parameters, Sub() shown = Free_M4A_Audio_Converter.My.Forms.Parameters.OutputPathTextBox.Text)
+            WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.Parameters, Sub() shown = Free_M4A_Audio_Converter.My.Forms.Parameters.lamePathTextBox.Text)
             form.MoveUpButton.PerformClick()
             Assert.Equal("/usr/bin/lame-other", shown)
         Finally
@@ -68,17 +68,17 @@ Public Class OptionsTests
             p.Show()
             Application.DoEvents()
             p.MonoMixCheckBox.Checked = True
-            p.FastStartCheckBox.Checked = True
+            p.chkVbrOgg.Checked = True
             Assert.False(p.MonoMixCheckBox.Checked)
             Assert.True(AppSettings.EncodeOptions.IsVbr)
             Assert.False(AppSettings.EncodeOptions.IsMono)
             p.MonoMixCheckBox.Checked = True
-            Assert.False(p.FastStartCheckBox.Checked)
+            Assert.False(p.chkVbrOgg.Checked)
             Assert.True(AppSettings.EncodeOptions.IsMono)
-            p.TrimSilenceCheckBox.Checked = False
-            Assert.True(p.FileNameTextBox.Enabled And p.BrowseButton.Enabled)
-            p.TrimSilenceCheckBox.Checked = True
-            Assert.False(p.FileNameTextBox.Enabled Or p.BrowseButton.Enabled)
+            p.chkSourceFolder.Checked = False
+            Assert.True(p.outputFolderTextBox.Enabled And p.BrowseButton.Enabled)
+            p.chkSourceFolder.Checked = True
+            Assert.False(p.outputFolderTextBox.Enabled Or p.BrowseButton.Enabled)
             Assert.True(AppSettings.UseSourceFolder)
         End Using
     End Sub
