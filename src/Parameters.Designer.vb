@@ -72,10 +72,10 @@ Partial Class Parameters
     Friend WithEvents chkVbrOgg As System.Windows.Forms.CheckBox
     Friend WithEvents ContainerComboBox As System.Windows.Forms.ComboBox
     Friend WithEvents ContainerLabel As System.Windows.Forms.Label
-    Friend WithEvents ReplaceOriginalCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents OverwriteCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents DeleteSourceCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents KeepDateCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents chkOriginal As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCopyright As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCrc As System.Windows.Forms.CheckBox
+    Friend WithEvents chkPrivate As System.Windows.Forms.CheckBox
     Friend WithEvents folderBrowser As System.Windows.Forms.FolderBrowserDialog
     Friend WithEvents tabPage10 As System.Windows.Forms.TabPage
     Friend WithEvents comboBox16 As System.Windows.Forms.ComboBox

@@ -19,10 +19,10 @@ Partial Public Class Parameters
         OutputPathLabel.Text = UiText.Lines(97)
         ThreadCountLabel.Text = UiText.Lines(98)
         VbrModeLabel.Text = UiText.Lines(99)
-        KeepDateCheckBox.Text = UiText.Lines(100)
-        DeleteSourceCheckBox.Text = UiText.Lines(101)
-        OverwriteCheckBox.Text = UiText.Lines(102)
-        ReplaceOriginalCheckBox.Text = UiText.Lines(103)
+        chkPrivate.Text = UiText.Lines(100)
+        chkCrc.Text = UiText.Lines(101)
+        chkCopyright.Text = UiText.Lines(102)
+        chkOriginal.Text = UiText.Lines(103)
         chkMp3Vbr.Text = UiText.Lines(104)
         CodecLabel.Text = UiText.Lines(105)
         QualityLabel.Text = UiText.Lines(106)
@@ -78,10 +78,10 @@ Partial Public Class Parameters
         ' These options are stored as integers, and any nonzero value counts as checked. The
         ' checkbox handlers store CInt(Boolean), which is -1 for True, while OnMp3VbrToggled
         ' stores 1. Both read back as checked.
-        KeepDateCheckBox.Checked = AppSettings.OutputOptions.OutChannels <> 0
-        DeleteSourceCheckBox.Checked = AppSettings.OutputOptions.OutQuality <> 0
-        OverwriteCheckBox.Checked = AppSettings.OutputOptions.OutGain <> 0
-        ReplaceOriginalCheckBox.Checked = AppSettings.OutputOptions.OutStartTime <> 0
+        chkPrivate.Checked = AppSettings.OutputOptions.OutChannels <> 0
+        chkCrc.Checked = AppSettings.OutputOptions.OutQuality <> 0
+        chkCopyright.Checked = AppSettings.OutputOptions.OutGain <> 0
+        chkOriginal.Checked = AppSettings.OutputOptions.OutStartTime <> 0
         chkMp3Vbr.Checked = AppSettings.OutputOptions.OutEndTime <> 0
         comboMp3Method.Text = AppSettings.OutputOptions.OutExtension
         QualityComboBox.Text = AppSettings.OutputOptions.FallbackBitrate.ToString
@@ -223,21 +223,21 @@ Partial Public Class Parameters
         AppSettings.OutputOptions.OutFormat = comboMp3Channel.Text
     End Sub
 
-    Private Sub OnPrivateFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles KeepDateCheckBox.CheckedChanged
+    Private Sub OnPrivateFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkPrivate.CheckedChanged
         ' CInt(True) is -1 in Visual Basic, so the stored flag is -1 or 0.
-        AppSettings.OutputOptions.OutChannels = CInt(KeepDateCheckBox.Checked)
+        AppSettings.OutputOptions.OutChannels = CInt(chkPrivate.Checked)
     End Sub
 
-    Private Sub OnCrcChecked(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteSourceCheckBox.CheckedChanged
-        AppSettings.OutputOptions.OutQuality = CInt(DeleteSourceCheckBox.Checked)
+    Private Sub OnCrcChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkCrc.CheckedChanged
+        AppSettings.OutputOptions.OutQuality = CInt(chkCrc.Checked)
     End Sub
 
-    Private Sub OnCopyrightFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles OverwriteCheckBox.CheckedChanged
-        AppSettings.OutputOptions.OutGain = CInt(OverwriteCheckBox.Checked)
+    Private Sub OnCopyrightFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkCopyright.CheckedChanged
+        AppSettings.OutputOptions.OutGain = CInt(chkCopyright.Checked)
     End Sub
 
-    Private Sub OnOriginalFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles ReplaceOriginalCheckBox.CheckedChanged
-        AppSettings.OutputOptions.OutStartTime = CInt(ReplaceOriginalCheckBox.Checked)
+    Private Sub OnOriginalFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkOriginal.CheckedChanged
+        AppSettings.OutputOptions.OutStartTime = CInt(chkOriginal.Checked)
     End Sub
 
     Private Sub OnVbrMethodChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboMp3Method.SelectedIndexChanged

@@ -31,10 +31,10 @@ Partial Class Parameters
         Me.GainLabel = New System.Windows.Forms.Label()
         Me.PreviewPicture = New System.Windows.Forms.PictureBox()
         Me.ChannelsTab = New System.Windows.Forms.TabPage()
-        Me.ReplaceOriginalCheckBox = New System.Windows.Forms.CheckBox()
-        Me.OverwriteCheckBox = New System.Windows.Forms.CheckBox()
-        Me.DeleteSourceCheckBox = New System.Windows.Forms.CheckBox()
-        Me.KeepDateCheckBox = New System.Windows.Forms.CheckBox()
+        Me.chkOriginal = New System.Windows.Forms.CheckBox()
+        Me.chkCopyright = New System.Windows.Forms.CheckBox()
+        Me.chkCrc = New System.Windows.Forms.CheckBox()
+        Me.chkPrivate = New System.Windows.Forms.CheckBox()
         Me.BitrateComboBox = New System.Windows.Forms.ComboBox()
         Me.SampleRateComboBox = New System.Windows.Forms.ComboBox()
         Me.ChannelsComboBox = New System.Windows.Forms.ComboBox()
@@ -390,10 +390,10 @@ Partial Class Parameters
         '
         'ChannelsTab
         '
-        Me.ChannelsTab.Controls.Add(Me.ReplaceOriginalCheckBox)
-        Me.ChannelsTab.Controls.Add(Me.OverwriteCheckBox)
-        Me.ChannelsTab.Controls.Add(Me.DeleteSourceCheckBox)
-        Me.ChannelsTab.Controls.Add(Me.KeepDateCheckBox)
+        Me.ChannelsTab.Controls.Add(Me.chkOriginal)
+        Me.ChannelsTab.Controls.Add(Me.chkCopyright)
+        Me.ChannelsTab.Controls.Add(Me.chkCrc)
+        Me.ChannelsTab.Controls.Add(Me.chkPrivate)
         Me.ChannelsTab.Controls.Add(Me.BitrateComboBox)
         Me.ChannelsTab.Controls.Add(Me.SampleRateComboBox)
         Me.ChannelsTab.Controls.Add(Me.ChannelsComboBox)
@@ -420,45 +420,45 @@ Partial Class Parameters
         Me.ChannelsTab.Text = StringTable.rt(-116408506)
         Me.ChannelsTab.UseVisualStyleBackColor = True
         '
-        'ReplaceOriginalCheckBox
+        'chkOriginal
         '
-        Me.ReplaceOriginalCheckBox.AutoSize = True
-        Me.ReplaceOriginalCheckBox.Location = New System.Drawing.Point(282, 100)
-        Me.ReplaceOriginalCheckBox.Name = StringTable.rt(-116421832)
-        Me.ReplaceOriginalCheckBox.Size = New System.Drawing.Size(59, 17)
-        Me.ReplaceOriginalCheckBox.TabIndex = 25
-        Me.ReplaceOriginalCheckBox.Text = StringTable.rt(-116421848)
-        Me.ReplaceOriginalCheckBox.UseVisualStyleBackColor = True
+        Me.chkOriginal.AutoSize = True
+        Me.chkOriginal.Location = New System.Drawing.Point(282, 100)
+        Me.chkOriginal.Name = StringTable.rt(-116421832)
+        Me.chkOriginal.Size = New System.Drawing.Size(59, 17)
+        Me.chkOriginal.TabIndex = 25
+        Me.chkOriginal.Text = StringTable.rt(-116421848)
+        Me.chkOriginal.UseVisualStyleBackColor = True
         '
-        'OverwriteCheckBox
+        'chkCopyright
         '
-        Me.OverwriteCheckBox.AutoSize = True
-        Me.OverwriteCheckBox.Location = New System.Drawing.Point(215, 100)
-        Me.OverwriteCheckBox.Name = StringTable.rt(-116421798)
-        Me.OverwriteCheckBox.Size = New System.Drawing.Size(61, 17)
-        Me.OverwriteCheckBox.TabIndex = 24
-        Me.OverwriteCheckBox.Text = StringTable.rt(-116421814)
-        Me.OverwriteCheckBox.UseVisualStyleBackColor = True
+        Me.chkCopyright.AutoSize = True
+        Me.chkCopyright.Location = New System.Drawing.Point(215, 100)
+        Me.chkCopyright.Name = StringTable.rt(-116421798)
+        Me.chkCopyright.Size = New System.Drawing.Size(61, 17)
+        Me.chkCopyright.TabIndex = 24
+        Me.chkCopyright.Text = StringTable.rt(-116421814)
+        Me.chkCopyright.UseVisualStyleBackColor = True
         '
-        'DeleteSourceCheckBox
+        'chkCrc
         '
-        Me.DeleteSourceCheckBox.AutoSize = True
-        Me.DeleteSourceCheckBox.Location = New System.Drawing.Point(139, 100)
-        Me.DeleteSourceCheckBox.Name = StringTable.rt(-116421765)
-        Me.DeleteSourceCheckBox.Size = New System.Drawing.Size(70, 17)
-        Me.DeleteSourceCheckBox.TabIndex = 23
-        Me.DeleteSourceCheckBox.Text = StringTable.rt(-116421781)
-        Me.DeleteSourceCheckBox.UseVisualStyleBackColor = True
+        Me.chkCrc.AutoSize = True
+        Me.chkCrc.Location = New System.Drawing.Point(139, 100)
+        Me.chkCrc.Name = StringTable.rt(-116421765)
+        Me.chkCrc.Size = New System.Drawing.Size(70, 17)
+        Me.chkCrc.TabIndex = 23
+        Me.chkCrc.Text = StringTable.rt(-116421781)
+        Me.chkCrc.UseVisualStyleBackColor = True
         '
-        'KeepDateCheckBox
+        'chkPrivate
         '
-        Me.KeepDateCheckBox.AutoSize = True
-        Me.KeepDateCheckBox.Location = New System.Drawing.Point(83, 100)
-        Me.KeepDateCheckBox.Name = StringTable.rt(-116421733)
-        Me.KeepDateCheckBox.Size = New System.Drawing.Size(48, 17)
-        Me.KeepDateCheckBox.TabIndex = 22
-        Me.KeepDateCheckBox.Text = StringTable.rt(-116421749)
-        Me.KeepDateCheckBox.UseVisualStyleBackColor = True
+        Me.chkPrivate.AutoSize = True
+        Me.chkPrivate.Location = New System.Drawing.Point(83, 100)
+        Me.chkPrivate.Name = StringTable.rt(-116421733)
+        Me.chkPrivate.Size = New System.Drawing.Size(48, 17)
+        Me.chkPrivate.TabIndex = 22
+        Me.chkPrivate.Text = StringTable.rt(-116421749)
+        Me.chkPrivate.UseVisualStyleBackColor = True
         '
         'BitrateComboBox
         '
