@@ -139,8 +139,8 @@ Partial Class Parameters
     Friend WithEvents comboBox14 As System.Windows.Forms.ComboBox
     Friend WithEvents label36 As System.Windows.Forms.Label
     Friend WithEvents pictureBox3 As System.Windows.Forms.PictureBox
-    Friend WithEvents GetOptionsTab As System.Windows.Forms.TabPage
-    Friend WithEvents SetLogoBox As System.Windows.Forms.PictureBox
-    Friend WithEvents GetFolderLabel As System.Windows.Forms.Label
-    Friend WithEvents SetQualityCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents optionsTab As System.Windows.Forms.TabPage
+    Friend WithEvents logoBox As System.Windows.Forms.PictureBox
+    Friend WithEvents labelQuality As System.Windows.Forms.Label
+    Friend WithEvents comboQuality As System.Windows.Forms.ComboBox
 End Class

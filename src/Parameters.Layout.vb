@@ -117,10 +117,10 @@ Partial Class Parameters
         Me.ChoiceBox20 = New System.Windows.Forms.ComboBox()
         Me.CaptionLabel22 = New System.Windows.Forms.Label()
         Me.PreviewPicture2 = New System.Windows.Forms.PictureBox()
-        Me.GetOptionsTab = New System.Windows.Forms.TabPage()
-        Me.SetLogoBox = New System.Windows.Forms.PictureBox()
-        Me.GetFolderLabel = New System.Windows.Forms.Label()
-        Me.SetQualityCombo = New System.Windows.Forms.ComboBox()
+        Me.optionsTab = New System.Windows.Forms.TabPage()
+        Me.logoBox = New System.Windows.Forms.PictureBox()
+        Me.labelQuality = New System.Windows.Forms.Label()
+        Me.comboQuality = New System.Windows.Forms.ComboBox()
         Me.SettingsTab1 = New System.Windows.Forms.TabPage()
         Me.ChoiceBox1 = New System.Windows.Forms.ComboBox()
         Me.CaptionLabel1 = New System.Windows.Forms.Label()
@@ -144,8 +144,8 @@ Partial Class Parameters
         Me.OptionGroup1.SuspendLayout()
         Me.OptionGroup2.SuspendLayout()
         CType(Me.PreviewPicture2, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.GetOptionsTab.SuspendLayout()
-        CType(Me.SetLogoBox, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.optionsTab.SuspendLayout()
+        CType(Me.logoBox, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SettingsTab1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -1297,45 +1297,45 @@ Partial Class Parameters
         Me.PreviewPicture2.TabIndex = 0
         Me.PreviewPicture2.TabStop = False
         '
-        'GetOptionsTab
+        'optionsTab
         '
-        Me.GetOptionsTab.Controls.Add(Me.SetLogoBox)
-        Me.GetOptionsTab.Controls.Add(Me.GetFolderLabel)
-        Me.GetOptionsTab.Controls.Add(Me.SetQualityCombo)
-        Me.GetOptionsTab.Location = New System.Drawing.Point(4, 22)
-        Me.GetOptionsTab.Name = StringTable.rt(-116419687)
-        Me.GetOptionsTab.Size = New System.Drawing.Size(371, 256)
-        Me.GetOptionsTab.TabIndex = 4
-        Me.GetOptionsTab.Text = StringTable.rt(-116408480)
-        Me.GetOptionsTab.UseVisualStyleBackColor = True
+        Me.optionsTab.Controls.Add(Me.logoBox)
+        Me.optionsTab.Controls.Add(Me.labelQuality)
+        Me.optionsTab.Controls.Add(Me.comboQuality)
+        Me.optionsTab.Location = New System.Drawing.Point(4, 22)
+        Me.optionsTab.Name = StringTable.rt(-116419687)
+        Me.optionsTab.Size = New System.Drawing.Size(371, 256)
+        Me.optionsTab.TabIndex = 4
+        Me.optionsTab.Text = StringTable.rt(-116408480)
+        Me.optionsTab.UseVisualStyleBackColor = True
         '
-        'SetLogoBox
+        'logoBox
         '
-        Me.SetLogoBox.Image = CType(resources.GetObject(StringTable.rt(-116419702)), System.Drawing.Image)
-        Me.SetLogoBox.Location = New System.Drawing.Point(27, 19)
-        Me.SetLogoBox.Name = StringTable.rt(-116419662)
-        Me.SetLogoBox.Size = New System.Drawing.Size(312, 166)
-        Me.SetLogoBox.TabIndex = 11
-        Me.SetLogoBox.TabStop = False
+        Me.logoBox.Image = CType(resources.GetObject(StringTable.rt(-116419702)), System.Drawing.Image)
+        Me.logoBox.Location = New System.Drawing.Point(27, 19)
+        Me.logoBox.Name = StringTable.rt(-116419662)
+        Me.logoBox.Size = New System.Drawing.Size(312, 166)
+        Me.logoBox.TabIndex = 11
+        Me.logoBox.TabStop = False
         '
-        'GetFolderLabel
+        'labelQuality
         '
-        Me.GetFolderLabel.AutoSize = True
-        Me.GetFolderLabel.Location = New System.Drawing.Point(24, 209)
-        Me.GetFolderLabel.Name = StringTable.rt(-116419680)
-        Me.GetFolderLabel.Size = New System.Drawing.Size(42, 13)
-        Me.GetFolderLabel.TabIndex = 10
-        Me.GetFolderLabel.Text = StringTable.rt(-116420826)
+        Me.labelQuality.AutoSize = True
+        Me.labelQuality.Location = New System.Drawing.Point(24, 209)
+        Me.labelQuality.Name = StringTable.rt(-116419680)
+        Me.labelQuality.Size = New System.Drawing.Size(42, 13)
+        Me.labelQuality.TabIndex = 10
+        Me.labelQuality.Text = StringTable.rt(-116420826)
         '
-        'SetQualityCombo
+        'comboQuality
         '
-        Me.SetQualityCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.SetQualityCombo.FormattingEnabled = True
-        Me.SetQualityCombo.Items.AddRange(New Object() {StringTable.rt(-116420777), StringTable.rt(-116420742), StringTable.rt(-116420748), StringTable.rt(-116420762), StringTable.rt(-116420720), StringTable.rt(-116420734), StringTable.rt(-116420690), StringTable.rt(-116420648), StringTable.rt(-116420662)})
-        Me.SetQualityCombo.Location = New System.Drawing.Point(86, 206)
-        Me.SetQualityCombo.Name = StringTable.rt(-116419630)
-        Me.SetQualityCombo.Size = New System.Drawing.Size(253, 21)
-        Me.SetQualityCombo.TabIndex = 9
+        Me.comboQuality.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.comboQuality.FormattingEnabled = True
+        Me.comboQuality.Items.AddRange(New Object() {StringTable.rt(-116420777), StringTable.rt(-116420742), StringTable.rt(-116420748), StringTable.rt(-116420762), StringTable.rt(-116420720), StringTable.rt(-116420734), StringTable.rt(-116420690), StringTable.rt(-116420648), StringTable.rt(-116420662)})
+        Me.comboQuality.Location = New System.Drawing.Point(86, 206)
+        Me.comboQuality.Name = StringTable.rt(-116419630)
+        Me.comboQuality.Size = New System.Drawing.Size(253, 21)
+        Me.comboQuality.TabIndex = 9
         '
         'SettingsTab1
         '
@@ -1449,9 +1449,9 @@ Partial Class Parameters
         Me.OptionGroup2.ResumeLayout(False)
         Me.OptionGroup2.PerformLayout()
         CType(Me.PreviewPicture2, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.GetOptionsTab.ResumeLayout(False)
-        Me.GetOptionsTab.PerformLayout()
-        CType(Me.SetLogoBox, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.optionsTab.ResumeLayout(False)
+        Me.optionsTab.PerformLayout()
+        CType(Me.logoBox, System.ComponentModel.ISupportInitialize).EndInit()
         Me.SettingsTab1.ResumeLayout(False)
         Me.SettingsTab1.PerformLayout()
         Me.ResumeLayout(False)
