@@ -13,23 +13,23 @@ Partial Public Class Parameters
         SettingsTabControl.TabPages(2).Text = UiText.Lines(123)
         SettingsTabControl.TabPages(3).Text = UiText.Lines(92)
         SettingsTabControl.TabPages(4).Text = UiText.Lines(93)
-        TrimSilenceCheckBox.Text = UiText.Lines(94)
+        chkSourceFolder.Text = UiText.Lines(94)
         FileNameLabel.Text = UiText.Lines(95)
         DitherLabel.Text = UiText.Lines(96)
         OutputPathLabel.Text = UiText.Lines(97)
         ThreadCountLabel.Text = UiText.Lines(98)
         VbrModeLabel.Text = UiText.Lines(99)
-        KeepDateCheckBox.Text = UiText.Lines(100)
-        DeleteSourceCheckBox.Text = UiText.Lines(101)
-        OverwriteCheckBox.Text = UiText.Lines(102)
-        ReplaceOriginalCheckBox.Text = UiText.Lines(103)
-        CopyTagsCheckBox.Text = UiText.Lines(104)
+        chkPrivate.Text = UiText.Lines(100)
+        chkCrc.Text = UiText.Lines(101)
+        chkCopyright.Text = UiText.Lines(102)
+        chkOriginal.Text = UiText.Lines(103)
+        chkMp3Vbr.Text = UiText.Lines(104)
         CodecLabel.Text = UiText.Lines(105)
         QualityLabel.Text = UiText.Lines(106)
         ChannelsLabel.Text = UiText.Lines(107)
         SampleRateLabel.Text = UiText.Lines(108)
         BitrateLabel.Text = UiText.Lines(109)
-        NormalizeCheckBox.Text = UiText.Lines(110)
+        chkWriteVbrHeader.Text = UiText.Lines(110)
         GainLabel.Text = UiText.Lines(111)
         ChannelMapLabel.Text = UiText.Lines(112)
         CaptionLabel4.Text = UiText.Lines(113)
@@ -37,7 +37,7 @@ Partial Public Class Parameters
         MonoMixCheckBox.Text = UiText.Lines(115)
         ContainerLabel.Text = UiText.Lines(116)
         EncoderGroupBox.Text = UiText.Lines(117)
-        FastStartCheckBox.Text = UiText.Lines(118)
+        chkVbrOgg.Text = UiText.Lines(118)
         DepthLabel.Text = UiText.Lines(119)
         ResamplerLabel.Text = UiText.Lines(120)
         ' This label reuses index 116, the ContainerLabel caption. The three labels below likewise
@@ -47,65 +47,65 @@ Partial Public Class Parameters
         CaptionLabel3.Text = UiText.Lines(111)
         CaptionLabel2.Text = UiText.Lines(112)
         CaptionLabel1.Text = UiText.Lines(113)
-        OutputPathTextBox.Text = AppSettings.OutputFolder
-        TrimSilenceCheckBox.Checked = AppSettings.UseSourceFolder
+        lamePathTextBox.Text = AppSettings.OutputFolder
+        chkSourceFolder.Checked = AppSettings.UseSourceFolder
         ' Keep this in step with OnUseSourceFolderChanged, which applies the same enable rule when
         ' the box is toggled.
         If AppSettings.UseSourceFolder Then
-            FileNameTextBox.Enabled = False
+            outputFolderTextBox.Enabled = False
             BrowseButton.Enabled = False
         Else
-            FileNameTextBox.Enabled = True
+            outputFolderTextBox.Enabled = True
             BrowseButton.Enabled = True
         End If
-        FileNameTextBox.Text = AppSettings.SettingsFolder
+        outputFolderTextBox.Text = AppSettings.SettingsFolder
         ' The stored value is used as a list position. It must lie between -1 and Items.Count - 1,
         ' or the assignment throws ArgumentOutOfRangeException.
-        FormatComboBox.SelectedIndex = CInt(AppSettings.ThreadCount)
+        comboFlac.SelectedIndex = CInt(AppSettings.ThreadCount)
         ChannelMapComboBox.Text = AppSettings.EncodeOptions.Channels.ToString
         GainComboBox.Text = AppSettings.EncodeOptions.SampleRate.ToString
         ProfileComboBox.Text = AppSettings.EncodeOptions.Bitrate.ToString
         MonoMixCheckBox.Checked = AppSettings.EncodeOptions.IsMono
-        FastStartCheckBox.Checked = AppSettings.EncodeOptions.IsVbr
+        chkVbrOgg.Checked = AppSettings.EncodeOptions.IsVbr
         ContainerComboBox.Text = AppSettings.EncodeOptions.Level.ToString
         DepthComboBox.Text = AppSettings.EncodeOptions.MinBitrate.ToString
         ResamplerComboBox.Text = AppSettings.EncodeOptions.MaxBitrate.ToString
         ChoiceBox2.Text = CStr(AppSettings.StreamOptions.Channels)
         ChoiceBox1.Text = CStr(AppSettings.StreamOptions.Bitrate)
         ChoiceBox3.Text = CStr(AppSettings.StreamOptions.SampleRate)
-        ThreadCountComboBox.Text = AppSettings.OutputOptions.OutBitrate.ToString
-        VbrModeComboBox.Text = AppSettings.OutputOptions.OutFormat.ToString
+        comboMp3Bitrate.Text = AppSettings.OutputOptions.OutBitrate.ToString
+        comboMp3Channel.Text = AppSettings.OutputOptions.OutFormat.ToString
         ' These options are stored as integers, and any nonzero value counts as checked. The
-        ' checkbox handlers store CInt(Boolean), which is -1 for True, while OnOptionGroupToggled
+        ' checkbox handlers store CInt(Boolean), which is -1 for True, while OnMp3VbrToggled
         ' stores 1. Both read back as checked.
-        KeepDateCheckBox.Checked = AppSettings.OutputOptions.OutChannels <> 0
-        DeleteSourceCheckBox.Checked = AppSettings.OutputOptions.OutQuality <> 0
-        OverwriteCheckBox.Checked = AppSettings.OutputOptions.OutGain <> 0
-        ReplaceOriginalCheckBox.Checked = AppSettings.OutputOptions.OutStartTime <> 0
-        CopyTagsCheckBox.Checked = AppSettings.OutputOptions.OutEndTime <> 0
-        CodecComboBox.Text = AppSettings.OutputOptions.OutExtension
+        chkPrivate.Checked = AppSettings.OutputOptions.OutChannels <> 0
+        chkCrc.Checked = AppSettings.OutputOptions.OutQuality <> 0
+        chkCopyright.Checked = AppSettings.OutputOptions.OutGain <> 0
+        chkOriginal.Checked = AppSettings.OutputOptions.OutStartTime <> 0
+        chkMp3Vbr.Checked = AppSettings.OutputOptions.OutEndTime <> 0
+        comboMp3Method.Text = AppSettings.OutputOptions.OutExtension
         QualityComboBox.Text = AppSettings.OutputOptions.FallbackBitrate.ToString
         ChannelsComboBox.Text = AppSettings.OutputOptions.OutNamePattern
         SampleRateComboBox.Text = AppSettings.OutputOptions.OutFolderPattern
         BitrateComboBox.Text = AppSettings.OutputOptions.OutSampleRate.ToString
-        NormalizeCheckBox.Checked = AppSettings.OutputOptions.OutDelay <> 0
-        ' The same range rule as the format index applies here. OnDeviceIndexChanged also passes
+        chkWriteVbrHeader.Checked = AppSettings.OutputOptions.OutDelay <> 0
+        ' The same range rule as the FLAC quality index applies here. OnOutputFormatChanged also passes
         ' this value on to MainForm.ComboFormat.
-        DitherComboBox.SelectedIndex = AppSettings.MaxRetries
+        comboFormat.SelectedIndex = AppSettings.MaxRetries
     End Sub
 
-    Private Sub OnFormatIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FormatComboBox.SelectedIndexChanged
-        AppSettings.ThreadCount = FormatComboBox.SelectedIndex
+    Private Sub OnFlacQualityChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles comboFlac.SelectedIndexChanged
+        AppSettings.ThreadCount = comboFlac.SelectedIndex
     End Sub
 
     ''' <summary>
     ''' Mono and VBR exclude each other, so checking one clears the other. With mono on, only the
     ''' level box is editable. With neither on, the fixed bitrate box is editable again.
     ''' </summary>
-    Private Sub OnFirstModeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles MonoMixCheckBox.CheckedChanged
+    Private Sub OnOggMonoToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles MonoMixCheckBox.CheckedChanged
         AppSettings.EncodeOptions.IsMono = MonoMixCheckBox.Checked
         If MonoMixCheckBox.Checked Then
-            FastStartCheckBox.Checked = False
+            chkVbrOgg.Checked = False
             DepthComboBox.Enabled = False
             ResamplerComboBox.Enabled = False
             ContainerComboBox.Enabled = True
@@ -114,7 +114,7 @@ Partial Public Class Parameters
             ContainerComboBox.Enabled = False
             ' Within this branch mono is already off, so the fixed bitrate box comes back only
             ' when VBR is off too.
-            If Not MonoMixCheckBox.Checked And Not FastStartCheckBox.Checked Then
+            If Not MonoMixCheckBox.Checked And Not chkVbrOgg.Checked Then
                 ProfileComboBox.Enabled = True
             End If
         End If
@@ -124,9 +124,9 @@ Partial Public Class Parameters
     ''' With VBR on, the minimum and maximum bitrate boxes are editable and the level and fixed
     ''' bitrate boxes are not.
     ''' </summary>
-    Private Sub OnSecondModeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles FastStartCheckBox.CheckedChanged
-        AppSettings.EncodeOptions.IsVbr = FastStartCheckBox.Checked
-        If FastStartCheckBox.Checked Then
+    Private Sub OnOggVbrToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkVbrOgg.CheckedChanged
+        AppSettings.EncodeOptions.IsVbr = chkVbrOgg.Checked
+        If chkVbrOgg.Checked Then
             MonoMixCheckBox.Checked = False
             DepthComboBox.Enabled = True
             ResamplerComboBox.Enabled = True
@@ -149,45 +149,45 @@ Partial Public Class Parameters
     ''' </summary>
     Private Sub OnSaveAndClose(ByVal sender As Object, ByVal e As EventArgs) Handles StartButton.Click
         Dim configurator As New DefaultMp3Configurator
-        configurator.ConvertFile(OutputPathTextBox.Text)
+        configurator.ConvertFile(lamePathTextBox.Text)
         If Not AppSettings.IsRunning Then
             MsgBox(UiText.Lines(39), MsgBoxStyle.Exclamation, Application.ProductName)
             Dim strEncoderPath As String
             strEncoderPath = IniFile.ReadIniString(UiText.Lines(40), UiText.Lines(41))
             If strEncoderPath <> String.Empty Then
-                OutputPathTextBox.Text = strEncoderPath
+                lamePathTextBox.Text = strEncoderPath
                 AppSettings.OutputFolder = strEncoderPath
-                configurator.ConvertFile(OutputPathTextBox.Text)
+                configurator.ConvertFile(lamePathTextBox.Text)
             End If
         End If
         configurator = Nothing
         Close()
     End Sub
 
-    Private Sub OnValueNChanged(ByVal sender As Object, ByVal e As EventArgs) Handles GainComboBox.SelectedIndexChanged
+    Private Sub OnOggSampleRateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles GainComboBox.SelectedIndexChanged
         ' CInt throws InvalidCastException on empty or non-numeric text, such as while the user is
         ' typing, and nothing catches it here. Fractional text is rounded to even, so "128.5"
         ' gives 128 and "129.5" gives 130.
         AppSettings.EncodeOptions.SampleRate = CInt(GainComboBox.Text)
     End Sub
 
-    Private Sub OnValueLChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelMapComboBox.SelectedIndexChanged
+    Private Sub OnOggChannelsChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelMapComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.Channels = CInt(ChannelMapComboBox.Text)
     End Sub
 
-    Private Sub OnValueMChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ProfileComboBox.SelectedIndexChanged
+    Private Sub OnOggBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ProfileComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.Bitrate = CInt(ProfileComboBox.Text)
     End Sub
 
-    Private Sub OnValueOChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ContainerComboBox.SelectedIndexChanged
+    Private Sub OnOggQualityChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ContainerComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.Level = CInt(ContainerComboBox.Text)
     End Sub
 
-    Private Sub OnValueRChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DepthComboBox.SelectedIndexChanged
+    Private Sub OnOggMinBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DepthComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.MinBitrate = CInt(DepthComboBox.Text)
     End Sub
 
-    Private Sub OnValueSChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ResamplerComboBox.SelectedIndexChanged
+    Private Sub OnOggMaxBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ResamplerComboBox.SelectedIndexChanged
         AppSettings.EncodeOptions.MaxBitrate = CInt(ResamplerComboBox.Text)
     End Sub
 
@@ -195,81 +195,81 @@ Partial Public Class Parameters
     ''' This box gates the six output detail controls handled below. Its own flag is stored as 1 or
     ''' 0.
     ''' </summary>
-    Private Sub OnOptionGroupToggled(ByVal sender As Object, ByVal e As EventArgs) Handles CopyTagsCheckBox.CheckedChanged
-        If CopyTagsCheckBox.Checked Then
+    Private Sub OnMp3VbrToggled(ByVal sender As Object, ByVal e As EventArgs) Handles chkMp3Vbr.CheckedChanged
+        If chkMp3Vbr.Checked Then
             AppSettings.OutputOptions.OutEndTime = 1
-            CodecComboBox.Enabled = True
+            comboMp3Method.Enabled = True
             QualityComboBox.Enabled = True
             ChannelsComboBox.Enabled = True
             SampleRateComboBox.Enabled = True
             BitrateComboBox.Enabled = True
-            NormalizeCheckBox.Enabled = True
+            chkWriteVbrHeader.Enabled = True
         Else
             AppSettings.OutputOptions.OutEndTime = 0
-            CodecComboBox.Enabled = False
+            comboMp3Method.Enabled = False
             QualityComboBox.Enabled = False
             ChannelsComboBox.Enabled = False
             SampleRateComboBox.Enabled = False
             BitrateComboBox.Enabled = False
-            NormalizeCheckBox.Enabled = False
+            chkWriteVbrHeader.Enabled = False
         End If
     End Sub
 
-    Private Sub OnCountTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ThreadCountComboBox.SelectedIndexChanged
-        AppSettings.OutputOptions.OutBitrate = CInt(ThreadCountComboBox.Text)
+    Private Sub OnMp3BitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboMp3Bitrate.SelectedIndexChanged
+        AppSettings.OutputOptions.OutBitrate = CInt(comboMp3Bitrate.Text)
     End Sub
 
-    Private Sub OnNameTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles VbrModeComboBox.SelectedIndexChanged
-        AppSettings.OutputOptions.OutFormat = VbrModeComboBox.Text
+    Private Sub OnChannelModeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboMp3Channel.SelectedIndexChanged
+        AppSettings.OutputOptions.OutFormat = comboMp3Channel.Text
     End Sub
 
-    Private Sub OnOptionWChecked(ByVal sender As Object, ByVal e As EventArgs) Handles KeepDateCheckBox.CheckedChanged
+    Private Sub OnPrivateFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkPrivate.CheckedChanged
         ' CInt(True) is -1 in Visual Basic, so the stored flag is -1 or 0.
-        AppSettings.OutputOptions.OutChannels = CInt(KeepDateCheckBox.Checked)
+        AppSettings.OutputOptions.OutChannels = CInt(chkPrivate.Checked)
     End Sub
 
-    Private Sub OnOptionXChecked(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteSourceCheckBox.CheckedChanged
-        AppSettings.OutputOptions.OutQuality = CInt(DeleteSourceCheckBox.Checked)
+    Private Sub OnCrcChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkCrc.CheckedChanged
+        AppSettings.OutputOptions.OutQuality = CInt(chkCrc.Checked)
     End Sub
 
-    Private Sub OnOptionYChecked(ByVal sender As Object, ByVal e As EventArgs) Handles OverwriteCheckBox.CheckedChanged
-        AppSettings.OutputOptions.OutGain = CInt(OverwriteCheckBox.Checked)
+    Private Sub OnCopyrightFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkCopyright.CheckedChanged
+        AppSettings.OutputOptions.OutGain = CInt(chkCopyright.Checked)
     End Sub
 
-    Private Sub OnOptionZChecked(ByVal sender As Object, ByVal e As EventArgs) Handles ReplaceOriginalCheckBox.CheckedChanged
-        AppSettings.OutputOptions.OutStartTime = CInt(ReplaceOriginalCheckBox.Checked)
+    Private Sub OnOriginalFlagChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkOriginal.CheckedChanged
+        AppSettings.OutputOptions.OutStartTime = CInt(chkOriginal.Checked)
     End Sub
 
-    Private Sub OnTitleTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CodecComboBox.SelectedIndexChanged
-        AppSettings.OutputOptions.OutExtension = CodecComboBox.Text
+    Private Sub OnVbrMethodChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboMp3Method.SelectedIndexChanged
+        AppSettings.OutputOptions.OutExtension = comboMp3Method.Text
     End Sub
 
-    Private Sub OnSizeTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles QualityComboBox.SelectedIndexChanged
+    Private Sub OnMp3MaxBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles QualityComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.FallbackBitrate = CInt(QualityComboBox.Text)
     End Sub
 
-    Private Sub OnPathTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsComboBox.SelectedIndexChanged
+    Private Sub OnMp3QualityChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutNamePattern = ChannelsComboBox.Text
     End Sub
 
-    Private Sub OnNoteTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SampleRateComboBox.SelectedIndexChanged
+    Private Sub OnVbrQualityChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SampleRateComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutFolderPattern = SampleRateComboBox.Text
     End Sub
 
-    Private Sub OnDelayTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles BitrateComboBox.SelectedIndexChanged
+    Private Sub OnMp3SampleRateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles BitrateComboBox.SelectedIndexChanged
         AppSettings.OutputOptions.OutSampleRate = CInt(BitrateComboBox.Text)
     End Sub
 
-    Private Sub OnExtraChecked(ByVal sender As Object, ByVal e As EventArgs) Handles NormalizeCheckBox.CheckedChanged
-        AppSettings.OutputOptions.OutDelay = CInt(NormalizeCheckBox.Checked)
+    Private Sub OnVbrHeaderChecked(ByVal sender As Object, ByVal e As EventArgs) Handles chkWriteVbrHeader.CheckedChanged
+        AppSettings.OutputOptions.OutDelay = CInt(chkWriteVbrHeader.Checked)
     End Sub
 
     ''' <summary>
     ''' The same index also selects the format in MainForm.ComboFormat, so it must be valid for both
     ''' controls.
     ''' </summary>
-    Private Sub OnDeviceIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DitherComboBox.SelectedIndexChanged
-        AppSettings.MaxRetries = DitherComboBox.SelectedIndex
+    Private Sub OnOutputFormatChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboFormat.SelectedIndexChanged
+        AppSettings.MaxRetries = comboFormat.SelectedIndex
         My.Forms.MainForm.ComboFormat.SelectedIndex = AppSettings.MaxRetries
     End Sub
 
@@ -283,26 +283,26 @@ Partial Public Class Parameters
             If FolderDialog.SelectedPath <> String.Empty Then
                 AppSettings.SettingsFolder = FolderDialog.SelectedPath
                 AppSettings.AppendBackslash(AppSettings.SettingsFolder)
-                FileNameTextBox.Text = AppSettings.SettingsFolder
+                outputFolderTextBox.Text = AppSettings.SettingsFolder
             End If
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub OnUseSourceFolderChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TrimSilenceCheckBox.CheckedChanged
-        AppSettings.UseSourceFolder = TrimSilenceCheckBox.Checked
+    Private Sub OnUseSourceFolderChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkSourceFolder.CheckedChanged
+        AppSettings.UseSourceFolder = chkSourceFolder.Checked
         If AppSettings.UseSourceFolder Then
-            FileNameTextBox.Enabled = False
+            outputFolderTextBox.Enabled = False
             BrowseButton.Enabled = False
         Else
-            FileNameTextBox.Enabled = True
+            outputFolderTextBox.Enabled = True
             BrowseButton.Enabled = True
         End If
     End Sub
 
     ''' <summary>
     ''' These are the same steps as OnBrowseFolderClicked, and both handlers update SettingsFolder
-    ''' and FileNameTextBox.
+    ''' and outputFolderTextBox.
     ''' </summary>
     Private Sub OnBrowseOutputFolderClicked(ByVal sender As Object, ByVal e As EventArgs) Handles ActionButton.Click
         Try
@@ -310,22 +310,22 @@ Partial Public Class Parameters
             If FolderDialog.SelectedPath <> String.Empty Then
                 AppSettings.SettingsFolder = FolderDialog.SelectedPath
                 AppSettings.AppendBackslash(AppSettings.SettingsFolder)
-                FileNameTextBox.Text = AppSettings.SettingsFolder
+                outputFolderTextBox.Text = AppSettings.SettingsFolder
             End If
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub OnLevelKChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox3.SelectedIndexChanged
+    Private Sub OnWmaSampleRateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox3.SelectedIndexChanged
         ' The same CInt rule holds here: empty or non-numeric text throws.
         AppSettings.StreamOptions.SampleRate = CInt(ChoiceBox3.Text)
     End Sub
 
-    Private Sub OnLevelIChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox2.SelectedIndexChanged
+    Private Sub OnWmaChannelsChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox2.SelectedIndexChanged
         AppSettings.StreamOptions.Channels = CInt(ChoiceBox2.Text)
     End Sub
 
-    Private Sub OnLevelJChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox1.SelectedIndexChanged
+    Private Sub OnWmaBitrateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ChoiceBox1.SelectedIndexChanged
         AppSettings.StreamOptions.Bitrate = CInt(ChoiceBox1.Text)
     End Sub
 
