@@ -7,7 +7,7 @@ Imports System.Runtime.InteropServices
 Module AppSettings
 
 #Region " Public Variables "
-    Public Queue As LookupTable
+    Public Codecs As LookupTable
 
     Public ProcessedCount As Integer
 
@@ -62,7 +62,7 @@ Module AppSettings
 
     Public IsRunning As Boolean = False
 
-    Public PathHistory As DefaultMp3Configurator = New DefaultMp3Configurator
+    Public Mp3Configurator As DefaultMp3Configurator = New DefaultMp3Configurator
 
     ''' <summary>
     ''' Gets and Sets the Bass Quality Level.
@@ -378,7 +378,7 @@ Label_1:
     ''' <returns>
     ''' String String value of Directory Path
     ''' </returns>
-    Public Function GetAppFolder() As String
+    Public Function GetDefaultOutputFolder() As String
 
         ' The result has no trailing backslash, and the folder is created when absent.
         Dim folder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal)
@@ -410,16 +410,16 @@ Label_1:
     ''' <summary>
     ''' Sets the default Output Directory from the Preferences
     ''' </summary>
-    Public Sub LoadSettingsFolder()
+    Public Sub LoadOutputPath()
         Dim value As String = IniFile.ReadIniString(StringTable.rt(-116423790), "OutputPath")
         ' An empty key or a folder that no longer exists both fall back to the default output
         ' folder under Documents.
         If value.Length = 0 Then
-            SettingsFolder = GetAppFolder()
+            SettingsFolder = GetDefaultOutputFolder()
         ElseIf IniFile.DirectoryExists(value) Then
             SettingsFolder = value
         Else
-            SettingsFolder = GetAppFolder()
+            SettingsFolder = GetDefaultOutputFolder()
         End If
     End Sub
 
@@ -427,7 +427,7 @@ Label_1:
     ''' Loads the Application Preferences
     ''' </summary>
     Public Sub LoadSettings()
-        LoadSettingsFolder()
+        LoadOutputPath()
 continue_running:
         ' Until InputPath reads non-empty, the dialog is shown again and the key re-read. The loop
         ' has no other exit.
@@ -685,7 +685,7 @@ continue_running:
             AppendBackslash(folder)
             Return folder
         Else
-            ' The default folder (GetAppFolder) has no trailing separator: a backslash is added then.
+            ' The default folder (GetDefaultOutputFolder) has no trailing separator: a backslash is added then.
             Dim folder As String = SettingsFolder
             If Right(folder, 1) <> "/" Then AppendBackslash(folder)
             Return folder
