@@ -244,8 +244,7 @@ Module AppSettings
         minutes = CLng(remainder) \ 60
         remainder = remainder - (minutes * 60)
         seconds = CInt(remainder)
-        Dim result As String = Format$(hours, "00") & ":" & Format$(minutes, "00") & ":" & Format$(seconds, "00")
-        Return result
+        Return Format$(hours, "00") & ":" & Format$(minutes, "00") & ":" & Format$(seconds, "00")
     End Function
 
     Public Function FormatMinutesSeconds(ByVal totalSeconds As Integer) As String
@@ -284,8 +283,7 @@ Module AppSettings
         For index As Integer = 0 To junkChars.GetUpperBound(0)
             result = result.Replace(junkChars(index), String.Empty)
         Next
-        Dim filtered As String = result
-        Return filtered
+        Return result
     End Function
 
 #End Region
@@ -339,14 +337,14 @@ Module AppSettings
         End If
         ' An instance below 1 returns an empty string.
         If (instance < 1) Then
-            GoTo Label_1
+            GoTo NotFound
         End If
         ' InStr returns 0 when startText is missing, so position then equals Len(startText). That
         ' equality is the not-found test here and in the loop. Otherwise position points just past
         ' the match.
         Dim position As Integer = (InStr(1, source, startText) + Len(startText))
         If (position = Len(startText)) Then
-            GoTo Label_1
+            GoTo NotFound
         End If
         If (instance > 1) Then
             ' Each further search starts right after the previous start marker. For "a[x]b[y]"
@@ -354,7 +352,7 @@ Module AppSettings
             For count As Integer = 1 To instance - 1
                 position = (InStr(position, source, startText) + Len(startText))
                 If (position = Len(startText)) Then
-                    GoTo Label_1
+                    GoTo NotFound
                 End If
             Next
         End If
@@ -365,7 +363,7 @@ Module AppSettings
             Return String.Empty
         End If
         Return Mid(source, position, length)
-Label_1:
+NotFound:
         Return String.Empty
     End Function
 #End Region
