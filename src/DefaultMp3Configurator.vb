@@ -5,7 +5,7 @@ Imports System.Threading
 ''' </summary>
 Public NotInheritable Class DefaultMp3Configurator
     Private converter As avLib.converter
-    Private thdConversion As Thread
+    Private searchThread As Thread
 
     Private Delegate Sub SuccessCallback()
     Private Delegate Sub ProgressCallback()
@@ -49,7 +49,7 @@ Public NotInheritable Class DefaultMp3Configurator
     ''' <summary>
     ''' Tries the System folder first, then searches Program Files recursively.
     ''' </summary>
-    Private Sub InitializeAAC()
+    Private Sub SearchForLame()
         Dim filepath As String = Environment.GetFolderPath(Environment.SpecialFolder.System)
         If Right(filepath, 1) <> "\"c Then filepath += "\"c
         filepath += "lame_enc.dll"
@@ -87,7 +87,7 @@ Public NotInheritable Class DefaultMp3Configurator
             Next
 
             For Each dirobj As System.IO.DirectoryInfo In parentdir.GetDirectories
-                Call CheckFolderForiTunes(dirobj.FullName)
+                Call SearchFolderForLame(dirobj.FullName)
                 If AppSettings.IsRunning Then Exit For
             Next
         End If
@@ -122,19 +122,19 @@ Public NotInheritable Class DefaultMp3Configurator
     End Sub
 
     ''' <summary>
-    ''' The callbacks from InitializeAAC fire on this background thread, not the UI thread.
+    ''' The callbacks from SearchForLame fire on this background thread, not the UI thread.
     ''' </summary>
     Public Sub StartSearch()
-        Me.thdConversion = New Thread(AddressOf InitializeAAC)
-        Me.thdConversion.Name = "AAC_INIT_THREAD"
-        Me.thdConversion.Start()
+        Me.searchThread = New Thread(AddressOf SearchForLame)
+        Me.searchThread.Name = "AAC_INIT_THREAD"
+        Me.searchThread.Start()
     End Sub
 
     ''' <summary>
     ''' Searches depth-first, with IsRunning doubling as the found flag. An exception in a folder
     ''' ends the search of that folder and its remaining subfolders.
     ''' </summary>
-    Private Sub CheckFolderForiTunes(ByVal strPath As String)
+    Private Sub SearchFolderForLame(ByVal strPath As String)
         Try
             Dim foldObjParent As New System.IO.DirectoryInfo(strPath)
             For Each fileobj As System.IO.FileInfo In foldObjParent.GetFiles
@@ -147,7 +147,7 @@ Public NotInheritable Class DefaultMp3Configurator
             If AppSettings.IsRunning Then Exit Sub
 
             For Each dirobj As System.IO.DirectoryInfo In foldObjParent.GetDirectories
-                Call CheckFolderForiTunes(dirobj.FullName)
+                Call SearchFolderForLame(dirobj.FullName)
             Next
 
             If AppSettings.IsRunning Then Exit Sub
