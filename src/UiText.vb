@@ -13,12 +13,12 @@ Module UiText
     ''' The parts of a unique output name: the dot before the extension, and the text around the
     ''' counter of a numbered variant.
     ''' </summary>
-    Public Class LanguageParts
+    Public Class OutputNameParts
         Public destPrefix As String = "."
         Public destEnd As String = " ("
         Public destSuffix As String = ")"
     End Class
-    Public GiveLanguage As New LanguageParts
+    Public GiveLanguage As New OutputNameParts
 
     Friend LanguageDir As String = Application.StartupPath & StringTable.rt(-116411320)
 
