@@ -340,7 +340,7 @@ Module IniFile
         Try
             ' Values longer than 32767 characters are cut off at the buffer size.
             Dim StringBuilder As New System.Text.StringBuilder(32768)
-            Dim _ReturnVal As Integer = GetPrivateProfileString(section, key, RetVal, StringBuilder, 32768, IniPath)
+            GetPrivateProfileString(section, key, RetVal, StringBuilder, 32768, IniPath)
             ReadIniString = StringBuilder.ToString()
         Catch ex As Exception
             ReadIniString = RetVal
@@ -373,8 +373,7 @@ Module IniFile
 
 #Region " Reads a Key from a File "
     Public Function ReadIniValue(ByVal section As String, ByVal key As String) As Object
-        Dim RetVal As String = ReadIniString(section, key)
-        Return RetVal
+        Return ReadIniString(section, key)
     End Function
 
     ''' <summary>
