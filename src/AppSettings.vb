@@ -7,7 +7,7 @@ Imports System.Runtime.InteropServices
 Module AppSettings
 
 #Region " Public Variables "
-    Public Queue As LookupTable
+    Public Codecs As LookupTable
 
     Public ProcessedCount As Integer
 
@@ -62,7 +62,7 @@ Module AppSettings
 
     Public IsRunning As Boolean = False
 
-    Public PathHistory As DefaultMp3Configurator = New DefaultMp3Configurator
+    Public Mp3Configurator As DefaultMp3Configurator = New DefaultMp3Configurator
 
     ''' <summary>
     ''' Gets and Sets the Bass Quality Level.
@@ -244,8 +244,7 @@ Module AppSettings
         minutes = CLng(remainder) \ 60
         remainder = remainder - (minutes * 60)
         seconds = CInt(remainder)
-        Dim result As String = Format$(hours, "00") & ":" & Format$(minutes, "00") & ":" & Format$(seconds, "00")
-        Return result
+        Return Format$(hours, "00") & ":" & Format$(minutes, "00") & ":" & Format$(seconds, "00")
     End Function
 
     Public Function FormatMinutesSeconds(ByVal totalSeconds As Integer) As String
@@ -284,8 +283,7 @@ Module AppSettings
         For index As Integer = 0 To junkChars.GetUpperBound(0)
             result = result.Replace(junkChars(index), String.Empty)
         Next
-        Dim filtered As String = result
-        Return filtered
+        Return result
     End Function
 
 #End Region
@@ -339,14 +337,14 @@ Module AppSettings
         End If
         ' An instance below 1 returns an empty string.
         If (instance < 1) Then
-            GoTo Label_1
+            GoTo NotFound
         End If
         ' InStr returns 0 when startText is missing, so position then equals Len(startText). That
         ' equality is the not-found test here and in the loop. Otherwise position points just past
         ' the match.
         Dim position As Integer = (InStr(1, source, startText) + Len(startText))
         If (position = Len(startText)) Then
-            GoTo Label_1
+            GoTo NotFound
         End If
         If (instance > 1) Then
             ' Each further search starts right after the previous start marker. For "a[x]b[y]"
@@ -354,7 +352,7 @@ Module AppSettings
             For count As Integer = 1 To instance - 1
                 position = (InStr(position, source, startText) + Len(startText))
                 If (position = Len(startText)) Then
-                    GoTo Label_1
+                    GoTo NotFound
                 End If
             Next
         End If
@@ -365,7 +363,7 @@ Module AppSettings
             Return String.Empty
         End If
         Return Mid(source, position, length)
-Label_1:
+NotFound:
         Return String.Empty
     End Function
 #End Region
@@ -378,7 +376,7 @@ Label_1:
     ''' <returns>
     ''' String String value of Directory Path
     ''' </returns>
-    Public Function GetAppFolder() As String
+    Public Function GetDefaultOutputFolder() As String
 
         ' The result has no trailing backslash, and the folder is created when absent.
         Dim folder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal)
@@ -410,16 +408,16 @@ Label_1:
     ''' <summary>
     ''' Sets the default Output Directory from the Preferences
     ''' </summary>
-    Public Sub LoadSettingsFolder()
+    Public Sub LoadOutputPath()
         Dim value As String = IniFile.ReadIniString(StringTable.rt(-116423790), "OutputPath")
         ' An empty key or a folder that no longer exists both fall back to the default output
         ' folder under Documents.
         If value.Length = 0 Then
-            SettingsFolder = GetAppFolder()
+            SettingsFolder = GetDefaultOutputFolder()
         ElseIf IniFile.DirectoryExists(value) Then
             SettingsFolder = value
         Else
-            SettingsFolder = GetAppFolder()
+            SettingsFolder = GetDefaultOutputFolder()
         End If
     End Sub
 
@@ -427,7 +425,7 @@ Label_1:
     ''' Loads the Application Preferences
     ''' </summary>
     Public Sub LoadSettings()
-        LoadSettingsFolder()
+        LoadOutputPath()
 continue_running:
         ' Until InputPath reads non-empty, the dialog is shown again and the key re-read. The loop
         ' has no other exit.
@@ -685,7 +683,7 @@ continue_running:
             AppendBackslash(folder)
             Return folder
         Else
-            ' The default folder (GetAppFolder) has no trailing separator: a backslash is added then.
+            ' The default folder (GetDefaultOutputFolder) has no trailing separator: a backslash is added then.
             Dim folder As String = SettingsFolder
             If Right(folder, 1) <> "/" Then AppendBackslash(folder)
             Return folder
