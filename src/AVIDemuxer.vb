@@ -115,11 +115,10 @@ Public Class AviDemuxer
         If FourCC.Length <> 4 Then
             Throw New Exception("FourCC strings must be 4 characters long " & FourCC)
         End If
-        Dim tempFourCC As Integer = (AscW(FourCC.Chars(3))) << 24 Or _
+        Return (AscW(FourCC.Chars(3))) << 24 Or _
                                     (AscW(FourCC.Chars(2))) << 16 Or _
                                     (AscW(FourCC.Chars(1))) << 8 Or _
                                     (AscW(FourCC.Chars(0)))
-        Return tempFourCC
     End Function
 
     Public ReadOnly ckidMP3 As Integer = 85
@@ -144,13 +143,13 @@ Public Class AviDemuxer
             Dim data(4) As Byte
             data = bin.ReadBytes(4)
             Dim fourcc As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             data = bin.ReadBytes(4)
             Dim size As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             data = bin.ReadBytes(4)
             Dim type As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             If ((fourcc = ToFourCC(RIFF4CC)) Or (fourcc = ToFourCC(RIFX4CC))) And (type = ckidAVI) Then
                 While toRead > 0
                     If (readElement(toRead, fis, bin) = False) Or HASAudio = True Then
@@ -187,13 +186,13 @@ Public Class AviDemuxer
             Dim data(4) As Byte
             data = bin.ReadBytes(4)
             Dim fourcc As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             data = bin.ReadBytes(4)
             Dim size As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             data = bin.ReadBytes(4)
             Dim type As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             If ((fourcc = ToFourCC(RIFF4CC)) Or (fourcc = ToFourCC(RIFX4CC))) And (type = ckidAVI) Then
                 While toRead > 0
                     If (readElement(toRead, fis, bin) = False) Then
@@ -239,11 +238,11 @@ Public Class AviDemuxer
         data = dis.ReadBytes(4)
         Dim size As Integer = BitConverter.ToInt32(data, 0)
         left = left - DWORDSIZE
-        If size < 0 OrElse size > left OrElse (ToFourCC("LIST") = fourcc AndAlso size < DWORDSIZE) Then
+        If size < 0 OrElse size > left OrElse (ToFourCC(LIST4CC) = fourcc AndAlso size < DWORDSIZE) Then
             Throw New IO.InvalidDataException("Invalid chunk size " & size)
         End If
         Dim paddedLen As Long
-        If (ToFourCC("LIST") = fourcc) Then
+        If (ToFourCC(LIST4CC) = fourcc) Then
             inStreamDecodeHeader = False
             data = dis.ReadBytes(4)
             fourcc = BitConverter.ToInt32(data, 0)
@@ -272,11 +271,11 @@ Public Class AviDemuxer
         data = dis.ReadBytes(4)
         Dim size As Integer = BitConverter.ToInt32(data, 0)
         left = left - DWORDSIZE
-        If size < 0 OrElse size > left OrElse (ToFourCC("LIST") = fourcc AndAlso size < DWORDSIZE) Then
+        If size < 0 OrElse size > left OrElse (ToFourCC(LIST4CC) = fourcc AndAlso size < DWORDSIZE) Then
             Throw New IO.InvalidDataException("Invalid chunk size " & size)
         End If
         Dim paddedLen As Long
-        If (ToFourCC("LIST") = fourcc) Then
+        If (ToFourCC(LIST4CC) = fourcc) Then
             inStreamDecodeHeader = False
             data = dis.ReadBytes(4)
             fourcc = BitConverter.ToInt32(data, 0)
@@ -333,7 +332,7 @@ Public Class AviDemuxer
         binImg(1) = byte2
         binImg(2) = 0
         binImg(3) = 0
-        Return CInt(BitConverter.ToInt32(binImg, 0))
+        Return BitConverter.ToInt32(binImg, 0)
 
     End Function
 
@@ -353,7 +352,7 @@ Public Class AviDemuxer
                 audioFormat.mChannel = infom.wChannels01
                 audioFormat._sampleRateIndex = audioFormat.getIndexFromSampleRate(audioFormat.mSampleRate)
                 audioFormat._channelConfig = infom.wChannels01
-            ElseIf MYSTREAMS(CurrentStream).fccHandler = 85 Or MYSTREAMS(CurrentStream).fccHandler = 80 Then 'mp3 extension
+            ElseIf MYSTREAMS(CurrentStream).fccHandler = ckidMP3 Or MYSTREAMS(CurrentStream).fccHandler = 80 Then 'mp3 extension
                 mOutFormat = "MP3"
                 audioFormat = New mp3
                 audioFormat.setTotalFrames(MYSTREAMS(CurrentStream).dwLength)
@@ -418,7 +417,7 @@ Public Class AviDemuxer
                     binTest(1) = binImg(9)
                     binTest(2) = binImg(10)
                     binTest(3) = binImg(11)
-                    Dim testResult As Integer = CInt(BitConverter.ToInt32(binTest, 0))
+                    Dim testResult As Integer = BitConverter.ToInt32(binTest, 0)
 
                     If MYSTREAMS(CurrentStream).fccType = streamtypeVIDEO Then
                         If testResult = 0 Or testResult = 1 Then
@@ -505,7 +504,7 @@ ExitSeek:
                 End If
                 GoTo EndTest
 
-NextChank1:
+NextFrame:
                 counter = counter + 1
                 AppSettings.TotalBytes = counter
                 If HeaderInProgress Then
@@ -524,7 +523,7 @@ NextChank1:
                     Else
                         Array.Copy(recievedData, seekPos + _bitReporter, tester, 0, 12)
                         If tester(0) <> &HFF Then
-                            seekPos = FindLag(recievedData, size, seekPos + _bitReporter) - _bitReporter
+                            seekPos = FindSync(recievedData, size, seekPos + _bitReporter) - _bitReporter
                             If seekPos + _bitReporter < 0 Then
                                 _bitReporter = 0
                                 GoTo AnalyzeTest
@@ -560,7 +559,7 @@ NextChank1:
                 End If
 EndTest:
                 If seekPos + _bitReporter < size Then
-                    GoTo NextChank1
+                    GoTo NextFrame
                 End If
 AnalyzeTest:
                 If mOutFormat = "WAV" Then
@@ -589,10 +588,10 @@ AnalyzeTest:
 
     ' Start Mp3 Header Test
 
-    Private Function FindLag(ByRef xbdata() As Byte, ByVal paddedLength As Long, ByVal start As Long) As Long
+    Private Function FindSync(ByRef xbdata() As Byte, ByVal length As Long, ByVal start As Long) As Long
         Dim syncIndex As Long = -1
         Dim i As Integer
-        For i = start To paddedLength - 2
+        For i = start To length - 2
             If ((xbdata(0 + i) = &HFF) AndAlso ((xbdata(1 + i) = 250) Or (xbdata(1 + i) = 251) Or (xbdata(1 + i) = 253) Or (xbdata(1 + i) = 242) Or (xbdata(1 + i) = 243) Or (xbdata(1 + i) = 245))) Then
                 ' Synch word found
                 syncIndex = i
