@@ -76,7 +76,7 @@ Public Class AviDemuxer
     Dim audioTitle As String = "01wb"
 
     Private inStreamDecodeHeader As Boolean = False
-    Private _bitReporter As Long = 0
+    Private headerOffset As Long = 0
     Private mFirstFrame As Boolean
 
     Private memoryHeader(12) As Byte
@@ -500,7 +500,7 @@ Public Class AviDemuxer
 NextSeek:
                     Loop
 ExitSeek:
-                    _bitReporter = oldSeek
+                    headerOffset = oldSeek
                 End If
                 GoTo EndTest
 
@@ -511,54 +511,54 @@ NextFrame:
                     HeaderInProgress = False
                     Array.Copy(recievedData, 0, HeaderTransFrame, 12 - HeaderLeft, HeaderLeft)
                     audioFormat.getFrameLen(HeaderTransFrame, frameLen, frameSamples)
-                    _bitReporter = frameLen - (12 - HeaderLeft)
-                    Array.Copy(recievedData, seekPos + _bitReporter, tester, 0, 12)
+                    headerOffset = frameLen - (12 - HeaderLeft)
+                    Array.Copy(recievedData, seekPos + headerOffset, tester, 0, 12)
                 Else
-                    If seekPos + _bitReporter + 12 > size Then
+                    If seekPos + headerOffset + 12 > size Then
                         HeaderInProgress = True
-                        HeaderLeft = 12 - (size - (seekPos + _bitReporter))
-                        Array.Copy(recievedData, seekPos + _bitReporter, HeaderTransFrame, 0, size - (seekPos + _bitReporter))
-                        _bitReporter = 0
+                        HeaderLeft = 12 - (size - (seekPos + headerOffset))
+                        Array.Copy(recievedData, seekPos + headerOffset, HeaderTransFrame, 0, size - (seekPos + headerOffset))
+                        headerOffset = 0
                         GoTo AnalyzeTest
                     Else
-                        Array.Copy(recievedData, seekPos + _bitReporter, tester, 0, 12)
+                        Array.Copy(recievedData, seekPos + headerOffset, tester, 0, 12)
                         If tester(0) <> &HFF Then
-                            seekPos = FindSync(recievedData, size, seekPos + _bitReporter) - _bitReporter
-                            If seekPos + _bitReporter < 0 Then
-                                _bitReporter = 0
+                            seekPos = FindSync(recievedData, size, seekPos + headerOffset) - headerOffset
+                            If seekPos + headerOffset < 0 Then
+                                headerOffset = 0
                                 GoTo AnalyzeTest
                             End If
-                            Array.Copy(recievedData, seekPos + _bitReporter, tester, 0, 12)
+                            Array.Copy(recievedData, seekPos + headerOffset, tester, 0, 12)
                         End If
                     End If
                 End If
 
 
-                If recievedData(seekPos + _bitReporter + 1) = 250 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 251 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 253 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 242 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 243 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 245 Then
+                If recievedData(seekPos + headerOffset + 1) = 250 Or _
+                   recievedData(seekPos + headerOffset + 1) = 251 Or _
+                   recievedData(seekPos + headerOffset + 1) = 253 Or _
+                   recievedData(seekPos + headerOffset + 1) = 242 Or _
+                   recievedData(seekPos + headerOffset + 1) = 243 Or _
+                   recievedData(seekPos + headerOffset + 1) = 245 Then
 
 
                     audioFormat.getFrameLen(tester, frameLen, frameSamples)
                     If frameLen = 0 Then
-                        _bitReporter = 0
+                        headerOffset = 0
                         GoTo AnalyzeTest
                     End If
                     seekPos = seekPos + frameLen
-                    If seekPos + _bitReporter < size Then
+                    If seekPos + headerOffset < size Then
                         GoTo EndTest
                     Else
-                        _bitReporter = seekPos + _bitReporter - size
+                        headerOffset = seekPos + headerOffset - size
                         GoTo AnalyzeTest
                     End If
                 Else
                     Throw New Exception("Failed Analyze Frame - reported bits failed")
                 End If
 EndTest:
-                If seekPos + _bitReporter < size Then
+                If seekPos + headerOffset < size Then
                     GoTo NextFrame
                 End If
 AnalyzeTest:
