@@ -439,7 +439,7 @@ Public Class AviDemuxer
                 ' Do Scan
                 Dim frameStart As Long
                 Dim frameLen As Long
-                Dim frameSamples As Integer
+                Dim framePadding As Integer
                 Dim pos As Long
                 Dim oldSeek As Long
                 Dim originalFilePos As Long = fis.Position
@@ -450,7 +450,7 @@ Public Class AviDemuxer
                 pos = 0
                 seekPos = 0
                 frameLen = 0
-                frameSamples = 0
+                framePadding = 0
                 frameStart = 0
                 Dim tester(0 To 12) As Byte
                 oldSeek = 0
@@ -463,9 +463,9 @@ Public Class AviDemuxer
                     mFirstFrame = False
                     Dim foundFrame As Boolean = False
                     Dim frameLen1 As Long = 0
-                    Dim leftSize As Long = 0
+                    Dim thisFrameLen As Long = 0
                     Dim tester1(0 To 12) As Byte
-                    Dim frameSamples1 As Long = 0
+                    Dim framePadding1 As Long = 0
                     Dim cntFrame As Integer
                     Dim tempParser1 As mp3
                     Do Until foundFrame
@@ -484,10 +484,10 @@ Public Class AviDemuxer
 
                             tempParser1 = New mp3
                             Dim hasFrameBool As Boolean
-                            leftSize = 0
-                            frameSamples1 = 0
-                            hasFrameBool = tempParser1.getFrameLen(tester1, leftSize, frameSamples1)
-                            frameLen1 += leftSize
+                            thisFrameLen = 0
+                            framePadding1 = 0
+                            hasFrameBool = tempParser1.getFrameLen(tester1, thisFrameLen, framePadding1)
+                            frameLen1 += thisFrameLen
                             If hasFrameBool = False Then
                                 frameStart += 1
                                 GoTo NextSeek
@@ -510,7 +510,7 @@ NextFrame:
                 If HeaderInProgress Then
                     HeaderInProgress = False
                     Array.Copy(recievedData, 0, HeaderTransFrame, 12 - HeaderLeft, HeaderLeft)
-                    audioFormat.getFrameLen(HeaderTransFrame, frameLen, frameSamples)
+                    audioFormat.getFrameLen(HeaderTransFrame, frameLen, framePadding)
                     headerOffset = frameLen - (12 - HeaderLeft)
                     Array.Copy(recievedData, seekPos + headerOffset, tester, 0, 12)
                 Else
@@ -542,7 +542,7 @@ NextFrame:
                    recievedData(seekPos + headerOffset + 1) = 245 Then
 
 
-                    audioFormat.getFrameLen(tester, frameLen, frameSamples)
+                    audioFormat.getFrameLen(tester, frameLen, framePadding)
                     If frameLen = 0 Then
                         headerOffset = 0
                         GoTo AnalyzeTest

@@ -48,7 +48,7 @@ Public Class Mp3Demuxer
         Dim MoreCheckCounter As Long = 0
 
         Try
-            Dim scanPos As Long = 0
+            Dim scanPadding As Long = 0
 
 
             Dim scanButes As Long = 0
@@ -75,8 +75,8 @@ Public Class Mp3Demuxer
                         testbuf = breader.ReadBytes(12)
                         Dim mp3 As New mp3
                         scanButes = 0
-                        scanPos = 0
-                        Dim syncOk As Boolean = mp3.getFrameLen(testbuf, scanButes, scanPos)
+                        scanPadding = 0
+                        Dim syncOk As Boolean = mp3.getFrameLen(testbuf, scanButes, scanPadding)
                         scanstep += scanButes
                         If syncOk = False Then
                             StartChecking += 1

@@ -33,7 +33,7 @@ Public NotInheritable Class mp3
     Public Levels() As Integer
 
     Private tDataIndex As Int64 = 0
-    Private tSample As Integer = 0
+    Private tPadding As Integer = 0
     Private tFrameLength As Integer = 0
 
     Public Capacity As Int64 = 0
@@ -68,9 +68,9 @@ Public NotInheritable Class mp3
 
     ''' <summary>
     ''' Returns False for fewer than 12 bytes, an unlisted byte 1, or a zero bitrate or sample rate.
-    ''' length and sample are set only on True. Byte 0 is not checked here.
+    ''' length and padding are set only on True. Byte 0 is not checked here.
     ''' </summary>
-    Public Function getFrameLen(ByVal bframehdr As Byte(), ByRef length As Int64, ByRef sample As Integer) As Boolean
+    Public Function getFrameLen(ByVal bframehdr As Byte(), ByRef length As Int64, ByRef padding As Integer) As Boolean
         'Declare variables
         Dim spf As Integer
         Dim slots As Double
@@ -131,14 +131,14 @@ Public NotInheritable Class mp3
         End If
 
         'Calculate frame length
-        Me.tSample = (bframehdr(2) And &H2) >> 1
+        Me.tPadding = (bframehdr(2) And &H2) >> 1
         ' The padding bit is bit 1 of byte 2, and it adds one byte to the frame.
-        sample = Me.tSample
+        padding = Me.tPadding
 
         'Calculate frame length in bytes
         slots = ((spf * Me.Bitrate * 1000) / Me.SampleRate) - 0.5
         length = Math.Round(slots)
-        length = length + Me.tSample
+        length = length + Me.tPadding
         Return True
     End Function
 
@@ -212,8 +212,8 @@ Public NotInheritable Class mp3
                     End If
                 Next
 
-                Me.tSample = (Data(2) And &H2) >> 1
-                Me.tFrameLength = CInt(((HdrSampleOffset * Me.Bitrate * 1000) / Me.SampleRate) + Me.tSample)
+                Me.tPadding = (Data(2) And &H2) >> 1
+                Me.tFrameLength = CInt(((HdrSampleOffset * Me.Bitrate * 1000) / Me.SampleRate) + Me.tPadding)
 
                 bSucess = False
                 ' The level is the global gain of granule 0, channel 0 in the side information,
