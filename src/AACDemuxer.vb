@@ -70,11 +70,11 @@ Public Class AACDemuxer
             While inFile.Position < inFile.Length
                 mTotalAudioSamples += 1
                 header = myReader.ReadBytes(8) 'read the header
-                Dim xTemp As Long = audioFormat.getSpecificFrameSizeFromAAC(header) ' check the header
+                Dim frameSize As Long = audioFormat.getSpecificFrameSizeFromAAC(header) ' check the header
                 ' A size of zero or less would never advance the position. Throwing ends the count
                 ' with the frames reached so far.
-                If xTemp <= 0 Then Throw New Exception("incorrect frame size")
-                inFile.Seek(xTemp - 8, SeekOrigin.Current)
+                If frameSize <= 0 Then Throw New Exception("incorrect frame size")
+                inFile.Seek(frameSize - 8, SeekOrigin.Current)
 
             End While
             mTotalAudioSamples += 2
@@ -107,16 +107,16 @@ Public Class AACDemuxer
                 ' the loop.
                 If inFile.Position + 16 >= inFile.Length Then Exit While
                 header = myReader.ReadBytes(7) 'read the header
-                Dim xTemp As Long = audioFormat.getSpecificFrameSizeFromAAC(header) ' check the header
-                If xTemp <= 0 Then Throw New Exception("incorrect frame size")
+                Dim frameSize As Long = audioFormat.getSpecificFrameSizeFromAAC(header) ' check the header
+                If frameSize <= 0 Then Throw New Exception("incorrect frame size")
                 ' The header is 7 bytes here. A 200-byte frame gives a 193-byte body.
-                Dim frame((xTemp - 7)) As Byte
+                Dim frame((frameSize - 7)) As Byte
 
-                frame = myReader.ReadBytes(xTemp - 7)
-                If (xTemp - 7) > 3 Then
+                frame = myReader.ReadBytes(frameSize - 7)
+                If (frameSize - 7) > 3 Then
 
                     ' The last argument is the file offset where the body starts.
-                    audioFormat.AnalyzeFrame(frame, xTemp - 7, inFile.Position - (xTemp - 7))
+                    audioFormat.AnalyzeFrame(frame, frameSize - 7, inFile.Position - (frameSize - 7))
                 End If
                 ' Cancelling is checked after each frame and makes scanRaw return False.
                 If AppSettings.IsLoaded Then Throw New Exception("cancelled")

@@ -38,18 +38,18 @@ Public Class AC3Demuxer
         Try
             header = myReader.ReadBytes(8) 'read the header
             If header(0) <> 11 Or header(1) <> 119 Then
-                Dim xtemp As Long = 0
-                inFile.Seek(-xtemp - 8, SeekOrigin.Current)
+                Dim offset As Long = 0
+                inFile.Seek(-offset - 8, SeekOrigin.Current)
                 ' Tests each offset from 1 to 2048 past the start, rewinding to the start after
                 ' each miss.
                 For i = 1 To 2048
-                    xtemp = i
-                    inFile.Seek(xtemp, SeekOrigin.Current)
+                    offset = i
+                    inFile.Seek(offset, SeekOrigin.Current)
                     header = myReader.ReadBytes(8)
                     If header(0) = 11 And header(1) = 119 Then
                         Exit For
                     Else
-                        inFile.Seek(-xtemp - 8, SeekOrigin.Current)
+                        inFile.Seek(-offset - 8, SeekOrigin.Current)
                     End If
                 Next
 
@@ -99,7 +99,7 @@ Public Class AC3Demuxer
         Dim header(4) As Byte
         Try
 
-            Dim xTempMain As Long = 0
+            Dim frameCount As Long = 0
             Dim xTemp As Long = 0
             inFile.Seek(0, SeekOrigin.Begin)
             ' successful turns False after a failed resync, which ends the walk.
@@ -129,7 +129,7 @@ Public Class AC3Demuxer
                     audioFormat.AnalyzeFrame(header, xTemp, inFile.Position - 5)
                     ' Skips the rest of the frame. A 768-byte frame reads 5 and skips 763.
                     inFile.Seek(xTemp - 5, SeekOrigin.Current)
-                    xTempMain += 1
+                    frameCount += 1
                 Else
                     inFile.Seek(xTemp - 5, SeekOrigin.Current)
                     successful = False

@@ -101,7 +101,7 @@ Public NotInheritable Class ac3
 
     Public Function getFrameSize(ByVal bframehdr As Byte()) As Int64
         Dim frameLength As Int64
-        Dim freq As Int64
+        Dim sizeCode As Int64
         Try
             ' Uses bits 7-6 of byte 4. Index 3 sets SampleRate to 0 and makes the table lookup
             ' below fail.
@@ -117,12 +117,12 @@ Public NotInheritable Class ac3
                     Me.SampleRate = 0
             End Select
 
-            freq = bframehdr(4) And &H3F
+            sizeCode = bframehdr(4) And &H3F
 
-            Me.Bitrate = BitrateByVersion(freq)
+            Me.Bitrate = BitrateByVersion(sizeCode)
 
             ' For example, code 8 at 48000 Hz gives 128 * 2 = 256 bytes.
-            frameLength = FrameSizeTable(freq, Me.ModeIndex) * 2
+            frameLength = FrameSizeTable(sizeCode, Me.ModeIndex) * 2
 
             ' Given 8 header bytes, bits 7-5 of byte 6 give the channel mode (acmod) and the LFE
             ' bit follows the mix level fields that this mode carries (2 bits each).
@@ -146,8 +146,7 @@ Public NotInheritable Class ac3
             'Get timings
             Dim tDur As Int64 = Me.Capacity * 6144
             Dim tBytesPerSecond As Double = Me.SampleRate * 2 * 2
-            Dim i As Double = tDur / tBytesPerSecond
-            Me.DurationMs = i * 1000
+            Me.DurationMs = tDur / tBytesPerSecond * 1000
 
             ' The level is fixed, so MinLevel and MaxLevel both become 70 after the first frame.
             Me.FrameLevel = 70
