@@ -46,7 +46,7 @@ Public Class FlvDemuxer
         Dim buf(3) As Byte
         Dim value As Integer
 
-        Dim b As Integer
+        Dim flagbyte As Integer
 
         Try
 
@@ -65,12 +65,12 @@ Public Class FlvDemuxer
             ' else returns False.
             If value = &H464C5601 Then
 
-                b = breader.ReadByte 'flags byte
+                flagbyte = breader.ReadByte 'flags byte
                 HASVideo = False
                 HASAudio = False
 
-                If (b And FLV_HEADER_FLAG_HASVIDEO) > 0 Then HASVideo = True
-                If (b And FLV_HEADER_FLAG_HASAUDIO) > 0 Then HASAudio = True
+                If (flagbyte And FLV_HEADER_FLAG_HASVIDEO) > 0 Then HASVideo = True
+                If (flagbyte And FLV_HEADER_FLAG_HASAUDIO) > 0 Then HASAudio = True
 
                 ' Skips the header-size field and the first previous-tag size without checking
                 ' them.

@@ -175,8 +175,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                 End If
 
                 If size > 0 Then
-                    chunksize += size - 8
-                    sourceAAC.Seek(size - 8, IO.SeekOrigin.Current)
+                    chunksize += size - ATOM_PREAMBLE_SIZE
+                    sourceAAC.Seek(size - ATOM_PREAMBLE_SIZE, IO.SeekOrigin.Current)
                 Else
                     chunksize += 0
                     sourceAAC.Seek(0, IO.SeekOrigin.Current)

@@ -150,7 +150,7 @@ Public NotInheritable Class mp3
     Public Function AnalyzeFrame(ByVal Data As Byte(), ByVal DataSize As Int64, ByVal SourcePosition As Int64) As Boolean
         Try
             Dim HdrSampleOffset As Integer
-            Dim bSucess As Boolean
+            Dim skipMinLevel As Boolean
 
             If DataSize > 12 And Data(0) = &HFF Then
                 'get mpeg version
@@ -215,7 +215,7 @@ Public NotInheritable Class mp3
                 Me.tPadding = (Data(2) And &H2) >> 1
                 Me.tFrameLength = CInt(((HdrSampleOffset * Me.Bitrate * 1000) / Me.SampleRate) + Me.tPadding)
 
-                bSucess = False
+                skipMinLevel = False
                 ' The level is the global gain of granule 0, channel 0 in the side information,
                 ' which starts at byte 4, or at byte 6 after the CRC when bit 0 of byte 1 is 0 (crc).
                 ' When both bits 7-6 of byte 3 are set, there is one channel. The level packs bits
@@ -236,7 +236,7 @@ Public NotInheritable Class mp3
                         ' of MinLevel below.
                         If Data(10) = 0 And Data(9) = 105 Then
                             Me.FrameLevel = 0
-                            bSucess = True
+                            skipMinLevel = True
                         Else
                             Me.FrameLevel = ((tData(9 + crc) And &H7F) << 1) + ((tData(10 + crc) And &H80) >> 7)
                         End If
@@ -264,7 +264,7 @@ Public NotInheritable Class mp3
                 Me.Times(Me.tDataIndex) = Me.TotalBytes / (Me.Bitrate / 8)
                 Me.tDataIndex = Me.tDataIndex + 1
 
-                If Me.FrameLevel < Me.MinLevel And Not bSucess Then
+                If Me.FrameLevel < Me.MinLevel And Not skipMinLevel Then
                     Me.MinLevel = Me.FrameLevel
                 End If
 
