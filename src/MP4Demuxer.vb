@@ -41,7 +41,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
     Friend Shared listSampleSize() As Integer
     Friend Shared listChunksAddress() As Integer
     Friend Shared listchunkPos() As Integer
-    Friend Shared listChunkSize() As Integer
+    Friend Shared listChunkSamples() As Integer
 
     Friend Shared sampleCount As Integer = 0
     Friend Shared samplesPerChunk As Integer = 0
@@ -117,7 +117,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
         ReDim listSampleSize(0)
         ReDim listChunksAddress(0)
         ReDim listchunkPos(0)
-        ReDim listChunkSize(0)
+        ReDim listChunkSamples(0)
 
         Return convertnow(input, output)
     End Function
@@ -397,7 +397,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                         Throw New IO.InvalidDataException("Invalid stsc entry count")
                     End If
                     ReDim listchunkPos(num)
-                    ReDim listChunkSize(num)
+                    ReDim listChunkSamples(num)
                     Dim X As Integer = 0
                     For X = 0 To num - 1
                         word = dis.ReadBytes(4)
@@ -406,7 +406,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
                         word = dis.ReadBytes(4)
                         If (BitConverter.IsLittleEndian) Then Array.Reverse(word)
-                        listChunkSize(X) = BitConverter.ToInt32(word, 0)
+                        listChunkSamples(X) = BitConverter.ToInt32(word, 0)
 
                         word = dis.ReadBytes(4)
 
@@ -505,14 +505,14 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
                     Dim addy As Integer = 0
                     Dim X As Integer = 0
-                    Dim samplesCount As Integer = listChunkSize(0)
+                    Dim samplesCount As Integer = listChunkSamples(0)
                     Dim currentSample As Integer = 0
                     For X = 0 To listChunksAddress.GetUpperBound(0)
                         addy = listChunksAddress(X)
                         Dim xSamplesCount As Integer = samplesCount
                         For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
                             If listchunkPos(Xa) = X + 1 Then
-                                xSamplesCount = listChunkSize(Xa)
+                                xSamplesCount = listChunkSamples(Xa)
                                 samplesCount = xSamplesCount
                                 Exit For
                             End If
@@ -559,7 +559,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
                     Dim addy As Integer = 0
                     Dim X As Integer = 0
-                    Dim samplesCount As Integer = listChunkSize(0)
+                    Dim samplesCount As Integer = listChunkSamples(0)
                     Dim currentSample As Integer = 0
                     If byteSpecificFormat1 = &H0 Then
                         byteSpecificFormat1 = &H12
@@ -571,7 +571,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                         Dim xSamplesCount As Integer = samplesCount
                         For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
                             If listchunkPos(Xa) = X + 1 Then
-                                xSamplesCount = listChunkSize(Xa)
+                                xSamplesCount = listChunkSamples(Xa)
                                 samplesCount = xSamplesCount
                                 Exit For
                             End If
@@ -658,14 +658,14 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
             Dim addy As Integer = 0
             Dim X As Integer = 0
-            Dim samplesCount As Integer = listChunkSize(0)
+            Dim samplesCount As Integer = listChunkSamples(0)
             Dim currentSample As Integer = 0
             For X = 0 To listChunksAddress.GetUpperBound(0)
                 addy = listChunksAddress(X)
                 Dim xSamplesCount As Integer = samplesCount
                 For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
                     If listchunkPos(Xa) = X + 1 Then
-                        xSamplesCount = listChunkSize(Xa)
+                        xSamplesCount = listChunkSamples(Xa)
                         samplesCount = xSamplesCount
                         Exit For
                     End If

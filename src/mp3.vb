@@ -149,7 +149,7 @@ Public NotInheritable Class mp3
     ''' </summary>
     Public Function AnalyzeFrame(ByVal Data As Byte(), ByVal DataSize As Int64, ByVal SourcePosition As Int64) As Boolean
         Try
-            Dim HdrSampleOffset As Integer
+            Dim spf As Integer
             Dim skipMinLevel As Boolean
 
             If DataSize > 12 And Data(0) = &HFF Then
@@ -188,18 +188,18 @@ Public NotInheritable Class mp3
                 'Calculate length
                 If Me.Version = 1 Then
                     'layer 1 
-                    If tLayer = 1 Then HdrSampleOffset = 12
+                    If tLayer = 1 Then spf = 12
                     'layer 2
-                    If tLayer = 2 Then HdrSampleOffset = 144
+                    If tLayer = 2 Then spf = 144
                     'layer 3
-                    If tLayer = 3 Then HdrSampleOffset = 144
+                    If tLayer = 3 Then spf = 144
                 Else
                     'layer 1 
-                    If tLayer = 1 Then HdrSampleOffset = 12
+                    If tLayer = 1 Then spf = 12
                     'layer 2
-                    If tLayer = 2 Then HdrSampleOffset = 144
+                    If tLayer = 2 Then spf = 144
                     'layer 3
-                    If tLayer = 3 Then HdrSampleOffset = 72
+                    If tLayer = 3 Then spf = 72
                 End If
 
                 'Calculate frame length
@@ -213,7 +213,7 @@ Public NotInheritable Class mp3
                 Next
 
                 Me.tPadding = (Data(2) And &H2) >> 1
-                Me.tFrameLength = CInt(((HdrSampleOffset * Me.Bitrate * 1000) / Me.SampleRate) + Me.tPadding)
+                Me.tFrameLength = CInt(((spf * Me.Bitrate * 1000) / Me.SampleRate) + Me.tPadding)
 
                 skipMinLevel = False
                 ' The level is the global gain of granule 0, channel 0 in the side information,
