@@ -40,7 +40,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
     Friend Shared listSampleSize() As Integer
     Friend Shared listChunksAddress() As Integer
-    Friend Shared listchunkPos() As Integer
+    Friend Shared listFirstChunk() As Integer
     Friend Shared listChunkSamples() As Integer
 
     Friend Shared sampleCount As Integer = 0
@@ -116,7 +116,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
         ReDim listSampleSize(0)
         ReDim listChunksAddress(0)
-        ReDim listchunkPos(0)
+        ReDim listFirstChunk(0)
         ReDim listChunkSamples(0)
 
         Return convertnow(input, output)
@@ -396,13 +396,13 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     If num > (sourceAAC.Length - sourceAAC.Position) \ 12 Then
                         Throw New IO.InvalidDataException("Invalid stsc entry count")
                     End If
-                    ReDim listchunkPos(num)
+                    ReDim listFirstChunk(num)
                     ReDim listChunkSamples(num)
                     Dim X As Integer = 0
                     For X = 0 To num - 1
                         word = dis.ReadBytes(4)
                         If (BitConverter.IsLittleEndian) Then Array.Reverse(word)
-                        listchunkPos(X) = BitConverter.ToInt32(word, 0)
+                        listFirstChunk(X) = BitConverter.ToInt32(word, 0)
 
                         word = dis.ReadBytes(4)
                         If (BitConverter.IsLittleEndian) Then Array.Reverse(word)
@@ -510,8 +510,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     For X = 0 To listChunksAddress.GetUpperBound(0)
                         addy = listChunksAddress(X)
                         Dim xSamplesCount As Integer = samplesCount
-                        For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
-                            If listchunkPos(Xa) = X + 1 Then
+                        For Xa = 0 To listFirstChunk.GetUpperBound(0) - 1
+                            If listFirstChunk(Xa) = X + 1 Then
                                 xSamplesCount = listChunkSamples(Xa)
                                 samplesCount = xSamplesCount
                                 Exit For
@@ -569,8 +569,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     For X = 0 To listChunksAddress.GetUpperBound(0)
                         addy = listChunksAddress(X)
                         Dim xSamplesCount As Integer = samplesCount
-                        For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
-                            If listchunkPos(Xa) = X + 1 Then
+                        For Xa = 0 To listFirstChunk.GetUpperBound(0) - 1
+                            If listFirstChunk(Xa) = X + 1 Then
                                 xSamplesCount = listChunkSamples(Xa)
                                 samplesCount = xSamplesCount
                                 Exit For
@@ -663,8 +663,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
             For X = 0 To listChunksAddress.GetUpperBound(0)
                 addy = listChunksAddress(X)
                 Dim xSamplesCount As Integer = samplesCount
-                For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
-                    If listchunkPos(Xa) = X + 1 Then
+                For Xa = 0 To listFirstChunk.GetUpperBound(0) - 1
+                    If listFirstChunk(Xa) = X + 1 Then
                         xSamplesCount = listChunkSamples(Xa)
                         samplesCount = xSamplesCount
                         Exit For

@@ -55,22 +55,22 @@ Public NotInheritable Class wav
     Public Function ParseHeader(ByVal Data As Byte(), ByVal DataSize As Int64, ByVal SourcePosition As Int64) As Boolean
         Dim bReturn As Boolean = True
 
-        Dim tG(3) As Byte
+        Dim tField(3) As Byte
         Dim tD(1) As Byte
 
-        System.Array.Copy(Data, 11, tG, 0, 4)
-        Me.ChunkSize = System.BitConverter.ToInt32(tG, 0)
+        System.Array.Copy(Data, 11, tField, 0, 4)
+        Me.ChunkSize = System.BitConverter.ToInt32(tField, 0)
 
         Dim tSamples As Int64 = Data(15)
         Me.ChannelCount = Data(17)
 
 
-        System.Array.Copy(Data, 19, tG, 0, 4)
-        Me.SampleRate = System.BitConverter.ToInt32(tG, 0)
+        System.Array.Copy(Data, 19, tField, 0, 4)
+        Me.SampleRate = System.BitConverter.ToInt32(tField, 0)
 
 
-        System.Array.Copy(Data, 23, tG, 0, 4)
-        Me.SubchunkSize = System.BitConverter.ToInt32(tG, 0)
+        System.Array.Copy(Data, 23, tField, 0, 4)
+        Me.SubchunkSize = System.BitConverter.ToInt32(tField, 0)
 
         Me.Format = Data(27)
         Me.BitsPerSample = Data(29)
