@@ -76,7 +76,7 @@ Public Class AviDemuxer
     Dim audioTitle As String = "01wb"
 
     Private inStreamDecodeHeader As Boolean = False
-    Private _bitReporter As Long = 0
+    Private headerOffset As Long = 0
     Private mFirstFrame As Boolean
 
     Private memoryHeader(12) As Byte
@@ -115,11 +115,10 @@ Public Class AviDemuxer
         If FourCC.Length <> 4 Then
             Throw New Exception("FourCC strings must be 4 characters long " & FourCC)
         End If
-        Dim tempFourCC As Integer = (AscW(FourCC.Chars(3))) << 24 Or _
+        Return (AscW(FourCC.Chars(3))) << 24 Or _
                                     (AscW(FourCC.Chars(2))) << 16 Or _
                                     (AscW(FourCC.Chars(1))) << 8 Or _
                                     (AscW(FourCC.Chars(0)))
-        Return tempFourCC
     End Function
 
     Public ReadOnly ckidMP3 As Integer = 85
@@ -144,13 +143,13 @@ Public Class AviDemuxer
             Dim data(4) As Byte
             data = bin.ReadBytes(4)
             Dim fourcc As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             data = bin.ReadBytes(4)
             Dim size As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             data = bin.ReadBytes(4)
             Dim type As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             If ((fourcc = ToFourCC(RIFF4CC)) Or (fourcc = ToFourCC(RIFX4CC))) And (type = ckidAVI) Then
                 While toRead > 0
                     If (readElement(toRead, fis, bin) = False) Or HASAudio = True Then
@@ -187,13 +186,13 @@ Public Class AviDemuxer
             Dim data(4) As Byte
             data = bin.ReadBytes(4)
             Dim fourcc As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             data = bin.ReadBytes(4)
             Dim size As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             data = bin.ReadBytes(4)
             Dim type As Integer = BitConverter.ToInt32(data, 0)
-            toRead = toRead - 4
+            toRead = toRead - DWORDSIZE
             If ((fourcc = ToFourCC(RIFF4CC)) Or (fourcc = ToFourCC(RIFX4CC))) And (type = ckidAVI) Then
                 While toRead > 0
                     If (readElement(toRead, fis, bin) = False) Then
@@ -239,11 +238,11 @@ Public Class AviDemuxer
         data = dis.ReadBytes(4)
         Dim size As Integer = BitConverter.ToInt32(data, 0)
         left = left - DWORDSIZE
-        If size < 0 OrElse size > left OrElse (ToFourCC("LIST") = fourcc AndAlso size < DWORDSIZE) Then
+        If size < 0 OrElse size > left OrElse (ToFourCC(LIST4CC) = fourcc AndAlso size < DWORDSIZE) Then
             Throw New IO.InvalidDataException("Invalid chunk size " & size)
         End If
         Dim paddedLen As Long
-        If (ToFourCC("LIST") = fourcc) Then
+        If (ToFourCC(LIST4CC) = fourcc) Then
             inStreamDecodeHeader = False
             data = dis.ReadBytes(4)
             fourcc = BitConverter.ToInt32(data, 0)
@@ -272,11 +271,11 @@ Public Class AviDemuxer
         data = dis.ReadBytes(4)
         Dim size As Integer = BitConverter.ToInt32(data, 0)
         left = left - DWORDSIZE
-        If size < 0 OrElse size > left OrElse (ToFourCC("LIST") = fourcc AndAlso size < DWORDSIZE) Then
+        If size < 0 OrElse size > left OrElse (ToFourCC(LIST4CC) = fourcc AndAlso size < DWORDSIZE) Then
             Throw New IO.InvalidDataException("Invalid chunk size " & size)
         End If
         Dim paddedLen As Long
-        If (ToFourCC("LIST") = fourcc) Then
+        If (ToFourCC(LIST4CC) = fourcc) Then
             inStreamDecodeHeader = False
             data = dis.ReadBytes(4)
             fourcc = BitConverter.ToInt32(data, 0)
@@ -333,7 +332,7 @@ Public Class AviDemuxer
         binImg(1) = byte2
         binImg(2) = 0
         binImg(3) = 0
-        Return CInt(BitConverter.ToInt32(binImg, 0))
+        Return BitConverter.ToInt32(binImg, 0)
 
     End Function
 
@@ -353,7 +352,7 @@ Public Class AviDemuxer
                 audioFormat.mChannel = infom.wChannels01
                 audioFormat._sampleRateIndex = audioFormat.getIndexFromSampleRate(audioFormat.mSampleRate)
                 audioFormat._channelConfig = infom.wChannels01
-            ElseIf MYSTREAMS(CurrentStream).fccHandler = 85 Or MYSTREAMS(CurrentStream).fccHandler = 80 Then 'mp3 extension
+            ElseIf MYSTREAMS(CurrentStream).fccHandler = ckidMP3 Or MYSTREAMS(CurrentStream).fccHandler = 80 Then 'mp3 extension
                 mOutFormat = "MP3"
                 audioFormat = New mp3
                 audioFormat.setTotalFrames(MYSTREAMS(CurrentStream).dwLength)
@@ -418,7 +417,7 @@ Public Class AviDemuxer
                     binTest(1) = binImg(9)
                     binTest(2) = binImg(10)
                     binTest(3) = binImg(11)
-                    Dim testResult As Integer = CInt(BitConverter.ToInt32(binTest, 0))
+                    Dim testResult As Integer = BitConverter.ToInt32(binTest, 0)
 
                     If MYSTREAMS(CurrentStream).fccType = streamtypeVIDEO Then
                         If testResult = 0 Or testResult = 1 Then
@@ -440,7 +439,7 @@ Public Class AviDemuxer
                 ' Do Scan
                 Dim frameStart As Long
                 Dim frameLen As Long
-                Dim frameSamples As Integer
+                Dim framePadding As Integer
                 Dim pos As Long
                 Dim oldSeek As Long
                 Dim originalFilePos As Long = fis.Position
@@ -451,7 +450,7 @@ Public Class AviDemuxer
                 pos = 0
                 seekPos = 0
                 frameLen = 0
-                frameSamples = 0
+                framePadding = 0
                 frameStart = 0
                 Dim tester(0 To 12) As Byte
                 oldSeek = 0
@@ -464,9 +463,9 @@ Public Class AviDemuxer
                     mFirstFrame = False
                     Dim foundFrame As Boolean = False
                     Dim frameLen1 As Long = 0
-                    Dim leftSize As Long = 0
+                    Dim thisFrameLen As Long = 0
                     Dim tester1(0 To 12) As Byte
-                    Dim frameSamples1 As Long = 0
+                    Dim framePadding1 As Long = 0
                     Dim cntFrame As Integer
                     Dim tempParser1 As mp3
                     Do Until foundFrame
@@ -485,10 +484,10 @@ Public Class AviDemuxer
 
                             tempParser1 = New mp3
                             Dim hasFrameBool As Boolean
-                            leftSize = 0
-                            frameSamples1 = 0
-                            hasFrameBool = tempParser1.getFrameLen(tester1, leftSize, frameSamples1)
-                            frameLen1 += leftSize
+                            thisFrameLen = 0
+                            framePadding1 = 0
+                            hasFrameBool = tempParser1.getFrameLen(tester1, thisFrameLen, framePadding1)
+                            frameLen1 += thisFrameLen
                             If hasFrameBool = False Then
                                 frameStart += 1
                                 GoTo NextSeek
@@ -501,66 +500,66 @@ Public Class AviDemuxer
 NextSeek:
                     Loop
 ExitSeek:
-                    _bitReporter = oldSeek
+                    headerOffset = oldSeek
                 End If
                 GoTo EndTest
 
-NextChank1:
+NextFrame:
                 counter = counter + 1
                 AppSettings.TotalBytes = counter
                 If HeaderInProgress Then
                     HeaderInProgress = False
                     Array.Copy(recievedData, 0, HeaderTransFrame, 12 - HeaderLeft, HeaderLeft)
-                    audioFormat.getFrameLen(HeaderTransFrame, frameLen, frameSamples)
-                    _bitReporter = frameLen - (12 - HeaderLeft)
-                    Array.Copy(recievedData, seekPos + _bitReporter, tester, 0, 12)
+                    audioFormat.getFrameLen(HeaderTransFrame, frameLen, framePadding)
+                    headerOffset = frameLen - (12 - HeaderLeft)
+                    Array.Copy(recievedData, seekPos + headerOffset, tester, 0, 12)
                 Else
-                    If seekPos + _bitReporter + 12 > size Then
+                    If seekPos + headerOffset + 12 > size Then
                         HeaderInProgress = True
-                        HeaderLeft = 12 - (size - (seekPos + _bitReporter))
-                        Array.Copy(recievedData, seekPos + _bitReporter, HeaderTransFrame, 0, size - (seekPos + _bitReporter))
-                        _bitReporter = 0
+                        HeaderLeft = 12 - (size - (seekPos + headerOffset))
+                        Array.Copy(recievedData, seekPos + headerOffset, HeaderTransFrame, 0, size - (seekPos + headerOffset))
+                        headerOffset = 0
                         GoTo AnalyzeTest
                     Else
-                        Array.Copy(recievedData, seekPos + _bitReporter, tester, 0, 12)
+                        Array.Copy(recievedData, seekPos + headerOffset, tester, 0, 12)
                         If tester(0) <> &HFF Then
-                            seekPos = FindLag(recievedData, size, seekPos + _bitReporter) - _bitReporter
-                            If seekPos + _bitReporter < 0 Then
-                                _bitReporter = 0
+                            seekPos = FindSync(recievedData, size, seekPos + headerOffset) - headerOffset
+                            If seekPos + headerOffset < 0 Then
+                                headerOffset = 0
                                 GoTo AnalyzeTest
                             End If
-                            Array.Copy(recievedData, seekPos + _bitReporter, tester, 0, 12)
+                            Array.Copy(recievedData, seekPos + headerOffset, tester, 0, 12)
                         End If
                     End If
                 End If
 
 
-                If recievedData(seekPos + _bitReporter + 1) = 250 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 251 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 253 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 242 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 243 Or _
-                   recievedData(seekPos + _bitReporter + 1) = 245 Then
+                If recievedData(seekPos + headerOffset + 1) = 250 Or _
+                   recievedData(seekPos + headerOffset + 1) = 251 Or _
+                   recievedData(seekPos + headerOffset + 1) = 253 Or _
+                   recievedData(seekPos + headerOffset + 1) = 242 Or _
+                   recievedData(seekPos + headerOffset + 1) = 243 Or _
+                   recievedData(seekPos + headerOffset + 1) = 245 Then
 
 
-                    audioFormat.getFrameLen(tester, frameLen, frameSamples)
+                    audioFormat.getFrameLen(tester, frameLen, framePadding)
                     If frameLen = 0 Then
-                        _bitReporter = 0
+                        headerOffset = 0
                         GoTo AnalyzeTest
                     End If
                     seekPos = seekPos + frameLen
-                    If seekPos + _bitReporter < size Then
+                    If seekPos + headerOffset < size Then
                         GoTo EndTest
                     Else
-                        _bitReporter = seekPos + _bitReporter - size
+                        headerOffset = seekPos + headerOffset - size
                         GoTo AnalyzeTest
                     End If
                 Else
                     Throw New Exception("Failed Analyze Frame - reported bits failed")
                 End If
 EndTest:
-                If seekPos + _bitReporter < size Then
-                    GoTo NextChank1
+                If seekPos + headerOffset < size Then
+                    GoTo NextFrame
                 End If
 AnalyzeTest:
                 If mOutFormat = "WAV" Then
@@ -589,10 +588,10 @@ AnalyzeTest:
 
     ' Start Mp3 Header Test
 
-    Private Function FindLag(ByRef xbdata() As Byte, ByVal paddedLength As Long, ByVal start As Long) As Long
+    Private Function FindSync(ByRef xbdata() As Byte, ByVal length As Long, ByVal start As Long) As Long
         Dim syncIndex As Long = -1
         Dim i As Integer
-        For i = start To paddedLength - 2
+        For i = start To length - 2
             If ((xbdata(0 + i) = &HFF) AndAlso ((xbdata(1 + i) = 250) Or (xbdata(1 + i) = 251) Or (xbdata(1 + i) = 253) Or (xbdata(1 + i) = 242) Or (xbdata(1 + i) = 243) Or (xbdata(1 + i) = 245))) Then
                 ' Synch word found
                 syncIndex = i

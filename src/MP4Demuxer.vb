@@ -40,8 +40,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
     Friend Shared listSampleSize() As Integer
     Friend Shared listChunksAddress() As Integer
-    Friend Shared listchunkPos() As Integer
-    Friend Shared listChunkSize() As Integer
+    Friend Shared listFirstChunk() As Integer
+    Friend Shared listChunkSamples() As Integer
 
     Friend Shared sampleCount As Integer = 0
     Friend Shared samplesPerChunk As Integer = 0
@@ -116,8 +116,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
         ReDim listSampleSize(0)
         ReDim listChunksAddress(0)
-        ReDim listchunkPos(0)
-        ReDim listChunkSize(0)
+        ReDim listFirstChunk(0)
+        ReDim listChunkSamples(0)
 
         Return convertnow(input, output)
     End Function
@@ -175,8 +175,8 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                 End If
 
                 If size > 0 Then
-                    chunksize += size - 8
-                    sourceAAC.Seek(size - 8, IO.SeekOrigin.Current)
+                    chunksize += size - ATOM_PREAMBLE_SIZE
+                    sourceAAC.Seek(size - ATOM_PREAMBLE_SIZE, IO.SeekOrigin.Current)
                 Else
                     chunksize += 0
                     sourceAAC.Seek(0, IO.SeekOrigin.Current)
@@ -396,17 +396,17 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     If num > (sourceAAC.Length - sourceAAC.Position) \ 12 Then
                         Throw New IO.InvalidDataException("Invalid stsc entry count")
                     End If
-                    ReDim listchunkPos(num)
-                    ReDim listChunkSize(num)
+                    ReDim listFirstChunk(num)
+                    ReDim listChunkSamples(num)
                     Dim X As Integer = 0
                     For X = 0 To num - 1
                         word = dis.ReadBytes(4)
                         If (BitConverter.IsLittleEndian) Then Array.Reverse(word)
-                        listchunkPos(X) = BitConverter.ToInt32(word, 0)
+                        listFirstChunk(X) = BitConverter.ToInt32(word, 0)
 
                         word = dis.ReadBytes(4)
                         If (BitConverter.IsLittleEndian) Then Array.Reverse(word)
-                        listChunkSize(X) = BitConverter.ToInt32(word, 0)
+                        listChunkSamples(X) = BitConverter.ToInt32(word, 0)
 
                         word = dis.ReadBytes(4)
 
@@ -505,14 +505,14 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
                     Dim addy As Integer = 0
                     Dim X As Integer = 0
-                    Dim samplesCount As Integer = listChunkSize(0)
+                    Dim samplesCount As Integer = listChunkSamples(0)
                     Dim currentSample As Integer = 0
                     For X = 0 To listChunksAddress.GetUpperBound(0)
                         addy = listChunksAddress(X)
                         Dim xSamplesCount As Integer = samplesCount
-                        For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
-                            If listchunkPos(Xa) = X + 1 Then
-                                xSamplesCount = listChunkSize(Xa)
+                        For Xa = 0 To listFirstChunk.GetUpperBound(0) - 1
+                            If listFirstChunk(Xa) = X + 1 Then
+                                xSamplesCount = listChunkSamples(Xa)
                                 samplesCount = xSamplesCount
                                 Exit For
                             End If
@@ -559,7 +559,7 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
                     Dim addy As Integer = 0
                     Dim X As Integer = 0
-                    Dim samplesCount As Integer = listChunkSize(0)
+                    Dim samplesCount As Integer = listChunkSamples(0)
                     Dim currentSample As Integer = 0
                     If byteSpecificFormat1 = &H0 Then
                         byteSpecificFormat1 = &H12
@@ -569,9 +569,9 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                     For X = 0 To listChunksAddress.GetUpperBound(0)
                         addy = listChunksAddress(X)
                         Dim xSamplesCount As Integer = samplesCount
-                        For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
-                            If listchunkPos(Xa) = X + 1 Then
-                                xSamplesCount = listChunkSize(Xa)
+                        For Xa = 0 To listFirstChunk.GetUpperBound(0) - 1
+                            If listFirstChunk(Xa) = X + 1 Then
+                                xSamplesCount = listChunkSamples(Xa)
                                 samplesCount = xSamplesCount
                                 Exit For
                             End If
@@ -658,14 +658,14 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
             Dim addy As Integer = 0
             Dim X As Integer = 0
-            Dim samplesCount As Integer = listChunkSize(0)
+            Dim samplesCount As Integer = listChunkSamples(0)
             Dim currentSample As Integer = 0
             For X = 0 To listChunksAddress.GetUpperBound(0)
                 addy = listChunksAddress(X)
                 Dim xSamplesCount As Integer = samplesCount
-                For Xa = 0 To listchunkPos.GetUpperBound(0) - 1
-                    If listchunkPos(Xa) = X + 1 Then
-                        xSamplesCount = listChunkSize(Xa)
+                For Xa = 0 To listFirstChunk.GetUpperBound(0) - 1
+                    If listFirstChunk(Xa) = X + 1 Then
+                        xSamplesCount = listChunkSamples(Xa)
                         samplesCount = xSamplesCount
                         Exit For
                     End If

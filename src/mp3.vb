@@ -33,7 +33,7 @@ Public NotInheritable Class mp3
     Public Levels() As Integer
 
     Private tDataIndex As Int64 = 0
-    Private tSample As Integer = 0
+    Private tPadding As Integer = 0
     Private tFrameLength As Integer = 0
 
     Public Capacity As Int64 = 0
@@ -68,9 +68,9 @@ Public NotInheritable Class mp3
 
     ''' <summary>
     ''' Returns False for fewer than 12 bytes, an unlisted byte 1, or a zero bitrate or sample rate.
-    ''' length and sample are set only on True. Byte 0 is not checked here.
+    ''' length and padding are set only on True. Byte 0 is not checked here.
     ''' </summary>
-    Public Function getFrameLen(ByVal bframehdr As Byte(), ByRef length As Int64, ByRef sample As Integer) As Boolean
+    Public Function getFrameLen(ByVal bframehdr As Byte(), ByRef length As Int64, ByRef padding As Integer) As Boolean
         'Declare variables
         Dim spf As Integer
         Dim slots As Double
@@ -131,14 +131,14 @@ Public NotInheritable Class mp3
         End If
 
         'Calculate frame length
-        Me.tSample = (bframehdr(2) And &H2) >> 1
+        Me.tPadding = (bframehdr(2) And &H2) >> 1
         ' The padding bit is bit 1 of byte 2, and it adds one byte to the frame.
-        sample = Me.tSample
+        padding = Me.tPadding
 
         'Calculate frame length in bytes
         slots = ((spf * Me.Bitrate * 1000) / Me.SampleRate) - 0.5
         length = Math.Round(slots)
-        length = length + Me.tSample
+        length = length + Me.tPadding
         Return True
     End Function
 
@@ -149,8 +149,8 @@ Public NotInheritable Class mp3
     ''' </summary>
     Public Function AnalyzeFrame(ByVal Data As Byte(), ByVal DataSize As Int64, ByVal SourcePosition As Int64) As Boolean
         Try
-            Dim HdrSampleOffset As Integer
-            Dim bSucess As Boolean
+            Dim spf As Integer
+            Dim skipMinLevel As Boolean
 
             If DataSize > 12 And Data(0) = &HFF Then
                 'get mpeg version
@@ -188,18 +188,18 @@ Public NotInheritable Class mp3
                 'Calculate length
                 If Me.Version = 1 Then
                     'layer 1 
-                    If tLayer = 1 Then HdrSampleOffset = 12
+                    If tLayer = 1 Then spf = 12
                     'layer 2
-                    If tLayer = 2 Then HdrSampleOffset = 144
+                    If tLayer = 2 Then spf = 144
                     'layer 3
-                    If tLayer = 3 Then HdrSampleOffset = 144
+                    If tLayer = 3 Then spf = 144
                 Else
                     'layer 1 
-                    If tLayer = 1 Then HdrSampleOffset = 12
+                    If tLayer = 1 Then spf = 12
                     'layer 2
-                    If tLayer = 2 Then HdrSampleOffset = 144
+                    If tLayer = 2 Then spf = 144
                     'layer 3
-                    If tLayer = 3 Then HdrSampleOffset = 72
+                    If tLayer = 3 Then spf = 72
                 End If
 
                 'Calculate frame length
@@ -212,10 +212,10 @@ Public NotInheritable Class mp3
                     End If
                 Next
 
-                Me.tSample = (Data(2) And &H2) >> 1
-                Me.tFrameLength = CInt(((HdrSampleOffset * Me.Bitrate * 1000) / Me.SampleRate) + Me.tSample)
+                Me.tPadding = (Data(2) And &H2) >> 1
+                Me.tFrameLength = CInt(((spf * Me.Bitrate * 1000) / Me.SampleRate) + Me.tPadding)
 
-                bSucess = False
+                skipMinLevel = False
                 ' The level is the global gain of granule 0, channel 0 in the side information,
                 ' which starts at byte 4, or at byte 6 after the CRC when bit 0 of byte 1 is 0 (crc).
                 ' When both bits 7-6 of byte 3 are set, there is one channel. The level packs bits
@@ -236,7 +236,7 @@ Public NotInheritable Class mp3
                         ' of MinLevel below.
                         If Data(10) = 0 And Data(9) = 105 Then
                             Me.FrameLevel = 0
-                            bSucess = True
+                            skipMinLevel = True
                         Else
                             Me.FrameLevel = ((tData(9 + crc) And &H7F) << 1) + ((tData(10 + crc) And &H80) >> 7)
                         End If
@@ -264,7 +264,7 @@ Public NotInheritable Class mp3
                 Me.Times(Me.tDataIndex) = Me.TotalBytes / (Me.Bitrate / 8)
                 Me.tDataIndex = Me.tDataIndex + 1
 
-                If Me.FrameLevel < Me.MinLevel And Not bSucess Then
+                If Me.FrameLevel < Me.MinLevel And Not skipMinLevel Then
                     Me.MinLevel = Me.FrameLevel
                 End If
 
