@@ -12,13 +12,13 @@ Public NotInheritable Class TagReader
 
     ''' <summary>
     ''' These are masks for the flags byte: 1 sets HasBitOneFlag and 4 sets HasBitFourFlag. Only
-    ''' TYPE_ID3v2 tags are parsed, and other tag types are skipped.
+    ''' FLV_TAG_TYPE_AUDIO tags are parsed, and other tag types are skipped.
     ''' </summary>
-    Private Shared ADDR_MPEG4 As Integer = 1
-    Private Shared ADDR_RAW_ABSENT As Integer = 4
-    Private Shared OBJ_LOC_SAMPR_FREQ As Integer = 18
-    Private Shared TYPE_ID3v2 As Integer = 8
-    Private Shared TYPE_VERSION As Integer = 9
+    Private Shared FLV_HEADER_FLAG_HASVIDEO As Integer = 1
+    Private Shared FLV_HEADER_FLAG_HASAUDIO As Integer = 4
+    Private Shared FLV_TAG_TYPE_META As Integer = 18
+    Private Shared FLV_TAG_TYPE_AUDIO As Integer = 8
+    Private Shared FLV_TAG_TYPE_VIDEO As Integer = 9
 
 
     Public _handler As Object
@@ -40,7 +40,7 @@ Public NotInheritable Class TagReader
     End Sub
 
     ''' <summary>
-    ''' Returns True only when the codec byte of a TYPE_ID3v2 tag maps to a profile that gets a
+    ''' Returns True only when the codec byte of an audio tag maps to a profile that gets a
     ''' handler. A read past the end is caught and returns False.
     ''' </summary>
     Public Function TryLoadFile(ByVal filePath As String) As Boolean
@@ -67,11 +67,11 @@ Public NotInheritable Class TagReader
                 HasBitOneFlag = False
                 HasBitFourFlag = False
 
-                If (items And ADDR_MPEG4) > 0 Then
+                If (items And FLV_HEADER_FLAG_HASVIDEO) > 0 Then
                     HasBitOneFlag = True
                 End If
 
-                If (items And ADDR_RAW_ABSENT) > 0 Then
+                If (items And FLV_HEADER_FLAG_HASAUDIO) > 0 Then
                     HasBitFourFlag = True
                 End If
 
@@ -79,9 +79,9 @@ Public NotInheritable Class TagReader
 
                 ReadBytes = br.ReadBytes(4)
 
-                ' Stops at the first TYPE_ID3v2 tag, so only that tag picks the handler. If its
+                ' Stops at the first audio tag, so only that tag picks the handler. If its
                 ' size is zero, no handler is made here.
-                Do Until headerType = TYPE_ID3v2
+                Do Until headerType = FLV_TAG_TYPE_AUDIO
 
                     headerType = br.ReadByte
                     Dim frameSize As Integer = AppSettings.ReadInt24(br)
@@ -97,7 +97,7 @@ Public NotInheritable Class TagReader
                         ' The codec byte is already read, hence frameSize - 1.
                         fsAACFile.Seek(frameSize - 1, SeekOrigin.Current)
 
-                        If headerType = TYPE_ID3v2 Then
+                        If headerType = FLV_TAG_TYPE_AUDIO Then
                             Call GetProfile(chunk)
 
                             ' HE_AAC gets no handler. GetProfile leaves FrameKind unchanged for
@@ -140,7 +140,7 @@ Public NotInheritable Class TagReader
     End Function
 
     ''' <summary>
-    ''' Adds TYPE_ID3v2 tags to TagCount without resetting it, and a zero-size tag ends the count.
+    ''' Adds audio tags to TagCount without resetting it, and a zero-size tag ends the count.
     ''' </summary>
     Private Sub ReadAACFileFrameCount(ByVal filepath As String)
         Dim fsAACFile As FileStream = Nothing
@@ -188,7 +188,7 @@ Public NotInheritable Class TagReader
 
                     fsAACFile.Seek(frameSize - 1, SeekOrigin.Current)
 
-                    If headerType = TYPE_ID3v2 Then
+                    If headerType = FLV_TAG_TYPE_AUDIO Then
                         TagCount += 1
                     End If
 
@@ -232,7 +232,7 @@ Public NotInheritable Class TagReader
     End Sub
 
     ''' <summary>
-    ''' _handler must be set by TryLoadFile first. Each TYPE_ID3v2 body, minus its codec byte, goes
+    ''' _handler must be set by TryLoadFile first. Each audio tag body, minus its codec byte, goes
     ''' to AddFrame with its file offset, and FirstPass runs only after every frame was accepted.
     ''' Cancellation through AppSettings.IsLoaded and read errors return False.
     ''' </summary>
@@ -301,7 +301,7 @@ Public NotInheritable Class TagReader
                     Dim data2() As Byte = New Byte(frameSize - 1) {}
                     br.Read(data2, 0, frameSize)
 
-                    If headerType = TYPE_ID3v2 Then
+                    If headerType = FLV_TAG_TYPE_AUDIO Then
                         GetProfile(chunk)
 
                         ' For ER_AAC_LC, every frame after the first drops one more leading byte,
@@ -364,7 +364,7 @@ Public NotInheritable Class TagReader
 
     ''' <summary>
     ''' Returns 0 when the walk ends, -1 when flag bit 4 is clear or an error occurs, and -2 for a
-    ''' wrong signature. profileName gets the profile of the last TYPE_ID3v2 tag. The output file is
+    ''' wrong signature. profileName gets the profile of the last audio tag. The output file is
     ''' created before the signature is checked, so a failed call can leave it empty.
     ''' </summary>
     Public Function TranscodeFile(ByVal filepath As String, ByVal outputPath As String, ByRef profileName As String) As Integer
@@ -396,8 +396,8 @@ Public NotInheritable Class TagReader
                 Dim items As Integer = br.ReadByte
                 HasBitOneFlag = False
                 HasBitFourFlag = False
-                If (items And ADDR_MPEG4) > 0 Then HasBitOneFlag = True
-                If (items And ADDR_RAW_ABSENT) > 0 Then HasBitFourFlag = True
+                If (items And FLV_HEADER_FLAG_HASVIDEO) > 0 Then HasBitOneFlag = True
+                If (items And FLV_HEADER_FLAG_HASAUDIO) > 0 Then HasBitFourFlag = True
 
                 If Not HasBitFourFlag Then
                     bwRawAAC.Close()
@@ -437,7 +437,7 @@ Public NotInheritable Class TagReader
                     br.Read(data2, 0, frameSize - 1)
 
 
-                    If headerType = TYPE_ID3v2 Then
+                    If headerType = FLV_TAG_TYPE_AUDIO Then
                         GetProfile(chunk)
                         profileName = FrameKind
                         If FrameKind = StringTable.rt(-116414803) Then
