@@ -48,9 +48,9 @@ Public NotInheritable Class Id3v1Tag
     ''' then three single bytes.
     ''' </summary>
     Public Sub ReadTag()
-        Dim bgenre As Byte
+        Dim bZero As Byte
         Dim bgenre2 As Byte
-        Dim lgenre As Byte
+        Dim bTrack As Byte
         Dim FileNumber As Integer
         Dim lngFileLength As Long
         ' FileGet reads as many bytes as each string is long, so these preset widths decide the
@@ -86,9 +86,9 @@ Public NotInheritable Class Id3v1Tag
                 FileGet(FileNumber, strAlbum)
                 FileGet(FileNumber, strYear)
                 FileGet(FileNumber, strComment)
-                ' bgenre is read only to step over that byte and is not stored.
-                FileGet(FileNumber, bgenre)
-                FileGet(FileNumber, lgenre)
+                ' bZero is read only to step over that byte and is not stored.
+                FileGet(FileNumber, bZero)
+                FileGet(FileNumber, bTrack)
                 FileGet(FileNumber, bgenre2)
 
                 ' The fields are padded with zero bytes or spaces, which are not part of the text.
@@ -96,7 +96,7 @@ Public NotInheritable Class Id3v1Tag
                 aryFileTag(TagField.ARTIST) = strArtist.TrimEnd(Chr(0), " "c)
                 aryFileTag(TagField.ALBUM) = strAlbum.TrimEnd(Chr(0), " "c)
                 aryFileTag(TagField.YEAR) = strYear.TrimEnd(Chr(0), " "c)
-                aryFileTag(TagField.TRACKNR) = lgenre
+                aryFileTag(TagField.TRACKNR) = bTrack
                 aryFileTag(TagField.COMMENT) = strComment.TrimEnd(Chr(0), " "c)
                 aryFileTag(TagField.GENRE) = bgenre2
             End If
@@ -114,9 +114,9 @@ Public NotInheritable Class Id3v1Tag
     '''  saves the id3v1 tag to the file specified
     ''' </summary>
     Public Sub WriteTag()
-        Dim bgenre As Byte
+        Dim bZero As Byte
         Dim bgenre2 As Byte
-        Dim lgenre As Byte
+        Dim bTrack As Byte
         Dim FileNumber As Integer
         Dim lngFileLength As Long
         Dim strHeader As String = New String(" ", 3)
@@ -152,9 +152,9 @@ Public NotInheritable Class Id3v1Tag
                 ' Nothing also equals String.Empty here, so an unset track number writes 0. CStr
                 ' lets a track number read from the file as a Byte be compared as text.
                 If CStr(aryFileTag(TagField.TRACKNR)) = String.Empty Then
-                    lgenre = 0
+                    bTrack = 0
                 Else
-                    lgenre = Val(aryFileTag(TagField.TRACKNR))
+                    bTrack = Val(aryFileTag(TagField.TRACKNR))
                 End If
                 On Error Resume Next
                 strComment = LSet(aryFileTag(TagField.COMMENT), Len(strComment))
@@ -170,9 +170,9 @@ Public NotInheritable Class Id3v1Tag
                 FilePut(FileNumber, strAlbum)
                 FilePut(FileNumber, strYear)
                 FilePut(FileNumber, strComment)
-                ' bgenre is never assigned, so a zero byte is written before the track number.
-                FilePut(FileNumber, bgenre)
-                FilePut(FileNumber, lgenre)
+                ' bZero is never assigned, so a zero byte is written before the track number.
+                FilePut(FileNumber, bZero)
+                FilePut(FileNumber, bTrack)
                 FilePut(FileNumber, bgenre2)
             End If
         End If
