@@ -49,44 +49,43 @@ Public NotInheritable Class StreamAnalyzer
         br = New BinaryReader(fs)
         ReDim x(3)
         Dim retries As Long = 0
-        Dim bFirstFldnr As Boolean
-        Dim tempPos2, fldPos, AACHeaderLength As Long
+        Dim bFound As Boolean
+        Dim probeOffset, frameLength, padding As Long
         Dim fldNr As Integer
         Dim bl As Byte()
-        Dim bChertified As Boolean
+        Dim bValid As Boolean
         Dim parser As mp3
         Try
-            fldPos = 0
-            AACHeaderLength = 0
-            bFirstFldnr = False
-            tempPos2 = 0
+            frameLength = 0
+            padding = 0
+            bFound = False
+            probeOffset = 0
             ' Every failed header moves the candidate start one byte on and restarts the
             ' five-header check from there. The scan gives up once the candidate passes byte
             ' 100000.
-            Do While Not bFirstFldnr
+            Do While Not bFound
 NextPosition:
                 fs.Seek(pos, SeekOrigin.Begin)
                 x = br.ReadBytes(1)
                 If pos > 100000 Then Exit Do
                 startPoint = pos
-                tempPos2 = 0
+                probeOffset = 0
                 For fldNr = 0 To 4
-                    fs.Seek(pos + tempPos2, SeekOrigin.Begin)
+                    fs.Seek(pos + probeOffset, SeekOrigin.Begin)
                     bl = New Byte(11) {}
                     bl = br.ReadBytes(12)
                     parser = New mp3
-                    fldPos = 0
-                    AACHeaderLength = 0
-                    bChertified = parser.getFrameLen(bl, fldPos, AACHeaderLength)
-                    ' fldPos holds the frame length, so the next header is read where this frame
-                    ' ends.
-                    tempPos2 = tempPos2 + fldPos
-                    If Not bChertified Then
+                    frameLength = 0
+                    padding = 0
+                    bValid = parser.getFrameLen(bl, frameLength, padding)
+                    ' The next header is read where this frame ends.
+                    probeOffset = probeOffset + frameLength
+                    If Not bValid Then
                         pos = pos + 1
                         GoTo NextPosition
                     End If
                 Next
-                bFirstFldnr = True
+                bFound = True
             Loop
             fs.Seek(startPoint, SeekOrigin.Begin)
             x = br.ReadBytes(1)
@@ -132,7 +131,7 @@ NextPosition:
         ReDim x(3)
         Dim parser As mp3
         Dim bl As Byte()
-        Dim fldPos, AACHeaderLength As Long
+        Dim frameLength, padding As Long
         Try
             pos = startPoint
             fs.Seek(pos, SeekOrigin.Begin)
@@ -140,17 +139,17 @@ NextPosition:
             While fs.Position < fs.Length
                 bl = New Byte(11) {}
                 bl = br.ReadBytes(12)
-                fldPos = 0
-                AACHeaderLength = 0
-                parser.getFrameLen(bl, fldPos, AACHeaderLength)
+                frameLength = 0
+                padding = 0
+                parser.getFrameLen(bl, frameLength, padding)
                 ' A length of 0 is replaced by 12 so the position still moves past the 12 bytes
                 ' just read and the loop cannot stall.
-                If fldPos = 0 Then
-                    fldPos = 12
+                If frameLength = 0 Then
+                    frameLength = 12
                 End If
-                ' The net advance is one frame: after reading 12 bytes, seeking fldPos - 12 lands
-                ' on the next header. For a 417-byte frame that is 12 + 405.
-                fs.Seek(fldPos - 12, SeekOrigin.Current)
+                ' The net advance is one frame: after reading 12 bytes, seeking frameLength - 12
+                ' lands on the next header. For a 417-byte frame that is 12 + 405.
+                fs.Seek(frameLength - 12, SeekOrigin.Current)
                 If bl(0) <> 255 Then Exit While
                 pos = fs.Position - 1
                 count = count + 1
@@ -179,9 +178,9 @@ NextPosition:
         Dim count, pos As Long
         Dim fldNr As Integer
         Dim bl As Byte()
-        Dim fldPos As Long
+        Dim frameLength As Long
         Dim parser As mp3
-        Dim AACHeaderLength As Long
+        Dim padding As Long
         Decoder.setTotalFrames(FrameCount)
         If Not (Mid(infilename, infilename.Length - 2, 3).ToLower() = StringTable.rt(-116416376)) And Not (Mid(infilename, infilename.Length - 2, 3).ToLower() = StringTable.rt(-116416378)) Then
             Return False
@@ -201,17 +200,17 @@ NextPosition:
                 bl = br.ReadBytes(12)
                 If bl(0) <> 255 Then Exit While
                 parser = New mp3
-                fldPos = 0
-                AACHeaderLength = 0
-                If Not parser.getFrameLen(bl, fldPos, AACHeaderLength) Then
+                frameLength = 0
+                padding = 0
+                If Not parser.getFrameLen(bl, frameLength, padding) Then
                     fs.Close()
                     br.Close()
                     Return False
                 End If
-                fs.Seek(fldPos - 12, SeekOrigin.Current)
+                fs.Seek(frameLength - 12, SeekOrigin.Current)
                 ' The last argument is the frame's start offset. A 417-byte frame at 1000 leaves
                 ' the position at 1417, and 1417 - 417 = 1000.
-                Decoder.AnalyzeFrame(bl, fldPos, fs.Position - fldPos)
+                Decoder.AnalyzeFrame(bl, frameLength, fs.Position - frameLength)
                 ' Setting AppSettings.IsLoaded during a run stops it; the throw is caught below
                 ' and the call returns False.
                 If AppSettings.IsLoaded Then Throw New Exception(StringTable.rt(-116414979))
