@@ -10,12 +10,12 @@ Public NotInheritable Class ArchiveReader
     Public BaseOffset As Long = 0
     Public LastIndex As Long = -1
     Private atomcount As Integer
-    Private withdrawlstsz As Boolean = False
+    Private scanFrames As Boolean = False
     Private primaryChunkTag As String = StringTable.rt(-116415982)
     Private secondaryChunkTag As String = StringTable.rt(-116415985)
     Private headerPending As Boolean = False
     Private frameOffset As Long = 0
-    Private wrtag As Boolean
+    Private firstFrame As Boolean
     Private spareBuffer(12) As Byte
     Private outputStream As System.IO.FileStream = Nothing
     Private outputWriter As System.IO.BinaryWriter = Nothing
@@ -85,7 +85,7 @@ Public NotInheritable Class ArchiveReader
 
         atomcount = -1
 
-        withdrawlstsz = False
+        scanFrames = False
 
         Try
             'Filestream initialisieren
@@ -140,11 +140,11 @@ Public NotInheritable Class ArchiveReader
 
         Dim br As System.IO.BinaryReader = Nothing
 
-        wrtag = True
+        firstFrame = True
 
         atomcount = -1
 
-        withdrawlstsz = True
+        scanFrames = True
 
         Try
             'Filestream initialisieren
@@ -394,7 +394,7 @@ Public NotInheritable Class ArchiveReader
         ElseIf BlockKindCode = type Then
             ReadStreamHeader(size, datasize, fs, br)
         ElseIf ExtendKindCode = type Then
-            If withdrawlstsz Then
+            If scanFrames Then
                 ReadStreamFormat(size, datasize, fs, br)
             Else
                 SkipBytes(datasize, fs)
@@ -406,7 +406,7 @@ Public NotInheritable Class ArchiveReader
         ElseIf LabelKindCode = type Then
             SkipBytes(datasize, fs)
         ElseIf CheckKindCode = type Then
-            If withdrawlstsz And headerPending Then
+            If scanFrames And headerPending Then
                 Dim readBuffer() As Byte = br.ReadBytes(CInt(Math.Min(datasize, fs.Length - fs.Position)))
                 Dim codeBuffer(3) As Byte
                 codeBuffer(0) = readBuffer(8)
@@ -428,7 +428,7 @@ Public NotInheritable Class ArchiveReader
                 SkipBytes(datasize, fs)
             End If
         ElseIf secondaryChunkTag = IntToTag(CInt(type)) Then
-            If withdrawlstsz Then
+            If scanFrames Then
                 Dim searchPos, frameLength As Long
                 Dim frameInfo As Integer
                 Dim reserved, lastPos As Long
@@ -445,8 +445,8 @@ Public NotInheritable Class ArchiveReader
                 lastPos = 0
                 Dim args() As Object
 
-                If wrtag Then
-                    wrtag = False
+                If firstFrame Then
+                    firstFrame = False
                     Dim found As Boolean
                     Dim probeOffset As Long
                     Dim frameSize As Long = 0
@@ -558,17 +558,17 @@ Public NotInheritable Class ArchiveReader
         End If
     End Sub
 
-    Private Function FindFrameSync(ByRef buffer() As Byte, ByVal datesize As Long, ByVal bres As Long) As Long
-        Dim npos As Long = datesize
-        For enpos As Integer = CInt(bres) To CInt(datesize) - 2
-            If buffer(0 + enpos) = 255 Then
-                If buffer(1 + enpos) = 250 Or buffer(1 + enpos) = 251 Or buffer(1 + enpos) = 253 Or buffer(1 + enpos) = 242 Or buffer(1 + enpos) = 243 Or buffer(1 + enpos) = 245 Then
-                    npos = enpos
+    Private Function FindFrameSync(ByRef buffer() As Byte, ByVal size As Long, ByVal start As Long) As Long
+        Dim syncIndex As Long = size
+        For index As Integer = CInt(start) To CInt(size) - 2
+            If buffer(0 + index) = 255 Then
+                If buffer(1 + index) = 250 Or buffer(1 + index) = 251 Or buffer(1 + index) = 253 Or buffer(1 + index) = 242 Or buffer(1 + index) = 243 Or buffer(1 + index) = 245 Then
+                    syncIndex = index
                     Exit For
                 End If
             End If
         Next
-        Return npos
+        Return syncIndex
     End Function
 
     Private Function IntToTag(ByVal value As Integer) As String
