@@ -1,5 +1,5 @@
 Public NotInheritable Class AudioFileReader
-    Public HasValidHeader, HasEmbeddedImage As Boolean
+    Public HasVideo, HasAudio As Boolean
     Public Title As String = ""
     Public StartOffset As Long = 0
     Public Decoder As Object
@@ -44,14 +44,14 @@ Public NotInheritable Class AudioFileReader
                 Bytes = BR.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(Bytes)
                 TrailerAtomSize = BitConverter.ToInt32(Bytes, 0)
-                HasValidHeader = False
-                HasEmbeddedImage = False
+                HasVideo = False
+                HasAudio = False
 
                 Bytes = BR.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(Bytes)
                 HeaderSize = BitConverter.ToInt32(Bytes, 0)
                 If HeaderSize = &H57415645 Then
-                    HasEmbeddedImage = True
+                    HasAudio = True
 
                     ' set the position to where in the stream of kuki (a bit brittle)
                     FS.Seek(4, IO.SeekOrigin.Begin)
@@ -65,7 +65,7 @@ Public NotInheritable Class AudioFileReader
 
                     Decoder = New wav
                     ' This result replaces the True set just above.
-                    HasEmbeddedImage = Decoder.ReadChapterFile(kuki, KukiLengthIndex, FS.Length)
+                    HasAudio = Decoder.ReadChapterFile(kuki, KukiLengthIndex, FS.Length)
 
                 End If
 

@@ -6,12 +6,12 @@ Imports System.IO
 ''' </summary>
 Public NotInheritable Class TagReader
 
-    Public HasBitOneFlag As Boolean
-    Public HasBitFourFlag As Boolean
+    Public HasVideo As Boolean
+    Public HasAudio As Boolean
     Public FrameKind As String = String.Empty
 
     ''' <summary>
-    ''' These are masks for the flags byte: 1 sets HasBitOneFlag and 4 sets HasBitFourFlag. Only
+    ''' These are masks for the flags byte: 1 sets HasVideo and 4 sets HasAudio. Only
     ''' FLV_TAG_TYPE_AUDIO tags are parsed, and other tag types are skipped.
     ''' </summary>
     Private Shared FLV_HEADER_FLAG_HASVIDEO As Integer = 1
@@ -64,15 +64,15 @@ Public NotInheritable Class TagReader
 
                 Dim items As Integer = br.ReadByte
 
-                HasBitOneFlag = False
-                HasBitFourFlag = False
+                HasVideo = False
+                HasAudio = False
 
                 If (items And FLV_HEADER_FLAG_HASVIDEO) > 0 Then
-                    HasBitOneFlag = True
+                    HasVideo = True
                 End If
 
                 If (items And FLV_HEADER_FLAG_HASAUDIO) > 0 Then
-                    HasBitFourFlag = True
+                    HasAudio = True
                 End If
 
                 ReadBytes = br.ReadBytes(4)
@@ -394,12 +394,12 @@ Public NotInheritable Class TagReader
             If type = 1179407873 Then
 
                 Dim items As Integer = br.ReadByte
-                HasBitOneFlag = False
-                HasBitFourFlag = False
-                If (items And FLV_HEADER_FLAG_HASVIDEO) > 0 Then HasBitOneFlag = True
-                If (items And FLV_HEADER_FLAG_HASAUDIO) > 0 Then HasBitFourFlag = True
+                HasVideo = False
+                HasAudio = False
+                If (items And FLV_HEADER_FLAG_HASVIDEO) > 0 Then HasVideo = True
+                If (items And FLV_HEADER_FLAG_HASAUDIO) > 0 Then HasAudio = True
 
-                If Not HasBitFourFlag Then
+                If Not HasAudio Then
                     bwRawAAC.Close()
                     fsRawAAC.Close()
                     br.Close()
