@@ -20,7 +20,7 @@ Public NotInheritable Class AudioFileReader
     End Sub
 
     Public Function TryReadHeader(ByVal FileName As String) As Boolean
-        Dim HeaderSize, TrailerAtomSize As Integer
+        Dim ChunkId, ChunkSize As Integer
 
 
         Dim FS As IO.FileStream = Nothing
@@ -37,20 +37,20 @@ Public NotInheritable Class AudioFileReader
             ' Reversing on little-endian hosts reads the four bytes big-endian, so the tag
             ' compares against the constant in file byte order.
             If BitConverter.IsLittleEndian Then Array.Reverse(Bytes)
-            HeaderSize = BitConverter.ToInt32(Bytes, 0)
+            ChunkId = BitConverter.ToInt32(Bytes, 0)
 
-            If HeaderSize = &H52494646 Then
+            If ChunkId = &H52494646 Then
                 ' read a chunk
                 Bytes = BR.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(Bytes)
-                TrailerAtomSize = BitConverter.ToInt32(Bytes, 0)
+                ChunkSize = BitConverter.ToInt32(Bytes, 0)
                 HasVideo = False
                 HasAudio = False
 
                 Bytes = BR.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(Bytes)
-                HeaderSize = BitConverter.ToInt32(Bytes, 0)
-                If HeaderSize = &H57415645 Then
+                ChunkId = BitConverter.ToInt32(Bytes, 0)
+                If ChunkId = &H57415645 Then
                     HasAudio = True
 
                     ' set the position to where in the stream of kuki (a bit brittle)
