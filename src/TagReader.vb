@@ -31,7 +31,7 @@ Public NotInheritable Class TagReader
     Public ProcessedCount As Long = 0
     Public LastIndex As Long = -1
 
-    Private BytesCounter As Long = 0
+    Private FrameCounter As Long = 0
 
     Public DefaultTitle As String = StringTable.rt(-116416390)
 
@@ -218,15 +218,15 @@ Public NotInheritable Class TagReader
     ''' other than 0, 2, 3, 10 and 14 leave FrameKind as it was.
     ''' </summary>
     Private Sub GetProfile(ByVal chunk As Int32)
-        Dim iObjLoc As Long = chunk >> 4
-        Dim sampRateLoc As Long = chunk >> 2 And 3
-        Dim chCfg As Long = chunk >> 1 And 1
-        Dim gaSpecConf As Long = chunk And 1
-        If iObjLoc = 2 OrElse iObjLoc = 14 Then
+        Dim codeSound As Long = chunk >> 4
+        Dim codeRate As Long = chunk >> 2 And 3
+        Dim stereo As Long = chunk >> 1 And 1
+        Dim Bit8or16 As Long = chunk And 1
+        If codeSound = 2 OrElse codeSound = 14 Then
             FrameKind = StringTable.rt(-116414684)
-        ElseIf iObjLoc = 0 OrElse iObjLoc = 3 Then
+        ElseIf codeSound = 0 OrElse codeSound = 3 Then
             FrameKind = StringTable.rt(-116414743)
-        ElseIf iObjLoc = 10 Then
+        ElseIf codeSound = 10 Then
             FrameKind = StringTable.rt(-116414803)
         End If
     End Sub
@@ -238,7 +238,7 @@ Public NotInheritable Class TagReader
     ''' </summary>
     Public Function ExtractFrames(ByVal filepath As String) As Boolean
         Call Me._handler.SetOffset(600000)
-        BytesCounter = 0
+        FrameCounter = 0
 
         Dim BytesPerKB As Integer = 1024 * 4
 
@@ -283,7 +283,7 @@ Public NotInheritable Class TagReader
 
                     ReadBytes = br.ReadBytes(4)
                     If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
-                    Dim mlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+                    Dim timestamp As Integer = BitConverter.ToInt32(ReadBytes, 0)
 
 
                     AppSettings.ReadInt24(br)
@@ -306,7 +306,7 @@ Public NotInheritable Class TagReader
 
                         ' For ER_AAC_LC, every frame after the first drops one more leading byte,
                         ' and its offset moves up by one to match.
-                        If Left(CStr(Me._handler.Profile), 3) = StringTable.rt(-116414803) And BytesCounter > 0 Then
+                        If Left(CStr(Me._handler.Profile), 3) = StringTable.rt(-116414803) And FrameCounter > 0 Then
                             currentAACFrameSizeOffset += 1
                             Dim data3() As Byte = New Byte(frameSize - 2) {}
                             Array.Copy(data2, 1, data3, 0, frameSize - 1)
@@ -326,9 +326,9 @@ Public NotInheritable Class TagReader
                         If AppSettings.IsLoaded Then
                             Throw New Exception("User Cancelled")
                         End If
-                        BytesCounter += 1
+                        FrameCounter += 1
                         ' TotalBytes counts frames fed so far, not bytes.
-                        AppSettings.TotalBytes = BytesCounter
+                        AppSettings.TotalBytes = FrameCounter
                     End If
 
                     Try
@@ -409,7 +409,7 @@ Public NotInheritable Class TagReader
 
                 ReadBytes = br.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
-                Dim isid3v2len As Integer = BitConverter.ToInt32(ReadBytes, 0)
+                Dim dataOffset As Integer = BitConverter.ToInt32(ReadBytes, 0)
 
                 ReadBytes = br.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
@@ -424,7 +424,7 @@ Public NotInheritable Class TagReader
 
                     ReadBytes = br.ReadBytes(4)
                     If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
-                    Dim mlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+                    Dim timestamp As Integer = BitConverter.ToInt32(ReadBytes, 0)
 
 
                     AppSettings.ReadInt24(br)
@@ -443,7 +443,7 @@ Public NotInheritable Class TagReader
                         If FrameKind = StringTable.rt(-116414803) Then
                             ' The cast needs the Metadata handler from TryLoadFile; any other
                             ' handler throws, and the call returns -1.
-                            CType(Me._handler, aac).writeAACHeader(data2, mlen, bwRawAAC)
+                            CType(Me._handler, aac).writeAACHeader(data2, timestamp, bwRawAAC)
                         Else
                             bwRawAAC.Write(data2, 0, frameSize - 1)
                         End If
