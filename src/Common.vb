@@ -471,7 +471,6 @@ Public NotInheritable Class ItemExtractor
     ''' exported.
     ''' </summary>
     Public Function SelectAndExport(ByVal fileName As String) As String
-        Dim exported As String
         Dim found As Boolean = False
         Dim selected As Integer = 0
         If entries.GetLength(0) - 1 > 1 Then
@@ -490,8 +489,7 @@ Public NotInheritable Class ItemExtractor
         Else
             selected = 0
         End If
-        exported = ExtractStream(fileName, selected)
-        Return exported
+        Return ExtractStream(fileName, selected)
     End Function
 
     ''' <summary>

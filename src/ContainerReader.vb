@@ -135,8 +135,8 @@ Public NotInheritable Class ContainerReader
                 End If
 
                 If atomSize > 0 Then
-                    position = position + (atomSize - 8)
-                    stream.Seek(atomSize - 8, SeekOrigin.Current)
+                    position = position + (atomSize - AtomHeaderSize)
+                    stream.Seek(atomSize - AtomHeaderSize, SeekOrigin.Current)
                 Else
                     position = position + 0
                     stream.Seek(0, SeekOrigin.Current)
