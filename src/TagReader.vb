@@ -6,19 +6,19 @@ Imports System.IO
 ''' </summary>
 Public NotInheritable Class TagReader
 
-    Public HasBitOneFlag As Boolean
-    Public HasBitFourFlag As Boolean
+    Public HasVideo As Boolean
+    Public HasAudio As Boolean
     Public FrameKind As String = String.Empty
 
     ''' <summary>
-    ''' These are masks for the flags byte: 1 sets HasBitOneFlag and 4 sets HasBitFourFlag. Only
-    ''' TYPE_ID3v2 tags are parsed, and other tag types are skipped.
+    ''' These are masks for the flags byte: 1 sets HasVideo and 4 sets HasAudio. Only
+    ''' FLV_TAG_TYPE_AUDIO tags are parsed, and other tag types are skipped.
     ''' </summary>
-    Private Shared ADDR_MPEG4 As Integer = 1
-    Private Shared ADDR_RAW_ABSENT As Integer = 4
-    Private Shared OBJ_LOC_SAMPR_FREQ As Integer = 18
-    Private Shared TYPE_ID3v2 As Integer = 8
-    Private Shared TYPE_VERSION As Integer = 9
+    Private Shared FLV_HEADER_FLAG_HASVIDEO As Integer = 1
+    Private Shared FLV_HEADER_FLAG_HASAUDIO As Integer = 4
+    Private Shared FLV_TAG_TYPE_META As Integer = 18
+    Private Shared FLV_TAG_TYPE_AUDIO As Integer = 8
+    Private Shared FLV_TAG_TYPE_VIDEO As Integer = 9
 
 
     Public _handler As Object
@@ -31,7 +31,7 @@ Public NotInheritable Class TagReader
     Public ProcessedCount As Long = 0
     Public LastIndex As Long = -1
 
-    Private BytesCounter As Long = 0
+    Private FrameCounter As Long = 0
 
     Public DefaultTitle As String = StringTable.rt(-116416390)
 
@@ -40,7 +40,7 @@ Public NotInheritable Class TagReader
     End Sub
 
     ''' <summary>
-    ''' Returns True only when the codec byte of a TYPE_ID3v2 tag maps to a profile that gets a
+    ''' Returns True only when the codec byte of an audio tag maps to a profile that gets a
     ''' handler. A read past the end is caught and returns False.
     ''' </summary>
     Public Function TryLoadFile(ByVal filePath As String) As Boolean
@@ -64,24 +64,24 @@ Public NotInheritable Class TagReader
 
                 Dim items As Integer = br.ReadByte
 
-                HasBitOneFlag = False
-                HasBitFourFlag = False
+                HasVideo = False
+                HasAudio = False
 
-                If (items And ADDR_MPEG4) > 0 Then
-                    HasBitOneFlag = True
+                If (items And FLV_HEADER_FLAG_HASVIDEO) > 0 Then
+                    HasVideo = True
                 End If
 
-                If (items And ADDR_RAW_ABSENT) > 0 Then
-                    HasBitFourFlag = True
+                If (items And FLV_HEADER_FLAG_HASAUDIO) > 0 Then
+                    HasAudio = True
                 End If
 
                 ReadBytes = br.ReadBytes(4)
 
                 ReadBytes = br.ReadBytes(4)
 
-                ' Stops at the first TYPE_ID3v2 tag, so only that tag picks the handler. If its
+                ' Stops at the first audio tag, so only that tag picks the handler. If its
                 ' size is zero, no handler is made here.
-                Do Until headerType = TYPE_ID3v2
+                Do Until headerType = FLV_TAG_TYPE_AUDIO
 
                     headerType = br.ReadByte
                     Dim frameSize As Integer = AppSettings.ReadInt24(br)
@@ -97,7 +97,7 @@ Public NotInheritable Class TagReader
                         ' The codec byte is already read, hence frameSize - 1.
                         fsAACFile.Seek(frameSize - 1, SeekOrigin.Current)
 
-                        If headerType = TYPE_ID3v2 Then
+                        If headerType = FLV_TAG_TYPE_AUDIO Then
                             Call GetProfile(chunk)
 
                             ' HE_AAC gets no handler. GetProfile leaves FrameKind unchanged for
@@ -140,7 +140,7 @@ Public NotInheritable Class TagReader
     End Function
 
     ''' <summary>
-    ''' Adds TYPE_ID3v2 tags to TagCount without resetting it, and a zero-size tag ends the count.
+    ''' Adds audio tags to TagCount without resetting it, and a zero-size tag ends the count.
     ''' </summary>
     Private Sub ReadAACFileFrameCount(ByVal filepath As String)
         Dim fsAACFile As FileStream = Nothing
@@ -188,7 +188,7 @@ Public NotInheritable Class TagReader
 
                     fsAACFile.Seek(frameSize - 1, SeekOrigin.Current)
 
-                    If headerType = TYPE_ID3v2 Then
+                    If headerType = FLV_TAG_TYPE_AUDIO Then
                         TagCount += 1
                     End If
 
@@ -218,27 +218,27 @@ Public NotInheritable Class TagReader
     ''' other than 0, 2, 3, 10 and 14 leave FrameKind as it was.
     ''' </summary>
     Private Sub GetProfile(ByVal chunk As Int32)
-        Dim iObjLoc As Long = chunk >> 4
-        Dim sampRateLoc As Long = chunk >> 2 And 3
-        Dim chCfg As Long = chunk >> 1 And 1
-        Dim gaSpecConf As Long = chunk And 1
-        If iObjLoc = 2 OrElse iObjLoc = 14 Then
+        Dim codeSound As Long = chunk >> 4
+        Dim codeRate As Long = chunk >> 2 And 3
+        Dim stereo As Long = chunk >> 1 And 1
+        Dim Bit8or16 As Long = chunk And 1
+        If codeSound = 2 OrElse codeSound = 14 Then
             FrameKind = StringTable.rt(-116414684)
-        ElseIf iObjLoc = 0 OrElse iObjLoc = 3 Then
+        ElseIf codeSound = 0 OrElse codeSound = 3 Then
             FrameKind = StringTable.rt(-116414743)
-        ElseIf iObjLoc = 10 Then
+        ElseIf codeSound = 10 Then
             FrameKind = StringTable.rt(-116414803)
         End If
     End Sub
 
     ''' <summary>
-    ''' _handler must be set by TryLoadFile first. Each TYPE_ID3v2 body, minus its codec byte, goes
+    ''' _handler must be set by TryLoadFile first. Each audio tag body, minus its codec byte, goes
     ''' to AddFrame with its file offset, and FirstPass runs only after every frame was accepted.
     ''' Cancellation through AppSettings.IsLoaded and read errors return False.
     ''' </summary>
     Public Function ExtractFrames(ByVal filepath As String) As Boolean
         Call Me._handler.SetOffset(600000)
-        BytesCounter = 0
+        FrameCounter = 0
 
         Dim BytesPerKB As Integer = 1024 * 4
 
@@ -283,7 +283,7 @@ Public NotInheritable Class TagReader
 
                     ReadBytes = br.ReadBytes(4)
                     If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
-                    Dim mlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+                    Dim timestamp As Integer = BitConverter.ToInt32(ReadBytes, 0)
 
 
                     AppSettings.ReadInt24(br)
@@ -301,12 +301,12 @@ Public NotInheritable Class TagReader
                     Dim data2() As Byte = New Byte(frameSize - 1) {}
                     br.Read(data2, 0, frameSize)
 
-                    If headerType = TYPE_ID3v2 Then
+                    If headerType = FLV_TAG_TYPE_AUDIO Then
                         GetProfile(chunk)
 
                         ' For ER_AAC_LC, every frame after the first drops one more leading byte,
                         ' and its offset moves up by one to match.
-                        If Left(CStr(Me._handler.Profile), 3) = StringTable.rt(-116414803) And BytesCounter > 0 Then
+                        If Left(CStr(Me._handler.Profile), 3) = StringTable.rt(-116414803) And FrameCounter > 0 Then
                             currentAACFrameSizeOffset += 1
                             Dim data3() As Byte = New Byte(frameSize - 2) {}
                             Array.Copy(data2, 1, data3, 0, frameSize - 1)
@@ -326,9 +326,9 @@ Public NotInheritable Class TagReader
                         If AppSettings.IsLoaded Then
                             Throw New Exception("User Cancelled")
                         End If
-                        BytesCounter += 1
+                        FrameCounter += 1
                         ' TotalBytes counts frames fed so far, not bytes.
-                        AppSettings.TotalBytes = BytesCounter
+                        AppSettings.TotalBytes = FrameCounter
                     End If
 
                     Try
@@ -364,7 +364,7 @@ Public NotInheritable Class TagReader
 
     ''' <summary>
     ''' Returns 0 when the walk ends, -1 when flag bit 4 is clear or an error occurs, and -2 for a
-    ''' wrong signature. profileName gets the profile of the last TYPE_ID3v2 tag. The output file is
+    ''' wrong signature. profileName gets the profile of the last audio tag. The output file is
     ''' created before the signature is checked, so a failed call can leave it empty.
     ''' </summary>
     Public Function TranscodeFile(ByVal filepath As String, ByVal outputPath As String, ByRef profileName As String) As Integer
@@ -394,12 +394,12 @@ Public NotInheritable Class TagReader
             If type = 1179407873 Then
 
                 Dim items As Integer = br.ReadByte
-                HasBitOneFlag = False
-                HasBitFourFlag = False
-                If (items And ADDR_MPEG4) > 0 Then HasBitOneFlag = True
-                If (items And ADDR_RAW_ABSENT) > 0 Then HasBitFourFlag = True
+                HasVideo = False
+                HasAudio = False
+                If (items And FLV_HEADER_FLAG_HASVIDEO) > 0 Then HasVideo = True
+                If (items And FLV_HEADER_FLAG_HASAUDIO) > 0 Then HasAudio = True
 
-                If Not HasBitFourFlag Then
+                If Not HasAudio Then
                     bwRawAAC.Close()
                     fsRawAAC.Close()
                     br.Close()
@@ -409,7 +409,7 @@ Public NotInheritable Class TagReader
 
                 ReadBytes = br.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
-                Dim isid3v2len As Integer = BitConverter.ToInt32(ReadBytes, 0)
+                Dim dataOffset As Integer = BitConverter.ToInt32(ReadBytes, 0)
 
                 ReadBytes = br.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
@@ -424,7 +424,7 @@ Public NotInheritable Class TagReader
 
                     ReadBytes = br.ReadBytes(4)
                     If BitConverter.IsLittleEndian Then Array.Reverse(ReadBytes)
-                    Dim mlen As Integer = BitConverter.ToInt32(ReadBytes, 0)
+                    Dim timestamp As Integer = BitConverter.ToInt32(ReadBytes, 0)
 
 
                     AppSettings.ReadInt24(br)
@@ -437,13 +437,13 @@ Public NotInheritable Class TagReader
                     br.Read(data2, 0, frameSize - 1)
 
 
-                    If headerType = TYPE_ID3v2 Then
+                    If headerType = FLV_TAG_TYPE_AUDIO Then
                         GetProfile(chunk)
                         profileName = FrameKind
                         If FrameKind = StringTable.rt(-116414803) Then
                             ' The cast needs the Metadata handler from TryLoadFile; any other
                             ' handler throws, and the call returns -1.
-                            CType(Me._handler, aac).writeAACHeader(data2, mlen, bwRawAAC)
+                            CType(Me._handler, aac).writeAACHeader(data2, timestamp, bwRawAAC)
                         Else
                             bwRawAAC.Write(data2, 0, frameSize - 1)
                         End If
