@@ -119,7 +119,7 @@ Public Class AACDemuxer
                     audioFormat.AnalyzeFrame(frame, frameSize - 7, inFile.Position - (frameSize - 7))
                 End If
                 ' Cancelling is checked after each frame and makes scanRaw return False.
-                If AppSettings.IsLoaded Then Throw New Exception("cancelled")
+                If AppSettings.CancelRequested Then Throw New Exception("cancelled")
 
             End While
             myReader.Close()

@@ -506,7 +506,7 @@ ExitSeek:
 
 NextFrame:
                 counter = counter + 1
-                AppSettings.TotalBytes = counter
+                AppSettings.FramesScanned = counter
                 If HeaderInProgress Then
                     HeaderInProgress = False
                     Array.Copy(recievedData, 0, HeaderTransFrame, 12 - HeaderLeft, HeaderLeft)
@@ -570,7 +570,7 @@ AnalyzeTest:
 
                     Throw New Exception("Failed Analyze Frame")
                 End If
-                If AppSettings.IsLoaded Then
+                If AppSettings.CancelRequested Then
                     Throw New Exception("cancelled")
                 End If
                 If paddedLength > size Then

@@ -9,7 +9,7 @@ Module AppSettings
 #Region " Public Variables "
     Public Codecs As LookupTable
 
-    Public ProcessedCount As Integer
+    Public SelectedTrack As Integer
 
     ''' <summary>
     ''' Gets and Sets the File Filtering Criteria.
@@ -17,7 +17,7 @@ Module AppSettings
     ''' <value>
     ''' String
     ''' </value>
-    Public OutputFolder As String
+    Public LamePath As String
 
     ''' <summary>
     ''' Gets and Sets the Reference to the Main Form.
@@ -58,7 +58,7 @@ Module AppSettings
 
     Public CompletedFiles As ArrayList = New ArrayList
 
-    Public TotalBytes As Long = 0
+    Public FramesScanned As Long = 0
 
     Public IsRunning As Boolean = False
 
@@ -73,7 +73,7 @@ Module AppSettings
     ''' <remarks>
     ''' By Default it is set to Five.
     ''' </remarks>
-    Public ThreadCount As Long = 5
+    Public FlacQuality As Long = 5
 
     ''' <summary>
     ''' Persisted under the ItemsProcessed key. A missing key loads as 0.
@@ -93,7 +93,7 @@ Module AppSettings
     ''' </remarks>
     Public UseSourceFolder As Boolean = True
 
-    Public IsLoaded As Boolean = False
+    Public CancelRequested As Boolean = False
 
     Public ProductName As String = "*.m4a"
 
@@ -459,22 +459,22 @@ continue_running:
 
         value = IniFile.ReadIniString(StringTable.rt(-116415188), "GlobalBassQualityValue")
         If value.Length = 0 Then
-            ThreadCount = 5
+            FlacQuality = 5
         Else
             Dim quality As Integer = CInt(value)
             ' Accepts 0 to 8. Anything else, or an empty key, gives 5.
             If ((quality >= 0 And quality < 9)) Then
-                ThreadCount = quality
+                FlacQuality = quality
             Else
-                ThreadCount = 5
+                FlacQuality = 5
             End If
         End If
         value = IniFile.ReadIniString(StringTable.rt(-116414684), "FileFilterRange")
-        ' An empty key leaves OutputFolder as it was.
+        ' An empty key leaves LamePath as it was.
         If value <> String.Empty Then
-            OutputFolder = value
+            LamePath = value
             Dim configurator As New DefaultMp3Configurator
-            configurator.ConvertFile(OutputFolder)
+            configurator.CheckEncoder(LamePath)
             configurator = Nothing
         End If
 
@@ -624,8 +624,8 @@ continue_running:
         End If
         ' Every key loaded in LoadSettings is written here under the same section. Add new
         ' settings to both methods.
-        IniFile.WriteIniString(StringTable.rt(-116415188), "GlobalBassQualityValue", Trim(ThreadCount.ToString))
-        IniFile.WriteIniString(StringTable.rt(-116414684), "FileFilterRange", OutputFolder)
+        IniFile.WriteIniString(StringTable.rt(-116415188), "GlobalBassQualityValue", Trim(FlacQuality.ToString))
+        IniFile.WriteIniString(StringTable.rt(-116414684), "FileFilterRange", LamePath)
         IniFile.WriteIniString(StringTable.rt(-116414684), "ID3Bitrate", Trim(AppSettings.OutputOptions.OutBitrate.ToString))
         IniFile.WriteIniString(StringTable.rt(-116414684), "ID3Displaytext", Trim(AppSettings.OutputOptions.OutFormat))
         IniFile.WriteIniString(StringTable.rt(-116414684), "ID3TrackNoDisplay", Trim(AppSettings.OutputOptions.OutQuality.ToString))
@@ -807,7 +807,7 @@ continue_running:
 
     End Function
 
-    Public Function RotateLeft(ByVal value As Long, ByVal bitCount As Integer, ByVal bits As Integer) As Long
+    Public Function AppendBits(ByVal value As Long, ByVal bitCount As Integer, ByVal bits As Integer) As Long
         ' Shifting the 32-bit all-ones value right by 32 - bitCount leaves bitCount low ones, so
         ' bitCount runs from 0 to 32.
         Dim mask As Long = &HFFFFFFFFUI

@@ -486,7 +486,7 @@ Public NotInheritable Class ArchiveReader
 
                 Do While offset + frameOffset < size
                     frameCount = frameCount + 1
-                    AppSettings.TotalBytes = frameCount
+                    AppSettings.FramesScanned = frameCount
                     If splitPending Then
                         splitPending = False
                         Array.Copy(chunkBuffer, 0, splitBuffer, 12 - splitCount, splitCount)
@@ -544,7 +544,7 @@ Public NotInheritable Class ArchiveReader
                 If written = False Then
                     Throw New Exception(StringTable.rt(-116416419))
                 End If
-                If AppSettings.IsLoaded Then
+                If AppSettings.CancelRequested Then
                     Throw New Exception(StringTable.rt(-116414979))
                 End If
                 If datasize > size Then

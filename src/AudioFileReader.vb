@@ -120,12 +120,12 @@ Public NotInheritable Class AudioFileReader
 
                 Decoder.AddChunks(Data, Data.Length, FS.Position - Data.Length)
 
-                If AppSettings.IsLoaded Then
+                If AppSettings.CancelRequested Then
                     Throw New Exception("chap: " & ChunkCounter & "   start: " & CLng(Math.Abs(FS.Position - Data.Length)))
                 End If
 
                 ' Holds the 1-based block count: 300000 bytes in 131072-byte blocks gives 3.
-                AppSettings.TotalBytes = ChunkCounter
+                AppSettings.FramesScanned = ChunkCounter
                 ChunkCounter += 1
 
             Loop

@@ -211,11 +211,11 @@ NextPosition:
                 ' The last argument is the frame's start offset. A 417-byte frame at 1000 leaves
                 ' the position at 1417, and 1417 - 417 = 1000.
                 Decoder.AnalyzeFrame(bl, frameLength, fs.Position - frameLength)
-                ' Setting AppSettings.IsLoaded during a run stops it; the throw is caught below
+                ' Setting AppSettings.CancelRequested during a run stops it; the throw is caught below
                 ' and the call returns False.
-                If AppSettings.IsLoaded Then Throw New Exception(StringTable.rt(-116414979))
+                If AppSettings.CancelRequested Then Throw New Exception(StringTable.rt(-116414979))
                 ' Holds the 1-based number of the last frame recorded.
-                AppSettings.TotalBytes = fldNr
+                AppSettings.FramesScanned = fldNr
                 fldNr = fldNr + 1
             End While
             fs.Close()
@@ -485,7 +485,7 @@ Public NotInheritable Class ItemExtractor
             Next
             selectTracks.TrackCombo.SelectedIndex = 0
             selectTracks.ShowDialog()
-            selected = AppSettings.ProcessedCount
+            selected = AppSettings.SelectedTrack
         Else
             selected = 0
         End If
@@ -557,25 +557,7 @@ Public Class DemuxerNames
         End Set
     End Property
 
-    Public Property eExistingPosition() As Long
-        Get
-            Return CObj(Me).xStartSample
-        End Get
-        Set(ByVal value As Long)
-            CObj(Me).xStartSample = value
-        End Set
-    End Property
-
     Public Property endsample() As Long
-        Get
-            Return CObj(Me).xEndSample
-        End Get
-        Set(ByVal value As Long)
-            CObj(Me).xEndSample = value
-        End Set
-    End Property
-
-    Public Property beginPosition() As Long
         Get
             Return CObj(Me).xEndSample
         End Get

@@ -571,11 +571,11 @@ Public NotInheritable Class ContainerReader
                             If CallByName(Session, StringTable.rt(-116415032), CallType.Get, frame, BlockSizes(sizeIndex) + 1, framePosition) = False Then
                                 Throw New Exception(StringTable.rt(-116416419))
                             End If
-                            If AppSettings.IsLoaded Then
+                            If AppSettings.CancelRequested Then
                                 Throw New Exception(StringTable.rt(-116414979))
                             End If
                             FramesRead = FramesRead + 1
-                            AppSettings.TotalBytes = FramesRead
+                            AppSettings.FramesScanned = FramesRead
                             consumed = consumed + BlockSizes(sizeIndex)
                             sizeIndex = sizeIndex + 1
                         End If
@@ -683,21 +683,21 @@ Public NotInheritable Class ContainerReader
         Dim header As Long
         Dim frameLength As Integer = frame.Length
         header = 0
-        header = AppSettings.RotateLeft(header, 12, 4095)
-        header = AppSettings.RotateLeft(header, 1, 0)
-        header = AppSettings.RotateLeft(header, 2, 0)
-        header = AppSettings.RotateLeft(header, 1, 1)
-        header = AppSettings.RotateLeft(header, 2, 1)
-        header = AppSettings.RotateLeft(header, 4, ((ConfigByte1 And 7) << 1) Or (ConfigByte2 >> 7))
-        header = AppSettings.RotateLeft(header, 1, 0)
-        header = AppSettings.RotateLeft(header, 3, (ConfigByte2 >> 3) And 7)
-        header = AppSettings.RotateLeft(header, 1, 0)
-        header = AppSettings.RotateLeft(header, 1, 0)
-        header = AppSettings.RotateLeft(header, 1, 0)
-        header = AppSettings.RotateLeft(header, 1, 0)
-        header = AppSettings.RotateLeft(header, 13, 7 + frameLength)
-        header = AppSettings.RotateLeft(header, 11, 2047)
-        header = AppSettings.RotateLeft(header, 2, 0)
+        header = AppSettings.AppendBits(header, 12, 4095)
+        header = AppSettings.AppendBits(header, 1, 0)
+        header = AppSettings.AppendBits(header, 2, 0)
+        header = AppSettings.AppendBits(header, 1, 1)
+        header = AppSettings.AppendBits(header, 2, 1)
+        header = AppSettings.AppendBits(header, 4, ((ConfigByte1 And 7) << 1) Or (ConfigByte2 >> 7))
+        header = AppSettings.AppendBits(header, 1, 0)
+        header = AppSettings.AppendBits(header, 3, (ConfigByte2 >> 3) And 7)
+        header = AppSettings.AppendBits(header, 1, 0)
+        header = AppSettings.AppendBits(header, 1, 0)
+        header = AppSettings.AppendBits(header, 1, 0)
+        header = AppSettings.AppendBits(header, 1, 0)
+        header = AppSettings.AppendBits(header, 13, 7 + frameLength)
+        header = AppSettings.AppendBits(header, 11, 2047)
+        header = AppSettings.AppendBits(header, 2, 0)
 
         Try
             Dim headerBytes(7) As Byte

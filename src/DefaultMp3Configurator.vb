@@ -16,9 +16,9 @@ Public NotInheritable Class DefaultMp3Configurator
 
     ''' <summary>
     ''' Does nothing when the file is missing. A sampleRate below zero after init counts as failure
-    ''' and clears OutputFolder and IsRunning.
+    ''' and clears LamePath and IsRunning.
     ''' </summary>
-    Public Sub ConvertFile(ByVal filepath As String)
+    Public Sub CheckEncoder(ByVal filepath As String)
         If System.IO.File.Exists(filepath) Then
             Dim sampleRate As Long = 0
             Dim frameSize As Long = 0
@@ -31,12 +31,12 @@ Public NotInheritable Class DefaultMp3Configurator
             Call converter.unloadBass()
 
             If sampleRate > -1 Then
-                AppSettings.OutputFolder = filepath
+                AppSettings.LamePath = filepath
                 AppSettings.IsRunning = True
 
                 Call Me.initializationInvokeCallback?.Invoke()
             Else
-                AppSettings.OutputFolder = String.Empty
+                AppSettings.LamePath = String.Empty
                 AppSettings.IsRunning = False
 
                 Call Me.initializationErrorCallBack?.Invoke()
@@ -64,7 +64,7 @@ Public NotInheritable Class DefaultMp3Configurator
             Call converter.unloadBass()
 
             If sampleRate > -1 Then
-                AppSettings.OutputFolder = filepath
+                AppSettings.LamePath = filepath
                 AppSettings.IsRunning = True
 
                 Call Me.initializationInvokeCallback?.Invoke()
@@ -81,7 +81,7 @@ Public NotInheritable Class DefaultMp3Configurator
                 ' Only the file name is lowercased, so this matches only if
                 ' "lame_enc.dll" is lowercase.
                 If fileobj.Name.ToLower = "lame_enc.dll" Then
-                    AppSettings.OutputFolder = fileobj.FullName
+                    AppSettings.LamePath = fileobj.FullName
                     AppSettings.IsRunning = True
                 End If
             Next
@@ -92,12 +92,12 @@ Public NotInheritable Class DefaultMp3Configurator
             Next
         End If
 
-        ' Runs on both branches, with whatever path OutputFolder holds at this point.
+        ' Runs on both branches, with whatever path LamePath holds at this point.
         Dim sampleRateNew As Long = 0
         Dim frameSizeNew As Long = 0
 
         converter = New avLib.converter
-        Call converter.init(AppSettings.OutputFolder, sampleRateNew, frameSizeNew)
+        Call converter.init(AppSettings.LamePath, sampleRateNew, frameSizeNew)
 
         Call converter.unloadBass()
 
@@ -106,10 +106,10 @@ Public NotInheritable Class DefaultMp3Configurator
             Call Me.initializationInvokeCallback?.Invoke()
             Dim pathToMove As String = IniFile.AppFolder & StringTable.rt(-116412733)
             Try
-                ' OutputFolder moves to the copy only after the copy succeeds. A failed copy leaves
-                ' OutputFolder on the found path, which is then made the default.
-                Call System.IO.File.Copy(AppSettings.OutputFolder, pathToMove, True)
-                AppSettings.OutputFolder = pathToMove
+                ' LamePath moves to the copy only after the copy succeeds. A failed copy leaves
+                ' LamePath on the found path, which is then made the default.
+                Call System.IO.File.Copy(AppSettings.LamePath, pathToMove, True)
+                AppSettings.LamePath = pathToMove
 
                 Call AppSettings.MainInstance.trySetDefaultMp3()
 
@@ -139,7 +139,7 @@ Public NotInheritable Class DefaultMp3Configurator
             Dim foldObjParent As New System.IO.DirectoryInfo(strPath)
             For Each fileobj As System.IO.FileInfo In foldObjParent.GetFiles
                 If fileobj.Name.ToLower = "lame_enc.dll" Then
-                    AppSettings.OutputFolder = fileobj.FullName
+                    AppSettings.LamePath = fileobj.FullName
                     AppSettings.IsRunning = True
                 End If
             Next

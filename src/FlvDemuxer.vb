@@ -356,12 +356,12 @@ Public Class FlvDemuxer
 
                         ' Polled once per audio tag; the exception lands in the outer Catch, which
                         ' closes both streams and returns False.
-                        If AppSettings.IsLoaded Then
+                        If AppSettings.CancelRequested Then
                             Throw New Exception("cancelled")
                         End If
                         counter += 1
                         ' Progress count of audio tags analysed so far.
-                        AppSettings.TotalBytes = counter
+                        AppSettings.FramesScanned = counter
                     End If
 
                     'tagSize

@@ -586,11 +586,11 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
                                 If audioFormat.AnalyzeFrame(byteStream, listSampleSize(currentSample) + 1, posSeeked) = False Then
                                     Throw New Exception("Failed Analyze Frame")
                                 End If
-                                If AppSettings.IsLoaded Then
+                                If AppSettings.CancelRequested Then
                                     Throw New Exception("cancelled")
                                 End If
                                 counter += 1
-                                AppSettings.TotalBytes = counter
+                                AppSettings.FramesScanned = counter
                                 addy += listSampleSize(currentSample)
                                 currentSample += 1
                             Else
@@ -705,35 +705,35 @@ Private Shared ATOM_PREAMBLE_SIZE As Integer = 8
 
         Dim data As Long = 0
         '12-bit sync word
-        data = AppSettings.RotateLeft(data, 12, 4095)
+        data = AppSettings.AppendBits(data, 12, 4095)
         '1-bit ID, 0 = MPEG-4, 1 = MPEG-2
-        data = AppSettings.RotateLeft(data, 1, 0)
+        data = AppSettings.AppendBits(data, 1, 0)
         '2-bit layer, always 0
-        data = AppSettings.RotateLeft(data, 2, 0)
+        data = AppSettings.AppendBits(data, 2, 0)
         'protection absence bit, 1 = no CRC present
-        data = AppSettings.RotateLeft(data, 1, 1)
+        data = AppSettings.AppendBits(data, 1, 1)
         '2-bit profile, 1 is Low Complexity
-        data = AppSettings.RotateLeft(data, 2, 1)
+        data = AppSettings.AppendBits(data, 2, 1)
         '4-bit sampling frequency index
-        data = AppSettings.RotateLeft(data, 4, ((byteSpecificFormat1 And 7) << 1) Or (byteSpecificFormat2 >> 7))
+        data = AppSettings.AppendBits(data, 4, ((byteSpecificFormat1 And 7) << 1) Or (byteSpecificFormat2 >> 7))
         'private bit, always 0
-        data = AppSettings.RotateLeft(data, 1, 0)
+        data = AppSettings.AppendBits(data, 1, 0)
         '3-bit channel configuration
-        data = AppSettings.RotateLeft(data, 3, (byteSpecificFormat2 >> 3) And 7)
+        data = AppSettings.AppendBits(data, 3, (byteSpecificFormat2 >> 3) And 7)
         'original/copy, always zero
-        data = AppSettings.RotateLeft(data, 1, 0)
+        data = AppSettings.AppendBits(data, 1, 0)
         'home, always zero
-        data = AppSettings.RotateLeft(data, 1, 0)
+        data = AppSettings.AppendBits(data, 1, 0)
         'copyright id bit, always zero
-        data = AppSettings.RotateLeft(data, 1, 0)
+        data = AppSettings.AppendBits(data, 1, 0)
         'copyright id start, always zero
-        data = AppSettings.RotateLeft(data, 1, 0)
+        data = AppSettings.AppendBits(data, 1, 0)
         '13-bit length of the whole frame including the header
-        data = AppSettings.RotateLeft(data, 13, 7 + lengthLen)
+        data = AppSettings.AppendBits(data, 13, 7 + lengthLen)
         '11-bit buffer fullness
-        data = AppSettings.RotateLeft(data, 11, 2047)
+        data = AppSettings.AppendBits(data, 11, 2047)
         '2-bit number of raw data blocks minus one
-        data = AppSettings.RotateLeft(data, 2, 0)
+        data = AppSettings.AppendBits(data, 2, 0)
         Try
             ' Only the lowest 56 bits of the value
             ' are written, most significant byte first

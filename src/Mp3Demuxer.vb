@@ -238,10 +238,10 @@ Public Class Mp3Demuxer
 
                 ' The exception lands in the Catch, which closes the file and falls through to
                 ' Return False.
-                If AppSettings.IsLoaded Then
+                If AppSettings.CancelRequested Then
                     Throw New Exception("cancelled")
                 End If
-                AppSettings.TotalBytes = f
+                AppSettings.FramesScanned = f
 
                 f += 1
             End While

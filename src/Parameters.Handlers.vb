@@ -47,7 +47,7 @@ Partial Public Class Parameters
         CaptionLabel3.Text = UiText.Lines(111)
         CaptionLabel2.Text = UiText.Lines(112)
         CaptionLabel1.Text = UiText.Lines(113)
-        lamePathTextBox.Text = AppSettings.OutputFolder
+        lamePathTextBox.Text = AppSettings.LamePath
         chkSourceFolder.Checked = AppSettings.UseSourceFolder
         ' Keep this in step with OnUseSourceFolderChanged, which applies the same enable rule when
         ' the box is toggled.
@@ -61,7 +61,7 @@ Partial Public Class Parameters
         outputFolderTextBox.Text = AppSettings.SettingsFolder
         ' The stored value is used as a list position. It must lie between -1 and Items.Count - 1,
         ' or the assignment throws ArgumentOutOfRangeException.
-        comboFlac.SelectedIndex = CInt(AppSettings.ThreadCount)
+        comboFlac.SelectedIndex = CInt(AppSettings.FlacQuality)
         ChannelMapComboBox.Text = AppSettings.EncodeOptions.Channels.ToString
         GainComboBox.Text = AppSettings.EncodeOptions.SampleRate.ToString
         ProfileComboBox.Text = AppSettings.EncodeOptions.Bitrate.ToString
@@ -95,7 +95,7 @@ Partial Public Class Parameters
     End Sub
 
     Private Sub OnFlacQualityChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles comboFlac.SelectedIndexChanged
-        AppSettings.ThreadCount = comboFlac.SelectedIndex
+        AppSettings.FlacQuality = comboFlac.SelectedIndex
     End Sub
 
     ''' <summary>
@@ -142,22 +142,22 @@ Partial Public Class Parameters
     End Sub
 
     ''' <summary>
-    ''' IsRunning is read after ConvertFile runs on the output folder. When it is False, the user is
+    ''' IsRunning is read after CheckEncoder runs on the output folder. When it is False, the user is
     ''' warned and a path read from the INI file replaces the folder, which is then tried once more.
     ''' An empty INI value skips the retry. The form closes in every case, whatever the second
     ''' attempt leaves in IsRunning.
     ''' </summary>
     Private Sub OnSaveAndClose(ByVal sender As Object, ByVal e As EventArgs) Handles StartButton.Click
         Dim configurator As New DefaultMp3Configurator
-        configurator.ConvertFile(lamePathTextBox.Text)
+        configurator.CheckEncoder(lamePathTextBox.Text)
         If Not AppSettings.IsRunning Then
             MsgBox(UiText.Lines(39), MsgBoxStyle.Exclamation, Application.ProductName)
             Dim strEncoderPath As String
             strEncoderPath = IniFile.ReadIniString(UiText.Lines(40), UiText.Lines(41))
             If strEncoderPath <> String.Empty Then
                 lamePathTextBox.Text = strEncoderPath
-                AppSettings.OutputFolder = strEncoderPath
-                configurator.ConvertFile(lamePathTextBox.Text)
+                AppSettings.LamePath = strEncoderPath
+                configurator.CheckEncoder(lamePathTextBox.Text)
             End If
         End If
         configurator = Nothing

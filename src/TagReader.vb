@@ -234,7 +234,7 @@ Public NotInheritable Class TagReader
     ''' <summary>
     ''' _handler must be set by TryLoadFile first. Each audio tag body, minus its codec byte, goes
     ''' to AddFrame with its file offset, and FirstPass runs only after every frame was accepted.
-    ''' Cancellation through AppSettings.IsLoaded and read errors return False.
+    ''' Cancellation through AppSettings.CancelRequested and read errors return False.
     ''' </summary>
     Public Function ExtractFrames(ByVal filepath As String) As Boolean
         Call Me._handler.SetOffset(600000)
@@ -323,12 +323,12 @@ Public NotInheritable Class TagReader
 
                         ' This is checked after each frame. The exception reaches the outer Catch,
                         ' which closes both streams and returns False.
-                        If AppSettings.IsLoaded Then
+                        If AppSettings.CancelRequested Then
                             Throw New Exception("User Cancelled")
                         End If
                         FrameCounter += 1
-                        ' TotalBytes counts frames fed so far, not bytes.
-                        AppSettings.TotalBytes = FrameCounter
+                        ' FramesScanned counts frames fed so far.
+                        AppSettings.FramesScanned = FrameCounter
                     End If
 
                     Try

@@ -18,7 +18,7 @@ Module UiText
         Public destEnd As String = " ("
         Public destSuffix As String = ")"
     End Class
-    Public GiveLanguage As New OutputNameParts
+    Public OutputName As New OutputNameParts
 
     Friend LanguageDir As String = Application.StartupPath & StringTable.rt(-116411320)
 

@@ -640,32 +640,32 @@ DrawSamples:
 
             Next
 
-            If myController.eExistingPosition < 0 Then
-                myController.eExistingPosition = 0
+            If myController.startsample < 0 Then
+                myController.startsample = 0
             End If
 
             ' Handle positions are stored 29 px left of the column they mark. The start head goes
-            ' to the first column whose time is at or after the time of eExistingPosition.
+            ' to the first column whose time is at or after the time of startsample.
             For i = 0 To ExtLen.GetLength(0) - 1
-                If ExtTimes(i) >= myController.myWaveform.Times(myController.eExistingPosition) Then
+                If ExtTimes(i) >= myController.myWaveform.Times(myController.startsample) Then
                     myController.eInitHead = i - 29
                     Exit For
                 End If
             Next
 
-            ' Negative beginPosition puts the end head on the last column. Otherwise the index is
+            ' Negative endsample puts the end head on the last column. Otherwise the index is
             ' capped below the last Times entry and moved back past entries with non-positive
             ' times.
-            If myController.beginPosition >= 0 Then
+            If myController.endsample >= 0 Then
 
-                If myController.beginPosition > myController.myWaveform.Times.GetUpperBound(0) - 1 Then
-                    myController.beginPosition = myController.myWaveform.Times.GetUpperBound(0) - 1
+                If myController.endsample > myController.myWaveform.Times.GetUpperBound(0) - 1 Then
+                    myController.endsample = myController.myWaveform.Times.GetUpperBound(0) - 1
                 End If
 
-                pValue = myController.myWaveform.Times(myController.beginPosition)
+                pValue = myController.myWaveform.Times(myController.endsample)
                 While pValue <= 0
-                    myController.beginPosition = myController.beginPosition - 1
-                    pValue = myController.myWaveform.Times(myController.beginPosition)
+                    myController.endsample = myController.endsample - 1
+                    pValue = myController.myWaveform.Times(myController.endsample)
                 End While
 
                 ' Finds the last column with a positive time. An end time at or beyond it pins the
@@ -678,15 +678,15 @@ DrawSamples:
                     pValue = ExtTimes(ExtLen.GetLength(0) - stepsFromEnd)
                 End While
 
-                If myController.myWaveform.Times(myController.beginPosition) >= ExtTimes(ExtLen.GetLength(0) - stepsFromEnd) Then
+                If myController.myWaveform.Times(myController.endsample) >= ExtTimes(ExtLen.GetLength(0) - stepsFromEnd) Then
                     myController.eMaxHead = ExtLen.GetLength(0) - stepsFromEnd - 29
 
                 Else
 
                     For i = 0 To ExtLen.GetLength(0) - 1
-                        If myController.beginPosition <= myController.myWaveform.Times.GetUpperBound(0) Then
+                        If myController.endsample <= myController.myWaveform.Times.GetUpperBound(0) Then
 
-                            If ExtTimes(i) >= myController.myWaveform.Times(myController.beginPosition) Then
+                            If ExtTimes(i) >= myController.myWaveform.Times(myController.endsample) Then
 
                                 myController.eMaxHead = i - 29
                                 Exit For
@@ -843,9 +843,9 @@ DrawSamples:
                     ' with it.
                     If myController.eInitHead > myController.eMaxHead Then
                         myController.eMaxHead = myController.eInitHead
-                        myController.beginPosition = oClickPercent
+                        myController.endsample = oClickPercent
                     End If
-                    myController.eExistingPosition = oClickPercent
+                    myController.startsample = oClickPercent
 
                     DrawOverlay(True)
                 Else
@@ -858,12 +858,12 @@ DrawSamples:
                     End If
 
                     ' The end cannot be dragged before the start. It snaps to the start and
-                    ' beginPosition returns to the start position.
+                    ' endsample returns to the start position.
                     If myController.eMaxHead < myController.eInitHead Then
                         myController.eMaxHead = myController.eInitHead
-                        myController.beginPosition = myController.eExistingPosition
+                        myController.endsample = myController.startsample
                     Else
-                        myController.beginPosition = oClickPercent
+                        myController.endsample = oClickPercent
                     End If
 
                     DrawOverlay(True)
@@ -929,18 +929,18 @@ DrawSamples:
         Dim index2 As Integer
         Try
 
-            If myController.eExistingPosition < 0 Then
-                myController.eExistingPosition = 0
+            If myController.startsample < 0 Then
+                myController.startsample = 0
             End If
 
-            ' Caps eExistingPosition to the last Times index before looking up the column for the
+            ' Caps startsample to the last Times index before looking up the column for the
             ' start head.
             For index2 = 0 To ExtLen.GetLength(0) - 1
-                If myController.eExistingPosition > myController.myWaveform.Times.Length - 1 Then
-                    myController.eExistingPosition = myController.myWaveform.Times.Length - 1
+                If myController.startsample > myController.myWaveform.Times.Length - 1 Then
+                    myController.startsample = myController.myWaveform.Times.Length - 1
                 End If
 
-                If ExtTimes(index2) >= myController.myWaveform.Times(myController.eExistingPosition) Then
+                If ExtTimes(index2) >= myController.myWaveform.Times(myController.startsample) Then
 
                     myController.eInitHead = index2 - 29
                     Exit For
@@ -948,15 +948,15 @@ DrawSamples:
                 End If
             Next index2
 
-            ' eMaxHead is recomputed only when beginPosition is above zero.
-            If myController.beginPosition > 0 Then
+            ' eMaxHead is recomputed only when endsample is above zero.
+            If myController.endsample > 0 Then
 
-                If myController.beginPosition > myController.myWaveform.Times.Length - 1 Then
-                    myController.beginPosition = myController.myWaveform.Times.Length - 1
+                If myController.endsample > myController.myWaveform.Times.Length - 1 Then
+                    myController.endsample = myController.myWaveform.Times.Length - 1
                 End If
 
                 For index2 = 0 To ExtLen.GetLength(0) - 1
-                    If ExtTimes(index2) >= myController.myWaveform.Times(myController.beginPosition) Then
+                    If ExtTimes(index2) >= myController.myWaveform.Times(myController.endsample) Then
 
                         myController.eMaxHead = index2 - 29
                         Exit For

@@ -89,16 +89,16 @@ Public NotInheritable Class aac
     ''' </summary>
     Public Function Stream_ADTS_Header(ByVal length As Integer) As Byte()
         Dim data As Long = 0
-        data = AppSettings.RotateLeft(data, 12, 4095)
+        data = AppSettings.AppendBits(data, 12, 4095)
         ' MPEG-4, layer 0, no CRC
-        data = AppSettings.RotateLeft(data, 4, 1)
-        data = AppSettings.RotateLeft(data, 2, objecttype - 1)
-        data = AppSettings.RotateLeft(data, 4, _sampleRateIndex)
-        data = AppSettings.RotateLeft(data, 4, _channelConfig)
-        data = AppSettings.RotateLeft(data, 4, 0)
-        data = AppSettings.RotateLeft(data, 13, 7 + length)
-        data = AppSettings.RotateLeft(data, 11, 2047)
-        data = AppSettings.RotateLeft(data, 2, 0)
+        data = AppSettings.AppendBits(data, 4, 1)
+        data = AppSettings.AppendBits(data, 2, objecttype - 1)
+        data = AppSettings.AppendBits(data, 4, _sampleRateIndex)
+        data = AppSettings.AppendBits(data, 4, _channelConfig)
+        data = AppSettings.AppendBits(data, 4, 0)
+        data = AppSettings.AppendBits(data, 13, 7 + length)
+        data = AppSettings.AppendBits(data, 11, 2047)
+        data = AppSettings.AppendBits(data, 2, 0)
         Dim header() As Byte = BitConverter.GetBytes(data)
         If BitConverter.IsLittleEndian Then Array.Reverse(header)
         Return header

@@ -2,7 +2,7 @@ Public Class selectTracks
 
     Private Sub OkButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OkButton.Click
         ' SelectedIndex is -1 when no track was picked, and that value is stored as is.
-        AppSettings.ProcessedCount = TrackCombo.SelectedIndex
+        AppSettings.SelectedTrack = TrackCombo.SelectedIndex
         Close()
     End Sub
     ''' <summary>

@@ -149,7 +149,7 @@ Partial Public Class soundfiles
                 ' Picks the first name that does not exist yet, trying numbered variants built
                 ' from destEnd, counter and destSuffix, starting at 1.
                 While System.IO.File.Exists(tmpfile)
-                    tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destEnd & counter.ToString() & UiText.GiveLanguage.destSuffix) + myDemuxer.SupportedFormats()
+                    tmpfile = (AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.OutputName.destEnd & counter.ToString() & UiText.OutputName.destSuffix) + myDemuxer.SupportedFormats()
                     counter += 1
                 End While
             Else
@@ -359,7 +359,7 @@ Partial Public Class soundfiles
             Else
                 ' Mode 0 keeps the container, and its extension comes from the first three
                 ' characters of the source's extension (layer), lowercased.
-                extStr = UiText.GiveLanguage.destPrefix & Left(Mid(myDemuxer.layer(), 2), 3).ToLower()
+                extStr = UiText.OutputName.destPrefix & Left(Mid(myDemuxer.layer(), 2), 3).ToLower()
             End If
 
         End If 'aac aac
@@ -369,7 +369,7 @@ Partial Public Class soundfiles
         newFileName = AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & extStr
         Dim counter As Integer = 1
         While System.IO.File.Exists(newFileName)
-            newFileName = AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.GiveLanguage.destEnd & counter.ToString() & UiText.GiveLanguage.destSuffix & extStr
+            newFileName = AppSettings.GetOutputFolder(FileName) & Path.GetFileNameWithoutExtension(FileName) & UiText.OutputName.destEnd & counter.ToString() & UiText.OutputName.destSuffix & extStr
             counter += 1
         End While
         taggableFileName = newFileName
@@ -377,7 +377,7 @@ Partial Public Class soundfiles
         Dim tmp1, tmp2 As Long
         tmp1 = 0
         tmp2 = 0
-        myConverter.init(AppSettings.OutputFolder, tmp1, tmp2)
+        myConverter.init(AppSettings.LamePath, tmp1, tmp2)
         If mMode = 2 Then 'WAV (PCM-Uncompressed)
             myConverter.toWAV(e, newFileName)
 
@@ -386,7 +386,7 @@ Partial Public Class soundfiles
             myConverter.toMP3(e, newFileName, 1)
 
         ElseIf mMode = 4 Then 'FLAC
-            myConverter.setFLACQuality(CInt(AppSettings.ThreadCount))
+            myConverter.setFLACQuality(CInt(AppSettings.FlacQuality))
             myConverter.toFLAC(e, newFileName, 1)
         ElseIf mMode = 3 Then 'OGG
 

@@ -10,7 +10,7 @@ Public Class ConversionTests
     Private Shared Function Open() As MainForm
         Dim form As MainForm = OpenMainForm()
         AppSettings.UseSourceFolder = True
-        Call New DefaultMp3Configurator().ConvertFile("/usr/bin/lame")
+        Call New DefaultMp3Configurator().CheckEncoder("/usr/bin/lame")
         Return form
     End Function
 

@@ -24,7 +24,7 @@ Public Class OptionsTests
     Public Sub OptionsDialogShowsTheSettingsAndAcceptsLame()
         Dim form As MainForm = OpenMainForm()
         Try
-            AppSettings.OutputFolder = ""
+            AppSettings.LamePath = ""
             AppSettings.IsRunning = False
             AppSettings.UseSourceFolder = True
             Dim shown As String = Nothing
@@ -37,9 +37,9 @@ Public Class OptionsTests
             form.MoveUpButton.PerformClick()
             Assert.Equal("|True|False", shown)
             Assert.True(AppSettings.IsRunning)
-            Assert.Equal("/usr/bin/lame", AppSettings.OutputFolder)
+            Assert.Equal("/usr/bin/lame", AppSettings.LamePath)
             ' The dialog is opened again and shows the settings as they are now.
-            AppSettings.OutputFolder = "/usr/bin/lame-other"
+            AppSettings.LamePath = "/usr/bin/lame-other"
             WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.Parameters, Sub() shown = Free_M4A_Audio_Converter.My.Forms.Parameters.lamePathTextBox.Text)
             form.MoveUpButton.PerformClick()
             Assert.Equal("/usr/bin/lame-other", shown)
@@ -53,12 +53,12 @@ Public Class OptionsTests
         Dim textFile As String = Path.Combine(Work, "encoder.txt")
         File.WriteAllText(textFile, "not an encoder")
         Dim configurator As New DefaultMp3Configurator
-        configurator.ConvertFile("/usr/bin/lame")
+        configurator.CheckEncoder("/usr/bin/lame")
         Assert.True(AppSettings.IsRunning)
-        Assert.Equal("/usr/bin/lame", AppSettings.OutputFolder)
-        configurator.ConvertFile(textFile)
+        Assert.Equal("/usr/bin/lame", AppSettings.LamePath)
+        configurator.CheckEncoder(textFile)
         Assert.False(AppSettings.IsRunning)
-        Assert.Equal("", AppSettings.OutputFolder)
+        Assert.Equal("", AppSettings.LamePath)
     End Sub
 
     <Fact>
