@@ -66,11 +66,11 @@ Partial Class MainForm
     Friend WithEvents ButtonOptions As ToolStripButton
     Friend WithEvents ButtonRemove As ToolStripButton
     Friend WithEvents ButtonStop As ToolStripButton
-    Friend WithEvents ColumnDuration As ColumnHeader
     Friend WithEvents ColumnFormat As ColumnHeader
+    Friend WithEvents ColumnBitrate As ColumnHeader
     Friend WithEvents ColumnName As ColumnHeader
+    Friend WithEvents ColumnDuration As ColumnHeader
     Friend WithEvents ColumnSize As ColumnHeader
-    Friend WithEvents ColumnStatus As ColumnHeader
     Friend WithEvents ComboFormat As ToolStripComboBox
     Friend WithEvents EditOptionsMenuItem As ToolStripMenuItem
     Friend WithEvents FileList As xListView.listViewx

@@ -19,10 +19,10 @@ Partial Class MainForm
         Me.MainSplitter = New System.Windows.Forms.SplitContainer
         Me.FileList = New xListView.listViewx
         Me.ColumnName = New System.Windows.Forms.ColumnHeader
-        Me.ColumnSize = New System.Windows.Forms.ColumnHeader
-        Me.ColumnFormat = New System.Windows.Forms.ColumnHeader
         Me.ColumnDuration = New System.Windows.Forms.ColumnHeader
-        Me.ColumnStatus = New System.Windows.Forms.ColumnHeader
+        Me.ColumnBitrate = New System.Windows.Forms.ColumnHeader
+        Me.ColumnFormat = New System.Windows.Forms.ColumnHeader
+        Me.ColumnSize = New System.Windows.Forms.ColumnHeader
         Me.MainLayout = New System.Windows.Forms.TableLayoutPanel
         Me.ContentPanel = New System.Windows.Forms.Panel
         Me.ScrollBar = New System.Windows.Forms.HScrollBar
@@ -170,7 +170,7 @@ Partial Class MainForm
         'FileList
         Me.FileList.AllowDrop = True
         Me.FileList.CheckBoxes = True
-        Me.FileList.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnName, Me.ColumnSize, Me.ColumnFormat, Me.ColumnDuration, Me.ColumnStatus})
+        Me.FileList.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnName, Me.ColumnDuration, Me.ColumnBitrate, Me.ColumnFormat, Me.ColumnSize})
         Me.FileList.ContextMenuStrip = Me.TrayMenu
         Me.FileList.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FileList.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -188,17 +188,17 @@ Partial Class MainForm
         'ColumnName
         Me.ColumnName.Text = "Title"
         Me.ColumnName.Width = 221
-        'ColumnSize
-        Me.ColumnSize.Text = "Duration"
-        Me.ColumnSize.Width = 58
-        'ColumnFormat
-        Me.ColumnFormat.Text = "Bitrate"
         'ColumnDuration
-        Me.ColumnDuration.Text = "Format"
-        Me.ColumnDuration.Width = 163
-        'ColumnStatus
-        Me.ColumnStatus.Text = "Size"
-        Me.ColumnStatus.Width = 98
+        Me.ColumnDuration.Text = "Duration"
+        Me.ColumnDuration.Width = 58
+        'ColumnBitrate
+        Me.ColumnBitrate.Text = "Bitrate"
+        'ColumnFormat
+        Me.ColumnFormat.Text = "Format"
+        Me.ColumnFormat.Width = 163
+        'ColumnSize
+        Me.ColumnSize.Text = "Size"
+        Me.ColumnSize.Width = 98
         'MainLayout
         Me.MainLayout.ColumnCount = 1
         Me.MainLayout.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
