@@ -36,7 +36,7 @@ Partial Class MainForm
     Friend WithEvents ThirdSeparator As ToolStripSeparator
     Friend WithEvents ConvertButton As ToolStripButton
     Friend WithEvents FourthSeparator As ToolStripSeparator
-    Friend WithEvents CancelButton As ToolStripButton
+    Friend WithEvents ConvertSelectedButton As ToolStripButton
     Friend WithEvents FifthSeparator As ToolStripSeparator
     Friend WithEvents ExitButton As ToolStripButton
     Friend WithEvents ButtonStrip As ToolStrip

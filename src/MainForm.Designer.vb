@@ -68,7 +68,7 @@ Partial Class MainForm
         Me.MoveUpButton = New System.Windows.Forms.ToolStripButton
         Me.ButtonCancel = New System.Windows.Forms.ToolStripButton
         Me.FourthSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.CancelButton = New System.Windows.Forms.ToolStripButton
+        Me.ConvertSelectedButton = New System.Windows.Forms.ToolStripButton
         Me.FifthSeparator = New System.Windows.Forms.ToolStripSeparator
         Me.ExitButton = New System.Windows.Forms.ToolStripButton
         Me.ProgressTimer = New System.Windows.Forms.Timer(Me._components)
@@ -372,7 +372,7 @@ Partial Class MainForm
         'ButtonStrip
         Me.ButtonStrip.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.ButtonStrip.ImageScalingSize = New System.Drawing.Size(32, 32)
-        Me.ButtonStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.BrowseButton, Me.ButtonConvert, Me.ButtonStop, Me.ConvertButton, Me.ThirdSeparator, Me.MoveUpButton, Me.ButtonCancel, Me.FourthSeparator, Me.CancelButton, Me.FifthSeparator, Me.ExitButton})
+        Me.ButtonStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.BrowseButton, Me.ButtonConvert, Me.ButtonStop, Me.ConvertButton, Me.ThirdSeparator, Me.MoveUpButton, Me.ButtonCancel, Me.FourthSeparator, Me.ConvertSelectedButton, Me.FifthSeparator, Me.ExitButton})
         Me.ButtonStrip.Location = New System.Drawing.Point(0, 24)
         Me.ButtonStrip.Name = "ToolStrip2"
         Me.ButtonStrip.Size = New System.Drawing.Size(631, 54)
@@ -460,16 +460,16 @@ Partial Class MainForm
         'FourthSeparator
         Me.FourthSeparator.Name = "ToolStripButton8"
         Me.FourthSeparator.Size = New System.Drawing.Size(6, 54)
-        'CancelButton
-        Me.CancelButton.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.CancelButton.Image = CType(resources.GetObject("ToolStripButton9.Image"), System.Drawing.Image)
-        Me.CancelButton.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
-        Me.CancelButton.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.CancelButton.Name = "ToolStripButton9"
-        Me.CancelButton.Size = New System.Drawing.Size(86, 51)
-        Me.CancelButton.Text = "Remove"
-        Me.CancelButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
-        Me.CancelButton.ToolTipText = "Remove selected files"
+        'ConvertSelectedButton
+        Me.ConvertSelectedButton.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.ConvertSelectedButton.Image = CType(resources.GetObject("ToolStripButton9.Image"), System.Drawing.Image)
+        Me.ConvertSelectedButton.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.ConvertSelectedButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.ConvertSelectedButton.Name = "ToolStripButton9"
+        Me.ConvertSelectedButton.Size = New System.Drawing.Size(86, 51)
+        Me.ConvertSelectedButton.Text = "Remove"
+        Me.ConvertSelectedButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        Me.ConvertSelectedButton.ToolTipText = "Remove selected files"
         'FifthSeparator
         Me.FifthSeparator.Name = "ToolStripButton10"
         Me.FifthSeparator.Size = New System.Drawing.Size(6, 54)

@@ -84,7 +84,7 @@ Partial Public Class MainForm
         AddHandler ConvertButton.Click, AddressOf OnResetClick
         AddHandler MoveUpButton.Click, AddressOf ShowOptionsDialog
         AddHandler ButtonCancel.Click, AddressOf OnCancelClick
-        AddHandler CancelButton.Click, AddressOf ConvertSelectedFile
+        AddHandler ConvertSelectedButton.Click, AddressOf ConvertSelectedFile
         AddHandler ExitButton.Click, AddressOf OnExitClick
         AddHandler ProgressTimer.Tick, AddressOf OnStartConversionClick
         AddHandler EditMenuItem.Click, AddressOf OnAddFilesClick
@@ -109,7 +109,7 @@ Partial Public Class MainForm
         AddHandler MenuClearRecent.Click, AddressOf OnEditTagClick
         MoveUpButton.Text = UiText.Lines(35)
         ButtonCancel.Text = UiText.Lines(14)
-        CancelButton.Text = UiText.Lines(11)
+        ConvertSelectedButton.Text = UiText.Lines(11)
         ExitButton.Text = UiText.Lines(13)
         Dim formatLines() As Integer = {31, 32, 33, 34, 16, 36}
         For i As Integer = 0 To 5
