@@ -48,7 +48,7 @@ Partial Public Class MainForm
             ' The first selected row picks the file. With multi-select, the other rows are
             ' ignored.
             Dim sel As soundfiles = AppSettings.FileList(GetFileListView().SelectedItems.Item(0).Index)
-            TimeLabel().Text = sel.FileName
+            SelectedFileLabel().Text = sel.FileName
 
 
             ClearDraw()

@@ -4,8 +4,8 @@ Partial Class MainForm
     Friend WithEvents StatusBar As StatusStrip
     Friend WithEvents StatusLabel As ToolStripStatusLabel
     Friend WithEvents ProgressLabel As ToolStripStatusLabel
-    Friend WithEvents TimeLabel As ToolStripStatusLabel
-    Friend WithEvents TrayMenu As ContextMenuStrip
+    Friend WithEvents SelectedFileLabel As ToolStripStatusLabel
+    Friend WithEvents FileListMenu As ContextMenuStrip
     Friend WithEvents OpenMenuItem As ToolStripMenuItem
     Friend WithEvents MainSplitter As SplitContainer
     Friend WithEvents SettingsMenuItem As ToolStripMenuItem

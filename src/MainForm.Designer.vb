@@ -11,8 +11,8 @@ Partial Class MainForm
         Me.StatusBar = New System.Windows.Forms.StatusStrip
         Me.StatusLabel = New System.Windows.Forms.ToolStripStatusLabel
         Me.ProgressLabel = New System.Windows.Forms.ToolStripStatusLabel
-        Me.TimeLabel = New System.Windows.Forms.ToolStripStatusLabel
-        Me.TrayMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
+        Me.SelectedFileLabel = New System.Windows.Forms.ToolStripStatusLabel
+        Me.FileListMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
         Me.SettingsMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.OpenMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuClearRecent = New System.Windows.Forms.ToolStripMenuItem
@@ -103,7 +103,7 @@ Partial Class MainForm
         Me.ExportItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ImportItem = New System.Windows.Forms.ToolStripMenuItem
         Me.StatusBar.SuspendLayout()
-        Me.TrayMenu.SuspendLayout()
+        Me.FileListMenu.SuspendLayout()
         Me.MainSplitter.Panel1.SuspendLayout()
         Me.MainSplitter.Panel2.SuspendLayout()
         Me.MainSplitter.SuspendLayout()
@@ -115,7 +115,7 @@ Partial Class MainForm
         Me.MainMenu.SuspendLayout()
         Me.SuspendLayout()
         'StatusBar
-        Me.StatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusLabel, Me.ProgressLabel, Me.TimeLabel})
+        Me.StatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusLabel, Me.ProgressLabel, Me.SelectedFileLabel})
         Me.StatusBar.Location = New System.Drawing.Point(0, 386)
         Me.StatusBar.Name = "StatusStrip1"
         Me.StatusBar.Size = New System.Drawing.Size(631, 22)
@@ -129,15 +129,15 @@ Partial Class MainForm
         Me.ProgressLabel.Name = "ToolStripStatusLabel2"
         Me.ProgressLabel.Size = New System.Drawing.Size(10, 17)
         Me.ProgressLabel.Text = " "
-        'TimeLabel
-        Me.TimeLabel.Name = "lblcurrentwins"
-        Me.TimeLabel.Size = New System.Drawing.Size(332, 17)
-        Me.TimeLabel.Spring = True
-        Me.TimeLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
-        'TrayMenu
-        Me.TrayMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SettingsMenuItem, Me.OpenMenuItem, Me.MenuClearRecent})
-        Me.TrayMenu.Name = "ContextMenuStrip2"
-        Me.TrayMenu.Size = New System.Drawing.Size(202, 70)
+        'SelectedFileLabel
+        Me.SelectedFileLabel.Name = "lblcurrentwins"
+        Me.SelectedFileLabel.Size = New System.Drawing.Size(332, 17)
+        Me.SelectedFileLabel.Spring = True
+        Me.SelectedFileLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        'FileListMenu
+        Me.FileListMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SettingsMenuItem, Me.OpenMenuItem, Me.MenuClearRecent})
+        Me.FileListMenu.Name = "ContextMenuStrip2"
+        Me.FileListMenu.Size = New System.Drawing.Size(202, 70)
         'SettingsMenuItem
         Me.SettingsMenuItem.Image = CType(resources.GetObject("timeelap.Image"), System.Drawing.Image)
         Me.SettingsMenuItem.Name = "timeelap"
@@ -171,7 +171,7 @@ Partial Class MainForm
         Me.FileList.AllowDrop = True
         Me.FileList.CheckBoxes = True
         Me.FileList.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnName, Me.ColumnDuration, Me.ColumnBitrate, Me.ColumnFormat, Me.ColumnSize})
-        Me.FileList.ContextMenuStrip = Me.TrayMenu
+        Me.FileList.ContextMenuStrip = Me.FileListMenu
         Me.FileList.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FileList.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.FileList.FullRowSelect = True
@@ -648,7 +648,7 @@ Partial Class MainForm
         Me.Text = "Convert audio Free M4A files"
         Me.StatusBar.ResumeLayout(False)
         Me.StatusBar.PerformLayout()
-        Me.TrayMenu.ResumeLayout(False)
+        Me.FileListMenu.ResumeLayout(False)
         Me.MainSplitter.Panel1.ResumeLayout(False)
         Me.MainSplitter.Panel2.ResumeLayout(False)
         Me.MainSplitter.ResumeLayout(False)
