@@ -85,7 +85,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Any form resize resets the scroll range, because the waveform width follows the panel.
     ''' </summary>
-    Private Sub ResetProgressBar() Handles Me.Resize
+    Private Sub ResetScrollRange() Handles Me.Resize
         ScrollBar().Maximum = 0
         ScrollBar().Value = 0
     End Sub
@@ -373,7 +373,7 @@ Partial Public Class MainForm
         If GetMenuMode5().Checked Then mBitChoice = 5
         ' At most one file converts at a time. The count check runs before each item, so the loop
         ' stops right after the first start, and it starts nothing if a file is already
-        ' converting. OnStartConversionClick calls this again to move on to the next checked file.
+        ' converting. OnNextConversionTick calls this again to move on to the next checked file.
         For i = 0 To GetFileListView().Items.Count - 1
             mFile = AppSettings.FileList(i)
             If CountConvertingFiles() = 1 Then
@@ -491,9 +491,8 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnComputeChecksumClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        Dim drop As Long
-        drop = IniFile.RunShellCommand(AppSettings.SettingsFolder, AppSettings.SettingsFolder, "")
+    Private Sub OnOpenOutputFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        IniFile.RunShellCommand(AppSettings.SettingsFolder, AppSettings.SettingsFolder, "")
     End Sub
 
 #End Region
@@ -524,7 +523,7 @@ Partial Public Class MainForm
 #Region "other"
 
     Private Sub StopPlayback(ByVal e As System.Object, ByVal s As System.EventArgs)
-        StopPlayAll1()
+        StopPlayAll()
     End Sub
     Private Sub OnStopClick(ByVal e As System.Object, ByVal s As System.EventArgs)
         ' GetButtonAddFiles is enabled only in mode 1, so Stop acts only during playback.
@@ -535,7 +534,7 @@ Partial Public Class MainForm
         If AddButton().Enabled = False Then Exit Sub
         PlaySelectedFile(e, s)
     End Sub
-    Private Sub OnResetAllClick(ByVal e As System.Object, ByVal s As System.EventArgs)
+    Private Sub OnStopAllButtonClick(ByVal e As System.Object, ByVal s As System.EventArgs)
         ' Clear is enabled in modes 1 and 2, and this path stops everything.
         If GetButtonClear().Enabled = False Then Exit Sub
         OnStopAllClick(e, s)
@@ -586,8 +585,8 @@ Partial Public Class MainForm
     End Sub
     Private Sub OnNoOpClick(ByVal e As System.Object, ByVal s As System.EventArgs)
     End Sub
-    Private Sub OnStartConversionClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        GetProgressTimer().Enabled = False
+    Private Sub OnNextConversionTick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        GetNextConversionTimer().Enabled = False
         StartBatchConversion()
     End Sub
 

@@ -95,7 +95,7 @@ Partial Class MainForm
     Friend WithEvents MenuUpdate As ToolStripMenuItem
     Friend WithEvents MenuWebsite As ToolStripMenuItem
     Friend WithEvents MoveUpButton As ToolStripButton
-    Friend WithEvents ProgressTimer As System.Windows.Forms.Timer
+    Friend WithEvents NextConversionTimer As System.Windows.Forms.Timer
     Friend WithEvents SeparatorDonate As ToolStripSeparator
     Friend WithEvents SeparatorFile As ToolStripSeparator
     Friend WithEvents SeparatorLanguage As ToolStripSeparator

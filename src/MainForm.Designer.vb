@@ -71,7 +71,7 @@ Partial Class MainForm
         Me.ConvertSelectedButton = New System.Windows.Forms.ToolStripButton
         Me.FifthSeparator = New System.Windows.Forms.ToolStripSeparator
         Me.ExitButton = New System.Windows.Forms.ToolStripButton
-        Me.ProgressTimer = New System.Windows.Forms.Timer(Me._components)
+        Me.NextConversionTimer = New System.Windows.Forms.Timer(Me._components)
         Me.ImageListIcons = New System.Windows.Forms.ImageList(Me._components)
         Me.MainMenu = New System.Windows.Forms.MenuStrip
         Me.FileMenuItem = New System.Windows.Forms.ToolStripMenuItem

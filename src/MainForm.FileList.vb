@@ -21,7 +21,7 @@ Partial Public Class MainForm
                 FileList.Items(_currentIndex).Checked = False
                 For e = 0 To FileList.Items.Count - 1
                     If FileList.Items(e).Checked Then
-                        ProgressTimer.Enabled = True
+                        NextConversionTimer.Enabled = True
                         ' Returning here keeps the controls locked while the next conversion is
                         ' pending. They come back only once no checked file is left, on cancel, or
                         ' while loading.
@@ -71,7 +71,7 @@ Partial Public Class MainForm
         AddHandler ButtonOptions.Click, AddressOf OnSetEndClick
         AddHandler AddButton.Click, AddressOf OnPlayClick
         AddHandler ButtonAddFiles.Click, AddressOf OnStopClick
-        AddHandler ButtonClear.Click, AddressOf OnResetAllClick
+        AddHandler ButtonClear.Click, AddressOf OnStopAllButtonClick
         AddHandler ComboFormat.SelectedIndexChanged, AddressOf OnModeSelectionChanged
         AddHandler BrowseButton.Click, AddressOf OnAddFilesClick
         AddHandler ButtonConvert.ButtonClick, AddressOf OnConvertClick
@@ -86,11 +86,11 @@ Partial Public Class MainForm
         AddHandler ButtonCancel.Click, AddressOf OnCancelClick
         AddHandler ConvertSelectedButton.Click, AddressOf ConvertSelectedFile
         AddHandler ExitButton.Click, AddressOf OnExitClick
-        AddHandler ProgressTimer.Tick, AddressOf OnStartConversionClick
+        AddHandler NextConversionTimer.Tick, AddressOf OnNextConversionTick
         AddHandler EditMenuItem.Click, AddressOf OnAddFilesClick
         AddHandler ViewMenuItem.Click, AddressOf OnCancelClick
         AddHandler MenuLicense.Click, AddressOf ConvertSelectedFile
-        AddHandler HelpMenuItem.Click, AddressOf OnComputeChecksumClick
+        AddHandler HelpMenuItem.Click, AddressOf OnOpenOutputFolderClick
         AddHandler AboutItem.Click, AddressOf OnExitClick
         AddHandler LicenseItem.Click, AddressOf ShowOptionsDialog
         AddHandler MenuRecent.Click, AddressOf OnEditTagClick
@@ -105,7 +105,7 @@ Partial Public Class MainForm
         AddHandler ExportItem.Click, AddressOf OnNoOpClick
         AddHandler ImportItem.Click, AddressOf OnAboutClick
         AddHandler SettingsMenuItem.Click, AddressOf ConvertSelectedFile
-        AddHandler OpenMenuItem.Click, AddressOf OnComputeChecksumClick
+        AddHandler OpenMenuItem.Click, AddressOf OnOpenOutputFolderClick
         AddHandler MenuClearRecent.Click, AddressOf OnEditTagClick
         MoveUpButton.Text = UiText.Lines(35)
         ButtonCancel.Text = UiText.Lines(14)
@@ -200,7 +200,7 @@ Partial Public Class MainForm
         Next
     End Sub
 
-    Private Sub StopPlayAll1()
+    Private Sub StopPlayAll()
         For Each sf As soundfiles In AppSettings.FileList
             sf.sTopGoStart()
         Next
@@ -263,8 +263,8 @@ Partial Public Class MainForm
     Private Function GetMenuMode5() As ToolStripMenuItem
         Return MenuFormat5
     End Function
-    Private Function GetProgressTimer() As System.Windows.Forms.Timer
-        Return ProgressTimer
+    Private Function GetNextConversionTimer() As System.Windows.Forms.Timer
+        Return NextConversionTimer
     End Function
     Private Function GetVisualizer() As PictureBox
         Return Visualizer
