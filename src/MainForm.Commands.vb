@@ -10,30 +10,30 @@ Partial Public Class MainForm
             Dim d As New PlayModeHandler(AddressOf ActivePlaying)
             Me.Invoke(d, New Object() {mode})
         Else
-            ' Mode 1 is playing: Play is off, and Stop, Clear and the menus are on. Mode 2 turns
-            ' Play and Clear on and Stop off. Mode 3 is stopped: only Play stays on. Any other
+            ' Mode 1 is playing: Play is off, and Stop, Stop all and the menus are on. Mode 2 turns
+            ' Play and Stop all on and Stop off. Mode 3 is stopped: only Play stays on. Any other
             ' value changes nothing.
             Select Case mode
                 Case 1 'play
                     AddButton().Enabled = False
-                    GetButtonAddFiles().Enabled = True
-                    GetButtonClear().Enabled = True
-                    GetButtonBrowse().Enabled = True
-                    GetButtonFirstSilence().Enabled = True
-                    GetMenuContents().Enabled = True
-                    GetMenuSupport().Enabled = True
+                    GetStopButton().Enabled = True
+                    GetStopAllButton().Enabled = True
+                    GetSetStartButton().Enabled = True
+                    GetSetEndButton().Enabled = True
+                    GetSetStartMenuItem().Enabled = True
+                    GetSetEndMenuItem().Enabled = True
                 Case 2
                     AddButton().Enabled = True
-                    GetButtonAddFiles().Enabled = False
-                    GetButtonClear().Enabled = True
+                    GetStopButton().Enabled = False
+                    GetStopAllButton().Enabled = True
                 Case 3 'stop
                     AddButton().Enabled = True
-                    GetButtonAddFiles().Enabled = False
-                    GetButtonClear().Enabled = False
-                    GetButtonBrowse().Enabled = False
-                    GetButtonFirstSilence().Enabled = False
-                    GetMenuContents().Enabled = False
-                    GetMenuSupport().Enabled = False
+                    GetStopButton().Enabled = False
+                    GetStopAllButton().Enabled = False
+                    GetSetStartButton().Enabled = False
+                    GetSetEndButton().Enabled = False
+                    GetSetStartMenuItem().Enabled = False
+                    GetSetEndMenuItem().Enabled = False
             End Select
         End If
     End Sub
@@ -240,7 +240,7 @@ Partial Public Class MainForm
 
             Me.GetVisualizer().Image = Me.GetLabelFileCount().Image
 
-            ' Mode 3 disables Stop, Clear and the menus until playback starts again.
+            ' Mode 3 disables Stop, Stop all and the menus until playback starts again.
             ActivePlaying(3)
 
             If Not (GetFileListView().SelectedItems.Count > 0) Then
@@ -526,8 +526,8 @@ Partial Public Class MainForm
         StopPlayAll()
     End Sub
     Private Sub OnStopClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        ' GetButtonAddFiles is enabled only in mode 1, so Stop acts only during playback.
-        If GetButtonAddFiles().Enabled = False Then Exit Sub
+        ' GetStopButton is enabled only in mode 1, so Stop acts only during playback.
+        If GetStopButton().Enabled = False Then Exit Sub
         StopPlayback(e, s)
     End Sub
     Private Sub OnPlayAltClick(ByVal e As System.Object, ByVal s As System.EventArgs)
@@ -535,8 +535,8 @@ Partial Public Class MainForm
         PlaySelectedFile(e, s)
     End Sub
     Private Sub OnStopAllButtonClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        ' Clear is enabled in modes 1 and 2, and this path stops everything.
-        If GetButtonClear().Enabled = False Then Exit Sub
+        ' Stop all is enabled in modes 1 and 2, and this path stops everything.
+        If GetStopAllButton().Enabled = False Then Exit Sub
         OnStopAllClick(e, s)
     End Sub
     Private Sub OnSetStartClick(ByVal e As System.Object, ByVal s As System.EventArgs)

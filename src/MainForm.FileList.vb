@@ -272,22 +272,22 @@ Partial Public Class MainForm
     Private Function GetLabelFileCount() As ToolStripLabel
         Return LabelFileCount
     End Function
-    Private Function GetButtonAddFiles() As ToolStripButton
+    Private Function GetStopButton() As ToolStripButton
         Return ButtonAddFiles
     End Function
-    Private Function GetButtonClear() As ToolStripButton
+    Private Function GetStopAllButton() As ToolStripButton
         Return ButtonClear
     End Function
-    Private Function GetButtonBrowse() As ToolStripButton
+    Private Function GetSetStartButton() As ToolStripButton
         Return ButtonBrowse
     End Function
-    Private Function GetButtonFirstSilence() As ToolStripButton
+    Private Function GetSetEndButton() As ToolStripButton
         Return ButtonOptions
     End Function
-    Private Function GetMenuContents() As ToolStripMenuItem
+    Private Function GetSetStartMenuItem() As ToolStripMenuItem
         Return MenuContents
     End Function
-    Private Function GetMenuSupport() As ToolStripMenuItem
+    Private Function GetSetEndMenuItem() As ToolStripMenuItem
         Return MenuSupport
     End Function
 End Class
