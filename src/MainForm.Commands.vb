@@ -276,11 +276,11 @@ Partial Public Class MainForm
         GetComboFormat().ComboBox.SelectedIndex = AppSettings.MaxRetries
         If AppSettings.MaxRetries <> 1 Then Exit Sub
 
-        GetMenuOpen().Checked = True
+        GetMenuMode1().Checked = True
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = False
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(57)
@@ -289,11 +289,11 @@ Partial Public Class MainForm
         AppSettings.MaxRetries = 3
         GetComboFormat().SelectedIndex = AppSettings.MaxRetries
 
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = True
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = False
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(58)
@@ -302,11 +302,11 @@ Partial Public Class MainForm
         AppSettings.MaxRetries = 2
         GetComboFormat().SelectedIndex = AppSettings.MaxRetries
 
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = True
+        GetMenuMode2().Checked = True
         GetMenuMode4().Checked = False
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(59)
@@ -315,11 +315,11 @@ Partial Public Class MainForm
         AppSettings.MaxRetries = 4
         GetComboFormat().SelectedIndex = AppSettings.MaxRetries
 
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = True
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(60)
@@ -327,11 +327,11 @@ Partial Public Class MainForm
     Private Sub SelectMode0Click(ByVal e As System.Object, ByVal s As System.EventArgs)
         GetComboFormat().SelectedIndex = 0
         AppSettings.MaxRetries = 0
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = False
-        GetMenuFile().Checked = True
+        GetMenuMode0().Checked = True
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(61)
@@ -363,13 +363,13 @@ Partial Public Class MainForm
         Dim i As Integer
         Dim mFile As soundfiles
         Dim mBitChoice As Integer
-        ' Menu items map to modes: File is 0, Open 1, SaveAs 2, Mode3 3, Mode4 4, Mode5 5. Later
+        ' Each menu item GetMenuModeN stands for mode N. Later
         ' checks win if several are checked, and mode 0 is used when none is.
-        If GetMenuSaveAs().Checked Then mBitChoice = 2
-        If GetMenuFile().Checked Then mBitChoice = 0
+        If GetMenuMode2().Checked Then mBitChoice = 2
+        If GetMenuMode0().Checked Then mBitChoice = 0
         If GetMenuMode3().Checked Then mBitChoice = 3
         If GetMenuMode4().Checked Then mBitChoice = 4
-        If GetMenuOpen().Checked Then mBitChoice = 1
+        If GetMenuMode1().Checked Then mBitChoice = 1
         If GetMenuMode5().Checked Then mBitChoice = 5
         ' At most one file converts at a time. The count check runs before each item, so the loop
         ' stops right after the first start, and it starts nothing if a file is already
@@ -450,34 +450,34 @@ Partial Public Class MainForm
     Private Sub OnModeSelectionChanged(ByVal e As System.Object, ByVal s As System.EventArgs)
         AppSettings.MaxRetries = GetComboFormat().SelectedIndex
         ' All mode items are cleared first so that exactly one ends up checked for indexes 0 to 5.
-        GetMenuFile().Checked = False
-        GetMenuOpen().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode0().Checked = False
+        GetMenuMode1().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode3().Checked = False
         GetMenuMode4().Checked = False
         GetMenuMode5().Checked = False
         Select Case AppSettings.MaxRetries
             Case 0
                 GetButtonConvert().Text = UiText.Lines(61)
-                GetMenuFile().Checked = True
+                GetMenuMode0().Checked = True
             Case 1
                 ' Mode 1 is only accepted while AppSettings.IsRunning is True. Otherwise
-                ' MaxRetries falls back to 0, the File item is checked, a warning is shown and the
+                ' MaxRetries falls back to 0, the mode 0 item is checked, a warning is shown and the
                 ' combo goes back to index 0.
                 If AppSettings.MaxRetries = 1 And AppSettings.IsRunning = False Then
                     AppSettings.MaxRetries = 0
                     GetButtonConvert().Text = UiText.Lines(61)
-                    GetMenuFile().Checked = True
+                    GetMenuMode0().Checked = True
                     MsgBox(UiText.Lines(64), MsgBoxStyle.Exclamation, Application.ProductName)
                     GetComboFormat().SelectedIndex = 0
                 Else
                     GetButtonConvert().Text = UiText.Lines(57)
-                    GetMenuOpen().Checked = True
+                    GetMenuMode1().Checked = True
 
                 End If
             Case 2
                 GetButtonConvert().Text = UiText.Lines(59)
-                GetMenuSaveAs().Checked = True
+                GetMenuMode2().Checked = True
             Case 3
                 GetButtonConvert().Text = UiText.Lines(58)
                 GetMenuMode3().Checked = True
@@ -609,11 +609,11 @@ Partial Public Class MainForm
 
 
         Dim mBitChoice As Integer
-        If GetMenuSaveAs().Checked Then mBitChoice = 2
-        If GetMenuFile().Checked Then mBitChoice = 0
+        If GetMenuMode2().Checked Then mBitChoice = 2
+        If GetMenuMode0().Checked Then mBitChoice = 0
         If GetMenuMode3().Checked Then mBitChoice = 3
         If GetMenuMode4().Checked Then mBitChoice = 4
-        If GetMenuOpen().Checked Then mBitChoice = 1
+        If GetMenuMode1().Checked Then mBitChoice = 1
         If GetMenuMode5().Checked Then mBitChoice = 5
         disableDuringConversion(False)
         mSoundFile.mCONVERTING = True
@@ -650,12 +650,12 @@ Partial Public Class MainForm
         AppSettings.MaxRetries = 5
         GetComboFormat().SelectedIndex = AppSettings.MaxRetries
 
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = False
         GetMenuMode5().Checked = True
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(124)
     End Sub

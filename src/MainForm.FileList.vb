@@ -245,13 +245,13 @@ Partial Public Class MainForm
     Private Function GetComboFormat() As ToolStripComboBox
         Return ComboFormat
     End Function
-    Private Function GetMenuFile() As ToolStripMenuItem
+    Private Function GetMenuMode0() As ToolStripMenuItem
         Return MenuFile
     End Function
-    Private Function GetMenuOpen() As ToolStripMenuItem
+    Private Function GetMenuMode1() As ToolStripMenuItem
         Return MenuOpen
     End Function
-    Private Function GetMenuSaveAs() As ToolStripMenuItem
+    Private Function GetMenuMode2() As ToolStripMenuItem
         Return MenuSaveAs
     End Function
     Private Function GetMenuMode3() As ToolStripMenuItem
