@@ -414,7 +414,7 @@ Partial Public Class MainForm
         _cancelRequested = False
 
         ' False marks a batch run. ConvertSelectedFile sets it True for a single file.
-        _isLoading = False
+        _isSingleConversion = False
         _currentIndex = 0
 
         'launch conversion for each checked soundfile in the listview
@@ -602,7 +602,7 @@ Partial Public Class MainForm
         StopAllAndReset()
 
         _cancelRequested = False
-        _isLoading = True
+        _isSingleConversion = True
         ' The selected row index doubles as the FileList index of the file being converted.
         _currentIndex = GetFileListView().SelectedItems.Item(0).Index
         Dim mSoundFile As soundfiles = AppSettings.FileList(GetFileListView().SelectedItems.Item(0).Index)

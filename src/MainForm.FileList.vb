@@ -13,9 +13,9 @@ Partial Public Class MainForm
             ' may only be touched there. Invoke waits for it to finish.
             Me.Invoke(New BoolHandler(AddressOf disableDuringConversion), New Object() {value})
         Else
-            ' True means a conversion has ended. Unless loading or a cancel was asked for, the
+            ' True means a conversion has ended. Unless a single file or a cancel was asked for, the
             ' finished file is unchecked and the timer starts the next checked file.
-            If Not _isLoading AndAlso (value And Not _cancelRequested) Then
+            If Not _isSingleConversion AndAlso (value And Not _cancelRequested) Then
                 ' Unchecking the finished item stops the scan below from picking it again.
                 ' _currentIndex must be a valid index into FileList.Items here.
                 FileList.Items(_currentIndex).Checked = False
@@ -24,7 +24,7 @@ Partial Public Class MainForm
                         NextConversionTimer.Enabled = True
                         ' Returning here keeps the controls locked while the next conversion is
                         ' pending. They come back only once no checked file is left, on cancel, or
-                        ' while loading.
+                        ' after a single file.
                         Return
                     End If
                 Next

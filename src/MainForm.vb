@@ -127,7 +127,7 @@ Partial Public Class MainForm
     Private _cancelRequested As Boolean = False
 
     Private _currentIndex As Integer = 0
-    Private _isLoading As Boolean = False
+    Private _isSingleConversion As Boolean = False
     Private _isDirty As Boolean = False
 
 #End Region
