@@ -178,10 +178,10 @@ Partial Public Class MainForm
             Next
 
             ' The previous frame is disposed once replaced; the idle image StopAllAndReset puts
-            ' back is the file count label's own and stays.
+            ' back is the idle image label's own and stays.
             Dim oldFrame As Image = GetVisualizer().Image
             GetVisualizer().Image = i_Bitmap
-            If oldFrame IsNot Nothing AndAlso oldFrame IsNot GetLabelFileCount().Image Then oldFrame.Dispose()
+            If oldFrame IsNot Nothing AndAlso oldFrame IsNot GetIdleImageLabel().Image Then oldFrame.Dispose()
 
             Try
                 Erase Level
@@ -238,7 +238,7 @@ Partial Public Class MainForm
                 sel.sTopGoStart()
             Next
 
-            Me.GetVisualizer().Image = Me.GetLabelFileCount().Image
+            Me.GetVisualizer().Image = Me.GetIdleImageLabel().Image
 
             ' Mode 3 disables Stop, Stop all and the menus until playback starts again.
             ActivePlaying(3)

@@ -75,7 +75,7 @@ Partial Class MainForm
     Friend WithEvents EditOptionsMenuItem As ToolStripMenuItem
     Friend WithEvents FileList As xListView.listViewx
     Friend WithEvents ImageListIcons As ImageList
-    Friend WithEvents LabelFileCount As ToolStripLabel
+    Friend WithEvents IdleImageLabel As ToolStripLabel
     Friend WithEvents LabelProgress As ToolStripLabel
     Friend WithEvents MenuClearRecent As ToolStripMenuItem
     Friend WithEvents MenuContents As ToolStripMenuItem

@@ -41,7 +41,7 @@ Partial Class MainForm
         Me.ImportSeparator = New System.Windows.Forms.ToolStripSeparator
         Me.InfoLabel = New System.Windows.Forms.ToolStripLabel
         Me.LabelProgress = New System.Windows.Forms.ToolStripLabel
-        Me.LabelFileCount = New System.Windows.Forms.ToolStripLabel
+        Me.IdleImageLabel = New System.Windows.Forms.ToolStripLabel
         Me.ComboFormat = New System.Windows.Forms.ToolStripComboBox
         Me.ListMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
         Me.RecentMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -234,7 +234,7 @@ Partial Class MainForm
         Me.ScrollBar.SmallChange = 100
         Me.ScrollBar.TabIndex = 0
         'MainToolStrip
-        Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PlayButton, Me.StopButton, Me.DeleteButton, Me.ButtonRemove, Me.ToolbarSeparator, Me.ButtonBrowse, Me.ButtonOptions, Me.SeparatorOptions, Me.AddButton, Me.ButtonAddFiles, Me.ButtonClear, Me.ImportSeparator, Me.InfoLabel, Me.LabelProgress, Me.LabelFileCount, Me.ComboFormat})
+        Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PlayButton, Me.StopButton, Me.DeleteButton, Me.ButtonRemove, Me.ToolbarSeparator, Me.ButtonBrowse, Me.ButtonOptions, Me.SeparatorOptions, Me.AddButton, Me.ButtonAddFiles, Me.ButtonClear, Me.ImportSeparator, Me.InfoLabel, Me.LabelProgress, Me.IdleImageLabel, Me.ComboFormat})
         Me.MainToolStrip.Location = New System.Drawing.Point(0, 0)
         Me.MainToolStrip.Name = "ToolStrip1"
         Me.MainToolStrip.Size = New System.Drawing.Size(631, 23)
@@ -324,12 +324,12 @@ Partial Class MainForm
         Me.LabelProgress.Name = "ToolStripLabel2"
         Me.LabelProgress.Size = New System.Drawing.Size(16, 20)
         Me.LabelProgress.Visible = False
-        'LabelFileCount
-        Me.LabelFileCount.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
-        Me.LabelFileCount.Image = CType(resources.GetObject("ToolStripLabel4.Image"), System.Drawing.Image)
-        Me.LabelFileCount.Name = "ToolStripLabel4"
-        Me.LabelFileCount.Size = New System.Drawing.Size(16, 20)
-        Me.LabelFileCount.Visible = False
+        'IdleImageLabel
+        Me.IdleImageLabel.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
+        Me.IdleImageLabel.Image = CType(resources.GetObject("ToolStripLabel4.Image"), System.Drawing.Image)
+        Me.IdleImageLabel.Name = "ToolStripLabel4"
+        Me.IdleImageLabel.Size = New System.Drawing.Size(16, 20)
+        Me.IdleImageLabel.Visible = False
         'ComboFormat
         Me.ComboFormat.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.ComboFormat.Items.AddRange(New Object() {"Gray scale", "Ambercolor", "Blue scale", "Purple scale", "Fliped cover", "Remove cover"})

@@ -269,8 +269,8 @@ Partial Public Class MainForm
     Private Function GetVisualizer() As PictureBox
         Return Visualizer
     End Function
-    Private Function GetLabelFileCount() As ToolStripLabel
-        Return LabelFileCount
+    Private Function GetIdleImageLabel() As ToolStripLabel
+        Return IdleImageLabel
     End Function
     Private Function GetStopButton() As ToolStripButton
         Return ButtonAddFiles
