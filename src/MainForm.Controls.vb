@@ -9,13 +9,13 @@ Partial Class MainForm
     Friend WithEvents OpenMenuItem As ToolStripMenuItem
     Friend WithEvents MainSplitter As SplitContainer
     Friend WithEvents SettingsMenuItem As ToolStripMenuItem
-    Friend WithEvents ListMenu As ContextMenuStrip
+    Friend WithEvents CoverMenu As ContextMenuStrip
     Friend WithEvents RecentMenuItem As ToolStripMenuItem
     Friend WithEvents FirstSeparator As ToolStripSeparator
-    Friend WithEvents ConvertMenuItem As ToolStripMenuItem
-    Friend WithEvents RemoveMenuItem As ToolStripMenuItem
+    Friend WithEvents AddImageMenuItem As ToolStripMenuItem
+    Friend WithEvents ChangeImageMenuItem As ToolStripMenuItem
     Friend WithEvents SecondSeparator As ToolStripSeparator
-    Friend WithEvents ClearMenuItem As ToolStripMenuItem
+    Friend WithEvents AdvancedEditsMenuItem As ToolStripMenuItem
     Friend WithEvents FolderDialog As FolderBrowserDialog
     Friend WithEvents OpenDialog As OpenFileDialog
     Friend WithEvents MainLayout As TableLayoutPanel

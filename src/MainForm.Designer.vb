@@ -43,13 +43,13 @@ Partial Class MainForm
         Me.LabelProgress = New System.Windows.Forms.ToolStripLabel
         Me.IdleImageLabel = New System.Windows.Forms.ToolStripLabel
         Me.ComboFormat = New System.Windows.Forms.ToolStripComboBox
-        Me.ListMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
+        Me.CoverMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
         Me.RecentMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.FirstSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.ConvertMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.RemoveMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.AddImageMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.ChangeImageMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.SecondSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.ClearMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.AdvancedEditsMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.FolderDialog = New System.Windows.Forms.FolderBrowserDialog
         Me.OpenDialog = New System.Windows.Forms.OpenFileDialog
         Me.ButtonStrip = New System.Windows.Forms.ToolStrip
@@ -110,7 +110,7 @@ Partial Class MainForm
         Me.MainLayout.SuspendLayout()
         Me.ContentPanel.SuspendLayout()
         Me.MainToolStrip.SuspendLayout()
-        Me.ListMenu.SuspendLayout()
+        Me.CoverMenu.SuspendLayout()
         Me.ButtonStrip.SuspendLayout()
         Me.MainMenu.SuspendLayout()
         Me.SuspendLayout()
@@ -337,10 +337,10 @@ Partial Class MainForm
         Me.ComboFormat.Name = "cmbdirs"
         Me.ComboFormat.Padding = New System.Windows.Forms.Padding(0, 1, 0, 1)
         Me.ComboFormat.Size = New System.Drawing.Size(75, 20)
-        'ListMenu
-        Me.ListMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RecentMenuItem, Me.FirstSeparator, Me.ConvertMenuItem, Me.RemoveMenuItem, Me.SecondSeparator, Me.ClearMenuItem})
-        Me.ListMenu.Name = "ContextMenuForCover"
-        Me.ListMenu.Size = New System.Drawing.Size(181, 104)
+        'CoverMenu
+        Me.CoverMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RecentMenuItem, Me.FirstSeparator, Me.AddImageMenuItem, Me.ChangeImageMenuItem, Me.SecondSeparator, Me.AdvancedEditsMenuItem})
+        Me.CoverMenu.Name = "ContextMenuForCover"
+        Me.CoverMenu.Size = New System.Drawing.Size(181, 104)
         'RecentMenuItem
         Me.RecentMenuItem.Name = "ToolStripMenuItem3"
         Me.RecentMenuItem.Size = New System.Drawing.Size(180, 22)
@@ -348,25 +348,25 @@ Partial Class MainForm
         'FirstSeparator
         Me.FirstSeparator.Name = "ToolStripSeparator4"
         Me.FirstSeparator.Size = New System.Drawing.Size(177, 6)
-        'ConvertMenuItem
-        Me.ConvertMenuItem.Image = CType(resources.GetObject("ToolStripMenuItem5.Image"), System.Drawing.Image)
-        Me.ConvertMenuItem.Name = "ToolStripMenuItem5"
-        Me.ConvertMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F10
-        Me.ConvertMenuItem.Size = New System.Drawing.Size(180, 22)
-        Me.ConvertMenuItem.Text = "Add image"
-        'RemoveMenuItem
-        Me.RemoveMenuItem.Image = CType(resources.GetObject("ToolStripMenuItem4.Image"), System.Drawing.Image)
-        Me.RemoveMenuItem.Name = "ToolStripMenuItem4"
-        Me.RemoveMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F11
-        Me.RemoveMenuItem.Size = New System.Drawing.Size(180, 22)
-        Me.RemoveMenuItem.Text = "Change image"
+        'AddImageMenuItem
+        Me.AddImageMenuItem.Image = CType(resources.GetObject("ToolStripMenuItem5.Image"), System.Drawing.Image)
+        Me.AddImageMenuItem.Name = "ToolStripMenuItem5"
+        Me.AddImageMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F10
+        Me.AddImageMenuItem.Size = New System.Drawing.Size(180, 22)
+        Me.AddImageMenuItem.Text = "Add image"
+        'ChangeImageMenuItem
+        Me.ChangeImageMenuItem.Image = CType(resources.GetObject("ToolStripMenuItem4.Image"), System.Drawing.Image)
+        Me.ChangeImageMenuItem.Name = "ToolStripMenuItem4"
+        Me.ChangeImageMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F11
+        Me.ChangeImageMenuItem.Size = New System.Drawing.Size(180, 22)
+        Me.ChangeImageMenuItem.Text = "Change image"
         'SecondSeparator
         Me.SecondSeparator.Name = "ToolStripSeparator5"
         Me.SecondSeparator.Size = New System.Drawing.Size(177, 6)
-        'ClearMenuItem
-        Me.ClearMenuItem.Name = "ToolStripMenuItem6"
-        Me.ClearMenuItem.Size = New System.Drawing.Size(180, 22)
-        Me.ClearMenuItem.Text = "Advanced edits"
+        'AdvancedEditsMenuItem
+        Me.AdvancedEditsMenuItem.Name = "ToolStripMenuItem6"
+        Me.AdvancedEditsMenuItem.Size = New System.Drawing.Size(180, 22)
+        Me.AdvancedEditsMenuItem.Text = "Advanced edits"
         'OpenDialog
         Me.OpenDialog.FileName = "OpenFileDialog1"
         'ButtonStrip
@@ -657,7 +657,7 @@ Partial Class MainForm
         Me.ContentPanel.ResumeLayout(False)
         Me.MainToolStrip.ResumeLayout(False)
         Me.MainToolStrip.PerformLayout()
-        Me.ListMenu.ResumeLayout(False)
+        Me.CoverMenu.ResumeLayout(False)
         Me.ButtonStrip.ResumeLayout(False)
         Me.ButtonStrip.PerformLayout()
         Me.MainMenu.ResumeLayout(False)
