@@ -10,30 +10,30 @@ Partial Public Class MainForm
             Dim d As New PlayModeHandler(AddressOf ActivePlaying)
             Me.Invoke(d, New Object() {mode})
         Else
-            ' Mode 1 is playing: Play is off, and Stop, Clear and the menus are on. Mode 2 turns
-            ' Play and Clear on and Stop off. Mode 3 is stopped: only Play stays on. Any other
+            ' Mode 1 is playing: Play is off, and Stop, Stop all and the menus are on. Mode 2 turns
+            ' Play and Stop all on and Stop off. Mode 3 is stopped: only Play stays on. Any other
             ' value changes nothing.
             Select Case mode
                 Case 1 'play
                     AddButton().Enabled = False
-                    GetButtonAddFiles().Enabled = True
-                    GetButtonClear().Enabled = True
-                    GetButtonBrowse().Enabled = True
-                    GetButtonFirstSilence().Enabled = True
-                    GetMenuContents().Enabled = True
-                    GetMenuSupport().Enabled = True
+                    GetStopButton().Enabled = True
+                    GetStopAllButton().Enabled = True
+                    GetSetStartButton().Enabled = True
+                    GetSetEndButton().Enabled = True
+                    GetSetStartMenuItem().Enabled = True
+                    GetSetEndMenuItem().Enabled = True
                 Case 2
                     AddButton().Enabled = True
-                    GetButtonAddFiles().Enabled = False
-                    GetButtonClear().Enabled = True
+                    GetStopButton().Enabled = False
+                    GetStopAllButton().Enabled = True
                 Case 3 'stop
                     AddButton().Enabled = True
-                    GetButtonAddFiles().Enabled = False
-                    GetButtonClear().Enabled = False
-                    GetButtonBrowse().Enabled = False
-                    GetButtonFirstSilence().Enabled = False
-                    GetMenuContents().Enabled = False
-                    GetMenuSupport().Enabled = False
+                    GetStopButton().Enabled = False
+                    GetStopAllButton().Enabled = False
+                    GetSetStartButton().Enabled = False
+                    GetSetEndButton().Enabled = False
+                    GetSetStartMenuItem().Enabled = False
+                    GetSetEndMenuItem().Enabled = False
             End Select
         End If
     End Sub
@@ -48,7 +48,7 @@ Partial Public Class MainForm
             ' The first selected row picks the file. With multi-select, the other rows are
             ' ignored.
             Dim sel As soundfiles = AppSettings.FileList(GetFileListView().SelectedItems.Item(0).Index)
-            TimeLabel().Text = sel.FileName
+            SelectedFileLabel().Text = sel.FileName
 
 
             ClearDraw()
@@ -85,7 +85,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Any form resize resets the scroll range, because the waveform width follows the panel.
     ''' </summary>
-    Private Sub ResetProgressBar() Handles Me.Resize
+    Private Sub ResetScrollRange() Handles Me.Resize
         ScrollBar().Maximum = 0
         ScrollBar().Value = 0
     End Sub
@@ -178,10 +178,10 @@ Partial Public Class MainForm
             Next
 
             ' The previous frame is disposed once replaced; the idle image StopAllAndReset puts
-            ' back is the file count label's own and stays.
+            ' back is the idle image label's own and stays.
             Dim oldFrame As Image = GetVisualizer().Image
             GetVisualizer().Image = i_Bitmap
-            If oldFrame IsNot Nothing AndAlso oldFrame IsNot GetLabelFileCount().Image Then oldFrame.Dispose()
+            If oldFrame IsNot Nothing AndAlso oldFrame IsNot GetIdleImageLabel().Image Then oldFrame.Dispose()
 
             Try
                 Erase Level
@@ -238,9 +238,9 @@ Partial Public Class MainForm
                 sel.sTopGoStart()
             Next
 
-            Me.GetVisualizer().Image = Me.GetLabelFileCount().Image
+            Me.GetVisualizer().Image = Me.GetIdleImageLabel().Image
 
-            ' Mode 3 disables Stop, Clear and the menus until playback starts again.
+            ' Mode 3 disables Stop, Stop all and the menus until playback starts again.
             ActivePlaying(3)
 
             If Not (GetFileListView().SelectedItems.Count > 0) Then
@@ -276,11 +276,11 @@ Partial Public Class MainForm
         GetComboFormat().ComboBox.SelectedIndex = AppSettings.MaxRetries
         If AppSettings.MaxRetries <> 1 Then Exit Sub
 
-        GetMenuOpen().Checked = True
+        GetMenuMode1().Checked = True
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = False
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(57)
@@ -289,11 +289,11 @@ Partial Public Class MainForm
         AppSettings.MaxRetries = 3
         GetComboFormat().SelectedIndex = AppSettings.MaxRetries
 
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = True
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = False
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(58)
@@ -302,11 +302,11 @@ Partial Public Class MainForm
         AppSettings.MaxRetries = 2
         GetComboFormat().SelectedIndex = AppSettings.MaxRetries
 
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = True
+        GetMenuMode2().Checked = True
         GetMenuMode4().Checked = False
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(59)
@@ -315,11 +315,11 @@ Partial Public Class MainForm
         AppSettings.MaxRetries = 4
         GetComboFormat().SelectedIndex = AppSettings.MaxRetries
 
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = True
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(60)
@@ -327,11 +327,11 @@ Partial Public Class MainForm
     Private Sub SelectMode0Click(ByVal e As System.Object, ByVal s As System.EventArgs)
         GetComboFormat().SelectedIndex = 0
         AppSettings.MaxRetries = 0
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = False
-        GetMenuFile().Checked = True
+        GetMenuMode0().Checked = True
         GetMenuMode5().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(61)
@@ -363,17 +363,17 @@ Partial Public Class MainForm
         Dim i As Integer
         Dim mFile As soundfiles
         Dim mBitChoice As Integer
-        ' Menu items map to modes: File is 0, Open 1, SaveAs 2, Mode3 3, Mode4 4, Mode5 5. Later
+        ' Each menu item GetMenuModeN stands for mode N. Later
         ' checks win if several are checked, and mode 0 is used when none is.
-        If GetMenuSaveAs().Checked Then mBitChoice = 2
-        If GetMenuFile().Checked Then mBitChoice = 0
+        If GetMenuMode2().Checked Then mBitChoice = 2
+        If GetMenuMode0().Checked Then mBitChoice = 0
         If GetMenuMode3().Checked Then mBitChoice = 3
         If GetMenuMode4().Checked Then mBitChoice = 4
-        If GetMenuOpen().Checked Then mBitChoice = 1
+        If GetMenuMode1().Checked Then mBitChoice = 1
         If GetMenuMode5().Checked Then mBitChoice = 5
         ' At most one file converts at a time. The count check runs before each item, so the loop
         ' stops right after the first start, and it starts nothing if a file is already
-        ' converting. OnStartConversionClick calls this again to move on to the next checked file.
+        ' converting. OnNextConversionTick calls this again to move on to the next checked file.
         For i = 0 To GetFileListView().Items.Count - 1
             mFile = AppSettings.FileList(i)
             If CountConvertingFiles() = 1 Then
@@ -414,7 +414,7 @@ Partial Public Class MainForm
         _cancelRequested = False
 
         ' False marks a batch run. ConvertSelectedFile sets it True for a single file.
-        _isLoading = False
+        _isSingleConversion = False
         _currentIndex = 0
 
         'launch conversion for each checked soundfile in the listview
@@ -450,34 +450,34 @@ Partial Public Class MainForm
     Private Sub OnModeSelectionChanged(ByVal e As System.Object, ByVal s As System.EventArgs)
         AppSettings.MaxRetries = GetComboFormat().SelectedIndex
         ' All mode items are cleared first so that exactly one ends up checked for indexes 0 to 5.
-        GetMenuFile().Checked = False
-        GetMenuOpen().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode0().Checked = False
+        GetMenuMode1().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode3().Checked = False
         GetMenuMode4().Checked = False
         GetMenuMode5().Checked = False
         Select Case AppSettings.MaxRetries
             Case 0
                 GetButtonConvert().Text = UiText.Lines(61)
-                GetMenuFile().Checked = True
+                GetMenuMode0().Checked = True
             Case 1
                 ' Mode 1 is only accepted while AppSettings.IsRunning is True. Otherwise
-                ' MaxRetries falls back to 0, the File item is checked, a warning is shown and the
+                ' MaxRetries falls back to 0, the mode 0 item is checked, a warning is shown and the
                 ' combo goes back to index 0.
                 If AppSettings.MaxRetries = 1 And AppSettings.IsRunning = False Then
                     AppSettings.MaxRetries = 0
                     GetButtonConvert().Text = UiText.Lines(61)
-                    GetMenuFile().Checked = True
+                    GetMenuMode0().Checked = True
                     MsgBox(UiText.Lines(64), MsgBoxStyle.Exclamation, Application.ProductName)
                     GetComboFormat().SelectedIndex = 0
                 Else
                     GetButtonConvert().Text = UiText.Lines(57)
-                    GetMenuOpen().Checked = True
+                    GetMenuMode1().Checked = True
 
                 End If
             Case 2
                 GetButtonConvert().Text = UiText.Lines(59)
-                GetMenuSaveAs().Checked = True
+                GetMenuMode2().Checked = True
             Case 3
                 GetButtonConvert().Text = UiText.Lines(58)
                 GetMenuMode3().Checked = True
@@ -491,9 +491,8 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnComputeChecksumClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        Dim drop As Long
-        drop = IniFile.RunShellCommand(AppSettings.SettingsFolder, AppSettings.SettingsFolder, "")
+    Private Sub OnOpenOutputFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        IniFile.RunShellCommand(AppSettings.SettingsFolder, AppSettings.SettingsFolder, "")
     End Sub
 
 #End Region
@@ -524,20 +523,20 @@ Partial Public Class MainForm
 #Region "other"
 
     Private Sub StopPlayback(ByVal e As System.Object, ByVal s As System.EventArgs)
-        StopPlayAll1()
+        StopPlayAll()
     End Sub
     Private Sub OnStopClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        ' GetButtonAddFiles is enabled only in mode 1, so Stop acts only during playback.
-        If GetButtonAddFiles().Enabled = False Then Exit Sub
+        ' GetStopButton is enabled only in mode 1, so Stop acts only during playback.
+        If GetStopButton().Enabled = False Then Exit Sub
         StopPlayback(e, s)
     End Sub
     Private Sub OnPlayAltClick(ByVal e As System.Object, ByVal s As System.EventArgs)
         If AddButton().Enabled = False Then Exit Sub
         PlaySelectedFile(e, s)
     End Sub
-    Private Sub OnResetAllClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        ' Clear is enabled in modes 1 and 2, and this path stops everything.
-        If GetButtonClear().Enabled = False Then Exit Sub
+    Private Sub OnStopAllButtonClick(ByVal e As System.Object, ByVal s As System.EventArgs)
+        ' Stop all is enabled in modes 1 and 2, and this path stops everything.
+        If GetStopAllButton().Enabled = False Then Exit Sub
         OnStopAllClick(e, s)
     End Sub
     Private Sub OnSetStartClick(ByVal e As System.Object, ByVal s As System.EventArgs)
@@ -586,8 +585,8 @@ Partial Public Class MainForm
     End Sub
     Private Sub OnNoOpClick(ByVal e As System.Object, ByVal s As System.EventArgs)
     End Sub
-    Private Sub OnStartConversionClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        GetProgressTimer().Enabled = False
+    Private Sub OnNextConversionTick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        GetNextConversionTimer().Enabled = False
         StartBatchConversion()
     End Sub
 
@@ -603,18 +602,18 @@ Partial Public Class MainForm
         StopAllAndReset()
 
         _cancelRequested = False
-        _isLoading = True
+        _isSingleConversion = True
         ' The selected row index doubles as the FileList index of the file being converted.
         _currentIndex = GetFileListView().SelectedItems.Item(0).Index
         Dim mSoundFile As soundfiles = AppSettings.FileList(GetFileListView().SelectedItems.Item(0).Index)
 
 
         Dim mBitChoice As Integer
-        If GetMenuSaveAs().Checked Then mBitChoice = 2
-        If GetMenuFile().Checked Then mBitChoice = 0
+        If GetMenuMode2().Checked Then mBitChoice = 2
+        If GetMenuMode0().Checked Then mBitChoice = 0
         If GetMenuMode3().Checked Then mBitChoice = 3
         If GetMenuMode4().Checked Then mBitChoice = 4
-        If GetMenuOpen().Checked Then mBitChoice = 1
+        If GetMenuMode1().Checked Then mBitChoice = 1
         If GetMenuMode5().Checked Then mBitChoice = 5
         disableDuringConversion(False)
         mSoundFile.mCONVERTING = True
@@ -651,12 +650,12 @@ Partial Public Class MainForm
         AppSettings.MaxRetries = 5
         GetComboFormat().SelectedIndex = AppSettings.MaxRetries
 
-        GetMenuOpen().Checked = False
+        GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
-        GetMenuSaveAs().Checked = False
+        GetMenuMode2().Checked = False
         GetMenuMode4().Checked = False
         GetMenuMode5().Checked = True
-        GetMenuFile().Checked = False
+        GetMenuMode0().Checked = False
 
         GetButtonConvert().Text = UiText.Lines(124)
     End Sub

@@ -4,18 +4,18 @@ Partial Class MainForm
     Friend WithEvents StatusBar As StatusStrip
     Friend WithEvents StatusLabel As ToolStripStatusLabel
     Friend WithEvents ProgressLabel As ToolStripStatusLabel
-    Friend WithEvents TimeLabel As ToolStripStatusLabel
-    Friend WithEvents TrayMenu As ContextMenuStrip
+    Friend WithEvents SelectedFileLabel As ToolStripStatusLabel
+    Friend WithEvents FileListMenu As ContextMenuStrip
     Friend WithEvents OpenMenuItem As ToolStripMenuItem
     Friend WithEvents MainSplitter As SplitContainer
     Friend WithEvents SettingsMenuItem As ToolStripMenuItem
-    Friend WithEvents ListMenu As ContextMenuStrip
+    Friend WithEvents CoverMenu As ContextMenuStrip
     Friend WithEvents RecentMenuItem As ToolStripMenuItem
     Friend WithEvents FirstSeparator As ToolStripSeparator
-    Friend WithEvents ConvertMenuItem As ToolStripMenuItem
-    Friend WithEvents RemoveMenuItem As ToolStripMenuItem
+    Friend WithEvents AddImageMenuItem As ToolStripMenuItem
+    Friend WithEvents ChangeImageMenuItem As ToolStripMenuItem
     Friend WithEvents SecondSeparator As ToolStripSeparator
-    Friend WithEvents ClearMenuItem As ToolStripMenuItem
+    Friend WithEvents AdvancedEditsMenuItem As ToolStripMenuItem
     Friend WithEvents FolderDialog As FolderBrowserDialog
     Friend WithEvents OpenDialog As OpenFileDialog
     Friend WithEvents MainLayout As TableLayoutPanel
@@ -36,7 +36,7 @@ Partial Class MainForm
     Friend WithEvents ThirdSeparator As ToolStripSeparator
     Friend WithEvents ConvertButton As ToolStripButton
     Friend WithEvents FourthSeparator As ToolStripSeparator
-    Friend WithEvents CancelButton As ToolStripButton
+    Friend WithEvents ConvertSelectedButton As ToolStripButton
     Friend WithEvents FifthSeparator As ToolStripSeparator
     Friend WithEvents ExitButton As ToolStripButton
     Friend WithEvents ButtonStrip As ToolStrip
@@ -66,16 +66,16 @@ Partial Class MainForm
     Friend WithEvents ButtonOptions As ToolStripButton
     Friend WithEvents ButtonRemove As ToolStripButton
     Friend WithEvents ButtonStop As ToolStripButton
-    Friend WithEvents ColumnDuration As ColumnHeader
     Friend WithEvents ColumnFormat As ColumnHeader
+    Friend WithEvents ColumnBitrate As ColumnHeader
     Friend WithEvents ColumnName As ColumnHeader
+    Friend WithEvents ColumnDuration As ColumnHeader
     Friend WithEvents ColumnSize As ColumnHeader
-    Friend WithEvents ColumnStatus As ColumnHeader
     Friend WithEvents ComboFormat As ToolStripComboBox
     Friend WithEvents EditOptionsMenuItem As ToolStripMenuItem
     Friend WithEvents FileList As xListView.listViewx
     Friend WithEvents ImageListIcons As ImageList
-    Friend WithEvents LabelFileCount As ToolStripLabel
+    Friend WithEvents IdleImageLabel As ToolStripLabel
     Friend WithEvents LabelProgress As ToolStripLabel
     Friend WithEvents MenuClearRecent As ToolStripMenuItem
     Friend WithEvents MenuContents As ToolStripMenuItem
@@ -95,7 +95,7 @@ Partial Class MainForm
     Friend WithEvents MenuUpdate As ToolStripMenuItem
     Friend WithEvents MenuWebsite As ToolStripMenuItem
     Friend WithEvents MoveUpButton As ToolStripButton
-    Friend WithEvents ProgressTimer As System.Windows.Forms.Timer
+    Friend WithEvents NextConversionTimer As System.Windows.Forms.Timer
     Friend WithEvents SeparatorDonate As ToolStripSeparator
     Friend WithEvents SeparatorFile As ToolStripSeparator
     Friend WithEvents SeparatorLanguage As ToolStripSeparator

@@ -11,18 +11,18 @@ Partial Class MainForm
         Me.StatusBar = New System.Windows.Forms.StatusStrip
         Me.StatusLabel = New System.Windows.Forms.ToolStripStatusLabel
         Me.ProgressLabel = New System.Windows.Forms.ToolStripStatusLabel
-        Me.TimeLabel = New System.Windows.Forms.ToolStripStatusLabel
-        Me.TrayMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
+        Me.SelectedFileLabel = New System.Windows.Forms.ToolStripStatusLabel
+        Me.FileListMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
         Me.SettingsMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.OpenMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuClearRecent = New System.Windows.Forms.ToolStripMenuItem
         Me.MainSplitter = New System.Windows.Forms.SplitContainer
         Me.FileList = New xListView.listViewx
         Me.ColumnName = New System.Windows.Forms.ColumnHeader
-        Me.ColumnSize = New System.Windows.Forms.ColumnHeader
-        Me.ColumnFormat = New System.Windows.Forms.ColumnHeader
         Me.ColumnDuration = New System.Windows.Forms.ColumnHeader
-        Me.ColumnStatus = New System.Windows.Forms.ColumnHeader
+        Me.ColumnBitrate = New System.Windows.Forms.ColumnHeader
+        Me.ColumnFormat = New System.Windows.Forms.ColumnHeader
+        Me.ColumnSize = New System.Windows.Forms.ColumnHeader
         Me.MainLayout = New System.Windows.Forms.TableLayoutPanel
         Me.ContentPanel = New System.Windows.Forms.Panel
         Me.ScrollBar = New System.Windows.Forms.HScrollBar
@@ -41,15 +41,15 @@ Partial Class MainForm
         Me.ImportSeparator = New System.Windows.Forms.ToolStripSeparator
         Me.InfoLabel = New System.Windows.Forms.ToolStripLabel
         Me.LabelProgress = New System.Windows.Forms.ToolStripLabel
-        Me.LabelFileCount = New System.Windows.Forms.ToolStripLabel
+        Me.IdleImageLabel = New System.Windows.Forms.ToolStripLabel
         Me.ComboFormat = New System.Windows.Forms.ToolStripComboBox
-        Me.ListMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
+        Me.CoverMenu = New System.Windows.Forms.ContextMenuStrip(Me._components)
         Me.RecentMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.FirstSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.ConvertMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.RemoveMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.AddImageMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.ChangeImageMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.SecondSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.ClearMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.AdvancedEditsMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.FolderDialog = New System.Windows.Forms.FolderBrowserDialog
         Me.OpenDialog = New System.Windows.Forms.OpenFileDialog
         Me.ButtonStrip = New System.Windows.Forms.ToolStrip
@@ -68,10 +68,10 @@ Partial Class MainForm
         Me.MoveUpButton = New System.Windows.Forms.ToolStripButton
         Me.ButtonCancel = New System.Windows.Forms.ToolStripButton
         Me.FourthSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.CancelButton = New System.Windows.Forms.ToolStripButton
+        Me.ConvertSelectedButton = New System.Windows.Forms.ToolStripButton
         Me.FifthSeparator = New System.Windows.Forms.ToolStripSeparator
         Me.ExitButton = New System.Windows.Forms.ToolStripButton
-        Me.ProgressTimer = New System.Windows.Forms.Timer(Me._components)
+        Me.NextConversionTimer = New System.Windows.Forms.Timer(Me._components)
         Me.ImageListIcons = New System.Windows.Forms.ImageList(Me._components)
         Me.MainMenu = New System.Windows.Forms.MenuStrip
         Me.FileMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -103,19 +103,19 @@ Partial Class MainForm
         Me.ExportItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ImportItem = New System.Windows.Forms.ToolStripMenuItem
         Me.StatusBar.SuspendLayout()
-        Me.TrayMenu.SuspendLayout()
+        Me.FileListMenu.SuspendLayout()
         Me.MainSplitter.Panel1.SuspendLayout()
         Me.MainSplitter.Panel2.SuspendLayout()
         Me.MainSplitter.SuspendLayout()
         Me.MainLayout.SuspendLayout()
         Me.ContentPanel.SuspendLayout()
         Me.MainToolStrip.SuspendLayout()
-        Me.ListMenu.SuspendLayout()
+        Me.CoverMenu.SuspendLayout()
         Me.ButtonStrip.SuspendLayout()
         Me.MainMenu.SuspendLayout()
         Me.SuspendLayout()
         'StatusBar
-        Me.StatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusLabel, Me.ProgressLabel, Me.TimeLabel})
+        Me.StatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusLabel, Me.ProgressLabel, Me.SelectedFileLabel})
         Me.StatusBar.Location = New System.Drawing.Point(0, 386)
         Me.StatusBar.Name = "StatusStrip1"
         Me.StatusBar.Size = New System.Drawing.Size(631, 22)
@@ -129,15 +129,15 @@ Partial Class MainForm
         Me.ProgressLabel.Name = "ToolStripStatusLabel2"
         Me.ProgressLabel.Size = New System.Drawing.Size(10, 17)
         Me.ProgressLabel.Text = " "
-        'TimeLabel
-        Me.TimeLabel.Name = "lblcurrentwins"
-        Me.TimeLabel.Size = New System.Drawing.Size(332, 17)
-        Me.TimeLabel.Spring = True
-        Me.TimeLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
-        'TrayMenu
-        Me.TrayMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SettingsMenuItem, Me.OpenMenuItem, Me.MenuClearRecent})
-        Me.TrayMenu.Name = "ContextMenuStrip2"
-        Me.TrayMenu.Size = New System.Drawing.Size(202, 70)
+        'SelectedFileLabel
+        Me.SelectedFileLabel.Name = "lblcurrentwins"
+        Me.SelectedFileLabel.Size = New System.Drawing.Size(332, 17)
+        Me.SelectedFileLabel.Spring = True
+        Me.SelectedFileLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        'FileListMenu
+        Me.FileListMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SettingsMenuItem, Me.OpenMenuItem, Me.MenuClearRecent})
+        Me.FileListMenu.Name = "ContextMenuStrip2"
+        Me.FileListMenu.Size = New System.Drawing.Size(202, 70)
         'SettingsMenuItem
         Me.SettingsMenuItem.Image = CType(resources.GetObject("timeelap.Image"), System.Drawing.Image)
         Me.SettingsMenuItem.Name = "timeelap"
@@ -170,8 +170,8 @@ Partial Class MainForm
         'FileList
         Me.FileList.AllowDrop = True
         Me.FileList.CheckBoxes = True
-        Me.FileList.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnName, Me.ColumnSize, Me.ColumnFormat, Me.ColumnDuration, Me.ColumnStatus})
-        Me.FileList.ContextMenuStrip = Me.TrayMenu
+        Me.FileList.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnName, Me.ColumnDuration, Me.ColumnBitrate, Me.ColumnFormat, Me.ColumnSize})
+        Me.FileList.ContextMenuStrip = Me.FileListMenu
         Me.FileList.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FileList.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.FileList.FullRowSelect = True
@@ -188,17 +188,17 @@ Partial Class MainForm
         'ColumnName
         Me.ColumnName.Text = "Title"
         Me.ColumnName.Width = 221
-        'ColumnSize
-        Me.ColumnSize.Text = "Duration"
-        Me.ColumnSize.Width = 58
-        'ColumnFormat
-        Me.ColumnFormat.Text = "Bitrate"
         'ColumnDuration
-        Me.ColumnDuration.Text = "Format"
-        Me.ColumnDuration.Width = 163
-        'ColumnStatus
-        Me.ColumnStatus.Text = "Size"
-        Me.ColumnStatus.Width = 98
+        Me.ColumnDuration.Text = "Duration"
+        Me.ColumnDuration.Width = 58
+        'ColumnBitrate
+        Me.ColumnBitrate.Text = "Bitrate"
+        'ColumnFormat
+        Me.ColumnFormat.Text = "Format"
+        Me.ColumnFormat.Width = 163
+        'ColumnSize
+        Me.ColumnSize.Text = "Size"
+        Me.ColumnSize.Width = 98
         'MainLayout
         Me.MainLayout.ColumnCount = 1
         Me.MainLayout.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
@@ -234,7 +234,7 @@ Partial Class MainForm
         Me.ScrollBar.SmallChange = 100
         Me.ScrollBar.TabIndex = 0
         'MainToolStrip
-        Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PlayButton, Me.StopButton, Me.DeleteButton, Me.ButtonRemove, Me.ToolbarSeparator, Me.ButtonBrowse, Me.ButtonOptions, Me.SeparatorOptions, Me.AddButton, Me.ButtonAddFiles, Me.ButtonClear, Me.ImportSeparator, Me.InfoLabel, Me.LabelProgress, Me.LabelFileCount, Me.ComboFormat})
+        Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PlayButton, Me.StopButton, Me.DeleteButton, Me.ButtonRemove, Me.ToolbarSeparator, Me.ButtonBrowse, Me.ButtonOptions, Me.SeparatorOptions, Me.AddButton, Me.ButtonAddFiles, Me.ButtonClear, Me.ImportSeparator, Me.InfoLabel, Me.LabelProgress, Me.IdleImageLabel, Me.ComboFormat})
         Me.MainToolStrip.Location = New System.Drawing.Point(0, 0)
         Me.MainToolStrip.Name = "ToolStrip1"
         Me.MainToolStrip.Size = New System.Drawing.Size(631, 23)
@@ -324,12 +324,12 @@ Partial Class MainForm
         Me.LabelProgress.Name = "ToolStripLabel2"
         Me.LabelProgress.Size = New System.Drawing.Size(16, 20)
         Me.LabelProgress.Visible = False
-        'LabelFileCount
-        Me.LabelFileCount.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
-        Me.LabelFileCount.Image = CType(resources.GetObject("ToolStripLabel4.Image"), System.Drawing.Image)
-        Me.LabelFileCount.Name = "ToolStripLabel4"
-        Me.LabelFileCount.Size = New System.Drawing.Size(16, 20)
-        Me.LabelFileCount.Visible = False
+        'IdleImageLabel
+        Me.IdleImageLabel.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
+        Me.IdleImageLabel.Image = CType(resources.GetObject("ToolStripLabel4.Image"), System.Drawing.Image)
+        Me.IdleImageLabel.Name = "ToolStripLabel4"
+        Me.IdleImageLabel.Size = New System.Drawing.Size(16, 20)
+        Me.IdleImageLabel.Visible = False
         'ComboFormat
         Me.ComboFormat.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.ComboFormat.Items.AddRange(New Object() {"Gray scale", "Ambercolor", "Blue scale", "Purple scale", "Fliped cover", "Remove cover"})
@@ -337,10 +337,10 @@ Partial Class MainForm
         Me.ComboFormat.Name = "cmbdirs"
         Me.ComboFormat.Padding = New System.Windows.Forms.Padding(0, 1, 0, 1)
         Me.ComboFormat.Size = New System.Drawing.Size(75, 20)
-        'ListMenu
-        Me.ListMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RecentMenuItem, Me.FirstSeparator, Me.ConvertMenuItem, Me.RemoveMenuItem, Me.SecondSeparator, Me.ClearMenuItem})
-        Me.ListMenu.Name = "ContextMenuForCover"
-        Me.ListMenu.Size = New System.Drawing.Size(181, 104)
+        'CoverMenu
+        Me.CoverMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RecentMenuItem, Me.FirstSeparator, Me.AddImageMenuItem, Me.ChangeImageMenuItem, Me.SecondSeparator, Me.AdvancedEditsMenuItem})
+        Me.CoverMenu.Name = "ContextMenuForCover"
+        Me.CoverMenu.Size = New System.Drawing.Size(181, 104)
         'RecentMenuItem
         Me.RecentMenuItem.Name = "ToolStripMenuItem3"
         Me.RecentMenuItem.Size = New System.Drawing.Size(180, 22)
@@ -348,31 +348,31 @@ Partial Class MainForm
         'FirstSeparator
         Me.FirstSeparator.Name = "ToolStripSeparator4"
         Me.FirstSeparator.Size = New System.Drawing.Size(177, 6)
-        'ConvertMenuItem
-        Me.ConvertMenuItem.Image = CType(resources.GetObject("ToolStripMenuItem5.Image"), System.Drawing.Image)
-        Me.ConvertMenuItem.Name = "ToolStripMenuItem5"
-        Me.ConvertMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F10
-        Me.ConvertMenuItem.Size = New System.Drawing.Size(180, 22)
-        Me.ConvertMenuItem.Text = "Add image"
-        'RemoveMenuItem
-        Me.RemoveMenuItem.Image = CType(resources.GetObject("ToolStripMenuItem4.Image"), System.Drawing.Image)
-        Me.RemoveMenuItem.Name = "ToolStripMenuItem4"
-        Me.RemoveMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F11
-        Me.RemoveMenuItem.Size = New System.Drawing.Size(180, 22)
-        Me.RemoveMenuItem.Text = "Change image"
+        'AddImageMenuItem
+        Me.AddImageMenuItem.Image = CType(resources.GetObject("ToolStripMenuItem5.Image"), System.Drawing.Image)
+        Me.AddImageMenuItem.Name = "ToolStripMenuItem5"
+        Me.AddImageMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F10
+        Me.AddImageMenuItem.Size = New System.Drawing.Size(180, 22)
+        Me.AddImageMenuItem.Text = "Add image"
+        'ChangeImageMenuItem
+        Me.ChangeImageMenuItem.Image = CType(resources.GetObject("ToolStripMenuItem4.Image"), System.Drawing.Image)
+        Me.ChangeImageMenuItem.Name = "ToolStripMenuItem4"
+        Me.ChangeImageMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F11
+        Me.ChangeImageMenuItem.Size = New System.Drawing.Size(180, 22)
+        Me.ChangeImageMenuItem.Text = "Change image"
         'SecondSeparator
         Me.SecondSeparator.Name = "ToolStripSeparator5"
         Me.SecondSeparator.Size = New System.Drawing.Size(177, 6)
-        'ClearMenuItem
-        Me.ClearMenuItem.Name = "ToolStripMenuItem6"
-        Me.ClearMenuItem.Size = New System.Drawing.Size(180, 22)
-        Me.ClearMenuItem.Text = "Advanced edits"
+        'AdvancedEditsMenuItem
+        Me.AdvancedEditsMenuItem.Name = "ToolStripMenuItem6"
+        Me.AdvancedEditsMenuItem.Size = New System.Drawing.Size(180, 22)
+        Me.AdvancedEditsMenuItem.Text = "Advanced edits"
         'OpenDialog
         Me.OpenDialog.FileName = "OpenFileDialog1"
         'ButtonStrip
         Me.ButtonStrip.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.ButtonStrip.ImageScalingSize = New System.Drawing.Size(32, 32)
-        Me.ButtonStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.BrowseButton, Me.ButtonConvert, Me.ButtonStop, Me.ConvertButton, Me.ThirdSeparator, Me.MoveUpButton, Me.ButtonCancel, Me.FourthSeparator, Me.CancelButton, Me.FifthSeparator, Me.ExitButton})
+        Me.ButtonStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.BrowseButton, Me.ButtonConvert, Me.ButtonStop, Me.ConvertButton, Me.ThirdSeparator, Me.MoveUpButton, Me.ButtonCancel, Me.FourthSeparator, Me.ConvertSelectedButton, Me.FifthSeparator, Me.ExitButton})
         Me.ButtonStrip.Location = New System.Drawing.Point(0, 24)
         Me.ButtonStrip.Name = "ToolStrip2"
         Me.ButtonStrip.Size = New System.Drawing.Size(631, 54)
@@ -460,16 +460,16 @@ Partial Class MainForm
         'FourthSeparator
         Me.FourthSeparator.Name = "ToolStripButton8"
         Me.FourthSeparator.Size = New System.Drawing.Size(6, 54)
-        'CancelButton
-        Me.CancelButton.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.CancelButton.Image = CType(resources.GetObject("ToolStripButton9.Image"), System.Drawing.Image)
-        Me.CancelButton.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
-        Me.CancelButton.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.CancelButton.Name = "ToolStripButton9"
-        Me.CancelButton.Size = New System.Drawing.Size(86, 51)
-        Me.CancelButton.Text = "Remove"
-        Me.CancelButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
-        Me.CancelButton.ToolTipText = "Remove selected files"
+        'ConvertSelectedButton
+        Me.ConvertSelectedButton.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.ConvertSelectedButton.Image = CType(resources.GetObject("ToolStripButton9.Image"), System.Drawing.Image)
+        Me.ConvertSelectedButton.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.ConvertSelectedButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.ConvertSelectedButton.Name = "ToolStripButton9"
+        Me.ConvertSelectedButton.Size = New System.Drawing.Size(86, 51)
+        Me.ConvertSelectedButton.Text = "Remove"
+        Me.ConvertSelectedButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        Me.ConvertSelectedButton.ToolTipText = "Remove selected files"
         'FifthSeparator
         Me.FifthSeparator.Name = "ToolStripButton10"
         Me.FifthSeparator.Size = New System.Drawing.Size(6, 54)
@@ -648,7 +648,7 @@ Partial Class MainForm
         Me.Text = "Convert audio Free M4A files"
         Me.StatusBar.ResumeLayout(False)
         Me.StatusBar.PerformLayout()
-        Me.TrayMenu.ResumeLayout(False)
+        Me.FileListMenu.ResumeLayout(False)
         Me.MainSplitter.Panel1.ResumeLayout(False)
         Me.MainSplitter.Panel2.ResumeLayout(False)
         Me.MainSplitter.ResumeLayout(False)
@@ -657,7 +657,7 @@ Partial Class MainForm
         Me.ContentPanel.ResumeLayout(False)
         Me.MainToolStrip.ResumeLayout(False)
         Me.MainToolStrip.PerformLayout()
-        Me.ListMenu.ResumeLayout(False)
+        Me.CoverMenu.ResumeLayout(False)
         Me.ButtonStrip.ResumeLayout(False)
         Me.ButtonStrip.PerformLayout()
         Me.MainMenu.ResumeLayout(False)

@@ -13,18 +13,18 @@ Partial Public Class MainForm
             ' may only be touched there. Invoke waits for it to finish.
             Me.Invoke(New BoolHandler(AddressOf disableDuringConversion), New Object() {value})
         Else
-            ' True means a conversion has ended. Unless loading or a cancel was asked for, the
+            ' True means a conversion has ended. Unless a single file or a cancel was asked for, the
             ' finished file is unchecked and the timer starts the next checked file.
-            If Not _isLoading AndAlso (value And Not _cancelRequested) Then
+            If Not _isSingleConversion AndAlso (value And Not _cancelRequested) Then
                 ' Unchecking the finished item stops the scan below from picking it again.
                 ' _currentIndex must be a valid index into FileList.Items here.
                 FileList.Items(_currentIndex).Checked = False
                 For e = 0 To FileList.Items.Count - 1
                     If FileList.Items(e).Checked Then
-                        ProgressTimer.Enabled = True
+                        NextConversionTimer.Enabled = True
                         ' Returning here keeps the controls locked while the next conversion is
                         ' pending. They come back only once no checked file is left, on cancel, or
-                        ' while loading.
+                        ' after a single file.
                         Return
                     End If
                 Next
@@ -71,7 +71,7 @@ Partial Public Class MainForm
         AddHandler ButtonOptions.Click, AddressOf OnSetEndClick
         AddHandler AddButton.Click, AddressOf OnPlayClick
         AddHandler ButtonAddFiles.Click, AddressOf OnStopClick
-        AddHandler ButtonClear.Click, AddressOf OnResetAllClick
+        AddHandler ButtonClear.Click, AddressOf OnStopAllButtonClick
         AddHandler ComboFormat.SelectedIndexChanged, AddressOf OnModeSelectionChanged
         AddHandler BrowseButton.Click, AddressOf OnAddFilesClick
         AddHandler ButtonConvert.ButtonClick, AddressOf OnConvertClick
@@ -84,13 +84,13 @@ Partial Public Class MainForm
         AddHandler ConvertButton.Click, AddressOf OnResetClick
         AddHandler MoveUpButton.Click, AddressOf ShowOptionsDialog
         AddHandler ButtonCancel.Click, AddressOf OnCancelClick
-        AddHandler CancelButton.Click, AddressOf ConvertSelectedFile
+        AddHandler ConvertSelectedButton.Click, AddressOf ConvertSelectedFile
         AddHandler ExitButton.Click, AddressOf OnExitClick
-        AddHandler ProgressTimer.Tick, AddressOf OnStartConversionClick
+        AddHandler NextConversionTimer.Tick, AddressOf OnNextConversionTick
         AddHandler EditMenuItem.Click, AddressOf OnAddFilesClick
         AddHandler ViewMenuItem.Click, AddressOf OnCancelClick
         AddHandler MenuLicense.Click, AddressOf ConvertSelectedFile
-        AddHandler HelpMenuItem.Click, AddressOf OnComputeChecksumClick
+        AddHandler HelpMenuItem.Click, AddressOf OnOpenOutputFolderClick
         AddHandler AboutItem.Click, AddressOf OnExitClick
         AddHandler LicenseItem.Click, AddressOf ShowOptionsDialog
         AddHandler MenuRecent.Click, AddressOf OnEditTagClick
@@ -105,11 +105,11 @@ Partial Public Class MainForm
         AddHandler ExportItem.Click, AddressOf OnNoOpClick
         AddHandler ImportItem.Click, AddressOf OnAboutClick
         AddHandler SettingsMenuItem.Click, AddressOf ConvertSelectedFile
-        AddHandler OpenMenuItem.Click, AddressOf OnComputeChecksumClick
+        AddHandler OpenMenuItem.Click, AddressOf OnOpenOutputFolderClick
         AddHandler MenuClearRecent.Click, AddressOf OnEditTagClick
         MoveUpButton.Text = UiText.Lines(35)
         ButtonCancel.Text = UiText.Lines(14)
-        CancelButton.Text = UiText.Lines(11)
+        ConvertSelectedButton.Text = UiText.Lines(11)
         ExitButton.Text = UiText.Lines(13)
         Dim formatLines() As Integer = {31, 32, 33, 34, 16, 36}
         For i As Integer = 0 To 5
@@ -200,7 +200,7 @@ Partial Public Class MainForm
         Next
     End Sub
 
-    Private Sub StopPlayAll1()
+    Private Sub StopPlayAll()
         For Each sf As soundfiles In AppSettings.FileList
             sf.sTopGoStart()
         Next
@@ -245,13 +245,13 @@ Partial Public Class MainForm
     Private Function GetComboFormat() As ToolStripComboBox
         Return ComboFormat
     End Function
-    Private Function GetMenuFile() As ToolStripMenuItem
+    Private Function GetMenuMode0() As ToolStripMenuItem
         Return MenuFile
     End Function
-    Private Function GetMenuOpen() As ToolStripMenuItem
+    Private Function GetMenuMode1() As ToolStripMenuItem
         Return MenuOpen
     End Function
-    Private Function GetMenuSaveAs() As ToolStripMenuItem
+    Private Function GetMenuMode2() As ToolStripMenuItem
         Return MenuSaveAs
     End Function
     Private Function GetMenuMode3() As ToolStripMenuItem
@@ -263,31 +263,31 @@ Partial Public Class MainForm
     Private Function GetMenuMode5() As ToolStripMenuItem
         Return MenuFormat5
     End Function
-    Private Function GetProgressTimer() As System.Windows.Forms.Timer
-        Return ProgressTimer
+    Private Function GetNextConversionTimer() As System.Windows.Forms.Timer
+        Return NextConversionTimer
     End Function
     Private Function GetVisualizer() As PictureBox
         Return Visualizer
     End Function
-    Private Function GetLabelFileCount() As ToolStripLabel
-        Return LabelFileCount
+    Private Function GetIdleImageLabel() As ToolStripLabel
+        Return IdleImageLabel
     End Function
-    Private Function GetButtonAddFiles() As ToolStripButton
+    Private Function GetStopButton() As ToolStripButton
         Return ButtonAddFiles
     End Function
-    Private Function GetButtonClear() As ToolStripButton
+    Private Function GetStopAllButton() As ToolStripButton
         Return ButtonClear
     End Function
-    Private Function GetButtonBrowse() As ToolStripButton
+    Private Function GetSetStartButton() As ToolStripButton
         Return ButtonBrowse
     End Function
-    Private Function GetButtonFirstSilence() As ToolStripButton
+    Private Function GetSetEndButton() As ToolStripButton
         Return ButtonOptions
     End Function
-    Private Function GetMenuContents() As ToolStripMenuItem
+    Private Function GetSetStartMenuItem() As ToolStripMenuItem
         Return MenuContents
     End Function
-    Private Function GetMenuSupport() As ToolStripMenuItem
+    Private Function GetSetEndMenuItem() As ToolStripMenuItem
         Return MenuSupport
     End Function
 End Class
