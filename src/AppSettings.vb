@@ -36,7 +36,7 @@ Module AppSettings
     ''' <value>
     ''' String
     ''' </value>
-    Public SettingsFolder As String
+    Public OutputFolder As String
 
     ''' <summary>
     ''' Every field of EncodeOptions, StreamOptions and OutputOptions except Index or Tag is Shared,
@@ -60,7 +60,7 @@ Module AppSettings
 
     Public FramesScanned As Long = 0
 
-    Public IsRunning As Boolean = False
+    Public EncoderFound As Boolean = False
 
     Public Mp3Configurator As DefaultMp3Configurator = New DefaultMp3Configurator
 
@@ -78,7 +78,7 @@ Module AppSettings
     ''' <summary>
     ''' Persisted under the ItemsProcessed key. A missing key loads as 0.
     ''' </summary>
-    Public MaxRetries As Integer = 0
+    Public ConversionMode As Integer = 0
 
     Public IsPaused As Boolean = False
 
@@ -413,11 +413,11 @@ NotFound:
         ' An empty key or a folder that no longer exists both fall back to the default output
         ' folder under Documents.
         If value.Length = 0 Then
-            SettingsFolder = GetDefaultOutputFolder()
+            OutputFolder = GetDefaultOutputFolder()
         ElseIf IniFile.DirectoryExists(value) Then
-            SettingsFolder = value
+            OutputFolder = value
         Else
-            SettingsFolder = GetDefaultOutputFolder()
+            OutputFolder = GetDefaultOutputFolder()
         End If
     End Sub
 
@@ -601,9 +601,9 @@ continue_running:
 
         '/// If Empty then Assign to 0
         If value = String.Empty Then
-            MaxRetries = 0
+            ConversionMode = 0
         Else
-            MaxRetries = Val(value)
+            ConversionMode = Val(value)
         End If
 
 
@@ -616,7 +616,7 @@ continue_running:
 
         ' Flags are written with the same two StringTable strings that LoadSettings compares
         ' against, so changing one side breaks the round trip.
-        IniFile.WriteIniString(StringTable.rt(-116423790), "OutputPath", SettingsFolder)
+        IniFile.WriteIniString(StringTable.rt(-116423790), "OutputPath", OutputFolder)
         If UseSourceFolder Then
             IniFile.WriteIniString(StringTable.rt(-116423790), "CreateMediaFolderPath", StringTable.rt(-116421541))
         Else
@@ -661,7 +661,7 @@ continue_running:
         IniFile.WriteIniString(StringTable.rt(-116414769), "iTunesBitrate", Trim(AppSettings.StreamOptions.Bitrate.ToString))
         IniFile.WriteIniString(StringTable.rt(-116414769), "iTunesChannels", Trim(AppSettings.StreamOptions.Channels.ToString))
         IniFile.WriteIniString(StringTable.rt(-116414769), "iTunesSampleRate", Trim(AppSettings.StreamOptions.SampleRate.ToString))
-        IniFile.WriteIniString(StringTable.rt(-116423790), "ItemsProcessed", Trim(MaxRetries.ToString))
+        IniFile.WriteIniString(StringTable.rt(-116423790), "ItemsProcessed", Trim(ConversionMode.ToString))
 
     End Sub
 
@@ -684,7 +684,7 @@ continue_running:
             Return folder
         Else
             ' The default folder (GetDefaultOutputFolder) has no trailing separator: a backslash is added then.
-            Dim folder As String = SettingsFolder
+            Dim folder As String = OutputFolder
             If Right(folder, 1) <> "/" Then AppendBackslash(folder)
             Return folder
         End If

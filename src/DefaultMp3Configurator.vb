@@ -16,7 +16,7 @@ Public NotInheritable Class DefaultMp3Configurator
 
     ''' <summary>
     ''' Does nothing when the file is missing. A sampleRate below zero after init counts as failure
-    ''' and clears LamePath and IsRunning.
+    ''' and clears LamePath and EncoderFound.
     ''' </summary>
     Public Sub CheckEncoder(ByVal filepath As String)
         If System.IO.File.Exists(filepath) Then
@@ -32,12 +32,12 @@ Public NotInheritable Class DefaultMp3Configurator
 
             If sampleRate > -1 Then
                 AppSettings.LamePath = filepath
-                AppSettings.IsRunning = True
+                AppSettings.EncoderFound = True
 
                 Call Me.initializationInvokeCallback?.Invoke()
             Else
                 AppSettings.LamePath = String.Empty
-                AppSettings.IsRunning = False
+                AppSettings.EncoderFound = False
 
                 Call Me.initializationErrorCallBack?.Invoke()
             End If
@@ -65,7 +65,7 @@ Public NotInheritable Class DefaultMp3Configurator
 
             If sampleRate > -1 Then
                 AppSettings.LamePath = filepath
-                AppSettings.IsRunning = True
+                AppSettings.EncoderFound = True
 
                 Call Me.initializationInvokeCallback?.Invoke()
 
@@ -82,13 +82,13 @@ Public NotInheritable Class DefaultMp3Configurator
                 ' "lame_enc.dll" is lowercase.
                 If fileobj.Name.ToLower = "lame_enc.dll" Then
                     AppSettings.LamePath = fileobj.FullName
-                    AppSettings.IsRunning = True
+                    AppSettings.EncoderFound = True
                 End If
             Next
 
             For Each dirobj As System.IO.DirectoryInfo In parentdir.GetDirectories
                 Call SearchFolderForLame(dirobj.FullName)
-                If AppSettings.IsRunning Then Exit For
+                If AppSettings.EncoderFound Then Exit For
             Next
         End If
 
@@ -131,7 +131,7 @@ Public NotInheritable Class DefaultMp3Configurator
     End Sub
 
     ''' <summary>
-    ''' Searches depth-first, with IsRunning doubling as the found flag. An exception in a folder
+    ''' Searches depth-first, setting EncoderFound once found. An exception in a folder
     ''' ends the search of that folder and its remaining subfolders.
     ''' </summary>
     Private Sub SearchFolderForLame(ByVal strPath As String)
@@ -140,17 +140,17 @@ Public NotInheritable Class DefaultMp3Configurator
             For Each fileobj As System.IO.FileInfo In foldObjParent.GetFiles
                 If fileobj.Name.ToLower = "lame_enc.dll" Then
                     AppSettings.LamePath = fileobj.FullName
-                    AppSettings.IsRunning = True
+                    AppSettings.EncoderFound = True
                 End If
             Next
 
-            If AppSettings.IsRunning Then Exit Sub
+            If AppSettings.EncoderFound Then Exit Sub
 
             For Each dirobj As System.IO.DirectoryInfo In foldObjParent.GetDirectories
                 Call SearchFolderForLame(dirobj.FullName)
             Next
 
-            If AppSettings.IsRunning Then Exit Sub
+            If AppSettings.EncoderFound Then Exit Sub
 
         Catch ex As Exception
 

@@ -269,12 +269,12 @@ Partial Public Class MainForm
 
 #Region "bit"
     Private Sub SelectMode1Click(ByVal e As System.Object, ByVal s As System.EventArgs)
-        AppSettings.MaxRetries = 1
+        AppSettings.ConversionMode = 1
         ' Set on the inner combo: Mono's ToolStripComboBox re-selects the item by its text after
         ' the handler reset it, which would ask twice. The handler refuses MP3 without an accepted
         ' encoder and falls back to mode 0.
-        GetComboFormat().ComboBox.SelectedIndex = AppSettings.MaxRetries
-        If AppSettings.MaxRetries <> 1 Then Exit Sub
+        GetComboFormat().ComboBox.SelectedIndex = AppSettings.ConversionMode
+        If AppSettings.ConversionMode <> 1 Then Exit Sub
 
         GetMenuMode1().Checked = True
         GetMenuMode3().Checked = False
@@ -286,8 +286,8 @@ Partial Public Class MainForm
         GetButtonConvert().Text = UiText.Lines(57)
     End Sub
     Private Sub SelectMode3Click(ByVal e As System.Object, ByVal s As System.EventArgs)
-        AppSettings.MaxRetries = 3
-        GetComboFormat().SelectedIndex = AppSettings.MaxRetries
+        AppSettings.ConversionMode = 3
+        GetComboFormat().SelectedIndex = AppSettings.ConversionMode
 
         GetMenuMode1().Checked = False
         GetMenuMode3().Checked = True
@@ -299,8 +299,8 @@ Partial Public Class MainForm
         GetButtonConvert().Text = UiText.Lines(58)
     End Sub
     Private Sub SelectMode2Click(ByVal e As System.Object, ByVal s As System.EventArgs)
-        AppSettings.MaxRetries = 2
-        GetComboFormat().SelectedIndex = AppSettings.MaxRetries
+        AppSettings.ConversionMode = 2
+        GetComboFormat().SelectedIndex = AppSettings.ConversionMode
 
         GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
@@ -312,8 +312,8 @@ Partial Public Class MainForm
         GetButtonConvert().Text = UiText.Lines(59)
     End Sub
     Private Sub SelectMode4Click(ByVal e As System.Object, ByVal s As System.EventArgs)
-        AppSettings.MaxRetries = 4
-        GetComboFormat().SelectedIndex = AppSettings.MaxRetries
+        AppSettings.ConversionMode = 4
+        GetComboFormat().SelectedIndex = AppSettings.ConversionMode
 
         GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
@@ -326,7 +326,7 @@ Partial Public Class MainForm
     End Sub
     Private Sub SelectMode0Click(ByVal e As System.Object, ByVal s As System.EventArgs)
         GetComboFormat().SelectedIndex = 0
-        AppSettings.MaxRetries = 0
+        AppSettings.ConversionMode = 0
         GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False
         GetMenuMode2().Checked = False
@@ -448,7 +448,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnModeSelectionChanged(ByVal e As System.Object, ByVal s As System.EventArgs)
-        AppSettings.MaxRetries = GetComboFormat().SelectedIndex
+        AppSettings.ConversionMode = GetComboFormat().SelectedIndex
         ' All mode items are cleared first so that exactly one ends up checked for indexes 0 to 5.
         GetMenuMode0().Checked = False
         GetMenuMode1().Checked = False
@@ -456,16 +456,16 @@ Partial Public Class MainForm
         GetMenuMode3().Checked = False
         GetMenuMode4().Checked = False
         GetMenuMode5().Checked = False
-        Select Case AppSettings.MaxRetries
+        Select Case AppSettings.ConversionMode
             Case 0
                 GetButtonConvert().Text = UiText.Lines(61)
                 GetMenuMode0().Checked = True
             Case 1
-                ' Mode 1 is only accepted while AppSettings.IsRunning is True. Otherwise
-                ' MaxRetries falls back to 0, the mode 0 item is checked, a warning is shown and the
+                ' Mode 1 is only accepted while AppSettings.EncoderFound is True. Otherwise
+                ' ConversionMode falls back to 0, the mode 0 item is checked, a warning is shown and the
                 ' combo goes back to index 0.
-                If AppSettings.MaxRetries = 1 And AppSettings.IsRunning = False Then
-                    AppSettings.MaxRetries = 0
+                If AppSettings.ConversionMode = 1 And AppSettings.EncoderFound = False Then
+                    AppSettings.ConversionMode = 0
                     GetButtonConvert().Text = UiText.Lines(61)
                     GetMenuMode0().Checked = True
                     MsgBox(UiText.Lines(64), MsgBoxStyle.Exclamation, Application.ProductName)
@@ -492,7 +492,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnOpenOutputFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        IniFile.RunShellCommand(AppSettings.SettingsFolder, AppSettings.SettingsFolder, "")
+        IniFile.RunShellCommand(AppSettings.OutputFolder, AppSettings.OutputFolder, "")
     End Sub
 
 #End Region
@@ -647,8 +647,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub SelectMode5Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        AppSettings.MaxRetries = 5
-        GetComboFormat().SelectedIndex = AppSettings.MaxRetries
+        AppSettings.ConversionMode = 5
+        GetComboFormat().SelectedIndex = AppSettings.ConversionMode
 
         GetMenuMode1().Checked = False
         GetMenuMode3().Checked = False

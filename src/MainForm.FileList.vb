@@ -117,7 +117,7 @@ Partial Public Class MainForm
         Next
         MenuOpen.Enabled = True
         ButtonCancel.Visible = False
-        ComboFormat.SelectedIndex = AppSettings.MaxRetries
+        ComboFormat.SelectedIndex = AppSettings.ConversionMode
     End Sub
 
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
@@ -221,7 +221,7 @@ Partial Public Class MainForm
     End Sub
 
     Public Sub trySetDefaultMp3()
-        If AppSettings.IsRunning Then SelectMode1Click(Me, EventArgs.Empty)
+        If AppSettings.EncoderFound Then SelectMode1Click(Me, EventArgs.Empty)
     End Sub
 
     Public ReadOnly Property myListBox() As ListView

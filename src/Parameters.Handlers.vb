@@ -58,7 +58,7 @@ Partial Public Class Parameters
             outputFolderTextBox.Enabled = True
             BrowseButton.Enabled = True
         End If
-        outputFolderTextBox.Text = AppSettings.SettingsFolder
+        outputFolderTextBox.Text = AppSettings.OutputFolder
         ' The stored value is used as a list position. It must lie between -1 and Items.Count - 1,
         ' or the assignment throws ArgumentOutOfRangeException.
         comboFlac.SelectedIndex = CInt(AppSettings.FlacQuality)
@@ -91,7 +91,7 @@ Partial Public Class Parameters
         chkWriteVbrHeader.Checked = AppSettings.OutputOptions.OutDelay <> 0
         ' The same range rule as the FLAC quality index applies here. OnOutputFormatChanged also passes
         ' this value on to MainForm.ComboFormat.
-        comboFormat.SelectedIndex = AppSettings.MaxRetries
+        comboFormat.SelectedIndex = AppSettings.ConversionMode
     End Sub
 
     Private Sub OnFlacQualityChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles comboFlac.SelectedIndexChanged
@@ -142,15 +142,15 @@ Partial Public Class Parameters
     End Sub
 
     ''' <summary>
-    ''' IsRunning is read after CheckEncoder runs on the output folder. When it is False, the user is
-    ''' warned and a path read from the INI file replaces the folder, which is then tried once more.
+    ''' EncoderFound is read after CheckEncoder runs on the encoder path. When it is False, the user is
+    ''' warned and a path read from the INI file replaces the path, which is then tried once more.
     ''' An empty INI value skips the retry. The form closes in every case, whatever the second
-    ''' attempt leaves in IsRunning.
+    ''' attempt leaves in EncoderFound.
     ''' </summary>
     Private Sub OnSaveAndClose(ByVal sender As Object, ByVal e As EventArgs) Handles StartButton.Click
         Dim configurator As New DefaultMp3Configurator
         configurator.CheckEncoder(lamePathTextBox.Text)
-        If Not AppSettings.IsRunning Then
+        If Not AppSettings.EncoderFound Then
             MsgBox(UiText.Lines(39), MsgBoxStyle.Exclamation, Application.ProductName)
             Dim strEncoderPath As String
             strEncoderPath = IniFile.ReadIniString(UiText.Lines(40), UiText.Lines(41))
@@ -269,8 +269,8 @@ Partial Public Class Parameters
     ''' controls.
     ''' </summary>
     Private Sub OnOutputFormatChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboFormat.SelectedIndexChanged
-        AppSettings.MaxRetries = comboFormat.SelectedIndex
-        My.Forms.MainForm.ComboFormat.SelectedIndex = AppSettings.MaxRetries
+        AppSettings.ConversionMode = comboFormat.SelectedIndex
+        My.Forms.MainForm.ComboFormat.SelectedIndex = AppSettings.ConversionMode
     End Sub
 
     ''' <summary>
@@ -281,9 +281,9 @@ Partial Public Class Parameters
         Try
             FolderDialog.ShowDialog()
             If FolderDialog.SelectedPath <> String.Empty Then
-                AppSettings.SettingsFolder = FolderDialog.SelectedPath
-                AppSettings.AppendBackslash(AppSettings.SettingsFolder)
-                outputFolderTextBox.Text = AppSettings.SettingsFolder
+                AppSettings.OutputFolder = FolderDialog.SelectedPath
+                AppSettings.AppendBackslash(AppSettings.OutputFolder)
+                outputFolderTextBox.Text = AppSettings.OutputFolder
             End If
         Catch ex As Exception
         End Try
@@ -301,16 +301,16 @@ Partial Public Class Parameters
     End Sub
 
     ''' <summary>
-    ''' These are the same steps as OnBrowseFolderClicked, and both handlers update SettingsFolder
+    ''' These are the same steps as OnBrowseFolderClicked, and both handlers update OutputFolder
     ''' and outputFolderTextBox.
     ''' </summary>
     Private Sub OnBrowseOutputFolderClicked(ByVal sender As Object, ByVal e As EventArgs) Handles ActionButton.Click
         Try
             FolderDialog.ShowDialog()
             If FolderDialog.SelectedPath <> String.Empty Then
-                AppSettings.SettingsFolder = FolderDialog.SelectedPath
-                AppSettings.AppendBackslash(AppSettings.SettingsFolder)
-                outputFolderTextBox.Text = AppSettings.SettingsFolder
+                AppSettings.OutputFolder = FolderDialog.SelectedPath
+                AppSettings.AppendBackslash(AppSettings.OutputFolder)
+                outputFolderTextBox.Text = AppSettings.OutputFolder
             End If
         Catch ex As Exception
         End Try

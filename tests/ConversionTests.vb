@@ -74,18 +74,18 @@ Public Class ConversionTests
             Dim captions() As Integer = {61, 57, 59, 58, 60, 124}
             For mode As Integer = 5 To 0 Step -1
                 items(mode).PerformClick()
-                Assert.Equal(mode, AppSettings.MaxRetries)
+                Assert.Equal(mode, AppSettings.ConversionMode)
                 Assert.Equal(mode, form.ComboFormat.SelectedIndex)
                 Assert.Equal(UiText.Lines(captions(mode)), form.ButtonConvert.Text)
                 Assert.Equal({mode}, Enumerable.Range(0, 6).Where(Function(i) items(i).Checked))
             Next
             form.ComboFormat.SelectedIndex = 2
             Assert.True(form.MenuSaveAs.Checked)
-            AppSettings.IsRunning = False
+            AppSettings.EncoderFound = False
             Using AnswerMessages()
                 form.MenuOpen.PerformClick()
             End Using
-            Assert.Equal(0, AppSettings.MaxRetries)
+            Assert.Equal(0, AppSettings.ConversionMode)
             Assert.Equal(0, form.ComboFormat.SelectedIndex)
             Assert.Equal(UiText.Lines(61), form.ButtonConvert.Text)
             Assert.Equal({0}, Enumerable.Range(0, 6).Where(Function(i) items(i).Checked))

@@ -25,7 +25,7 @@ Public Class OptionsTests
         Dim form As MainForm = OpenMainForm()
         Try
             AppSettings.LamePath = ""
-            AppSettings.IsRunning = False
+            AppSettings.EncoderFound = False
             AppSettings.UseSourceFolder = True
             Dim shown As String = Nothing
             WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.Parameters, Sub()
@@ -36,7 +36,7 @@ Public Class OptionsTests
                                                                                  End Sub)
             form.MoveUpButton.PerformClick()
             Assert.Equal("|True|False", shown)
-            Assert.True(AppSettings.IsRunning)
+            Assert.True(AppSettings.EncoderFound)
             Assert.Equal("/usr/bin/lame", AppSettings.LamePath)
             ' The dialog is opened again and shows the settings as they are now.
             AppSettings.LamePath = "/usr/bin/lame-other"
@@ -54,10 +54,10 @@ Public Class OptionsTests
         File.WriteAllText(textFile, "not an encoder")
         Dim configurator As New DefaultMp3Configurator
         configurator.CheckEncoder("/usr/bin/lame")
-        Assert.True(AppSettings.IsRunning)
+        Assert.True(AppSettings.EncoderFound)
         Assert.Equal("/usr/bin/lame", AppSettings.LamePath)
         configurator.CheckEncoder(textFile)
-        Assert.False(AppSettings.IsRunning)
+        Assert.False(AppSettings.EncoderFound)
         Assert.Equal("", AppSettings.LamePath)
     End Sub
 

@@ -20,21 +20,21 @@ Public Class StartTests
     <Fact>
     Public Sub SettingsWrittenBySaveSettingsAreReadBackByLoadSettings()
         PrepareSettings()
-        AppSettings.SettingsFolder = Work
+        AppSettings.OutputFolder = Work
         AppSettings.UseSourceFolder = False
         AppSettings.EncodeOptions.Bitrate = 160
         AppSettings.EncodeOptions.IsVbr = True
-        AppSettings.MaxRetries = 4
+        AppSettings.ConversionMode = 4
         AppSettings.SaveSettings()
-        AppSettings.SettingsFolder = ""
+        AppSettings.OutputFolder = ""
         AppSettings.EncodeOptions.Bitrate = 0
         AppSettings.EncodeOptions.IsVbr = False
-        AppSettings.MaxRetries = 0
+        AppSettings.ConversionMode = 0
         AppSettings.LoadSettings()
-        Assert.Equal(Work, AppSettings.SettingsFolder)
+        Assert.Equal(Work, AppSettings.OutputFolder)
         Assert.Equal(160, AppSettings.EncodeOptions.Bitrate)
         Assert.True(AppSettings.EncodeOptions.IsVbr)
-        Assert.Equal(4, AppSettings.MaxRetries)
+        Assert.Equal(4, AppSettings.ConversionMode)
     End Sub
 
     <Fact>
@@ -42,7 +42,7 @@ Public Class StartTests
         AppSettings.UseSourceFolder = True
         Assert.Equal(Work & "\", AppSettings.GetOutputFolder(Path.Combine(Work, "a.mp3")))
         AppSettings.UseSourceFolder = False
-        AppSettings.SettingsFolder = "/music/out/"
+        AppSettings.OutputFolder = "/music/out/"
         Assert.Equal("/music/out/", AppSettings.GetOutputFolder(Path.Combine(Work, "a.mp3")))
     End Sub
 End Class
