@@ -15,7 +15,7 @@ Partial Public Class MainForm
             ' value changes nothing.
             Select Case mode
                 Case 1 'play
-                    AddButton().Enabled = False
+                    PlayButton().Enabled = False
                     GetStopButton().Enabled = True
                     GetStopAllButton().Enabled = True
                     GetSetStartButton().Enabled = True
@@ -23,11 +23,11 @@ Partial Public Class MainForm
                     GetSetStartMenuItem().Enabled = True
                     GetSetEndMenuItem().Enabled = True
                 Case 2
-                    AddButton().Enabled = True
+                    PlayButton().Enabled = True
                     GetStopButton().Enabled = False
                     GetStopAllButton().Enabled = True
                 Case 3 'stop
-                    AddButton().Enabled = True
+                    PlayButton().Enabled = True
                     GetStopButton().Enabled = False
                     GetStopAllButton().Enabled = False
                     GetSetStartButton().Enabled = False
@@ -506,8 +506,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnPlayClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        ' AddButton is disabled only in mode 1, so Play is ignored while already playing.
-        If AddButton().Enabled = False Then Exit Sub
+        ' PlayButton is disabled only in mode 1, so Play is ignored while already playing.
+        If PlayButton().Enabled = False Then Exit Sub
         PlaySelectedFile(e, s)
     End Sub
     Private Sub PlaySelectedFile(ByVal e As System.Object, ByVal s As System.EventArgs)
@@ -531,7 +531,7 @@ Partial Public Class MainForm
         StopPlayback(e, s)
     End Sub
     Private Sub OnPlayAltClick(ByVal e As System.Object, ByVal s As System.EventArgs)
-        If AddButton().Enabled = False Then Exit Sub
+        If PlayButton().Enabled = False Then Exit Sub
         PlaySelectedFile(e, s)
     End Sub
     Private Sub OnStopAllButtonClick(ByVal e As System.Object, ByVal s As System.EventArgs)

@@ -22,11 +22,11 @@ Partial Class MainForm
     Friend WithEvents ContentPanel As Panel
     Friend WithEvents ScrollBar As HScrollBar
     Friend WithEvents MainToolStrip As ToolStrip
-    Friend WithEvents PlayButton As ToolStripButton
-    Friend WithEvents StopButton As ToolStripButton
+    Friend WithEvents ZoomMaxButton As ToolStripButton
+    Friend WithEvents CheckAllButton As ToolStripButton
     Friend WithEvents ToolbarSeparator As ToolStripSeparator
-    Friend WithEvents AddButton As ToolStripButton
-    Friend WithEvents DeleteButton As ToolStripButton
+    Friend WithEvents PlayButton As ToolStripButton
+    Friend WithEvents UncheckAllButton As ToolStripButton
     Friend WithEvents NameColumn As ColumnHeader
     Friend WithEvents SizeColumn As ColumnHeader
     Friend WithEvents DurationColumn As ColumnHeader
@@ -34,7 +34,7 @@ Partial Class MainForm
     Friend WithEvents PathColumn As ColumnHeader
     Friend WithEvents BrowseButton As ToolStripButton
     Friend WithEvents ThirdSeparator As ToolStripSeparator
-    Friend WithEvents ConvertButton As ToolStripButton
+    Friend WithEvents ClearListButton As ToolStripButton
     Friend WithEvents FourthSeparator As ToolStripSeparator
     Friend WithEvents ConvertSelectedButton As ToolStripButton
     Friend WithEvents FifthSeparator As ToolStripSeparator
@@ -47,7 +47,7 @@ Partial Class MainForm
     Friend WithEvents FileSeparator As ToolStripSeparator
     Friend WithEvents HelpMenuItem As ToolStripMenuItem
     Friend WithEvents HelpSeparator As ToolStripSeparator
-    Friend WithEvents AboutItem As ToolStripMenuItem
+    Friend WithEvents ExitMenuItem As ToolStripMenuItem
     Friend WithEvents UpdateItem As ToolStripMenuItem
     Friend WithEvents LicenseItem As ToolStripMenuItem
     Friend WithEvents LicenseSeparator As ToolStripSeparator
@@ -55,16 +55,16 @@ Partial Class MainForm
     Friend WithEvents OptionsItem As ToolStripMenuItem
     Friend WithEvents OptionsSeparator As ToolStripSeparator
     Friend WithEvents ExportItem As ToolStripMenuItem
-    Friend WithEvents ImportItem As ToolStripMenuItem
+    Friend WithEvents AboutMenuItem As ToolStripMenuItem
     Friend WithEvents ImportSeparator As ToolStripSeparator
     Friend WithEvents InfoLabel As ToolStripLabel
-    Friend WithEvents ButtonAddFiles As ToolStripButton
-    Friend WithEvents ButtonBrowse As ToolStripButton
+    Friend WithEvents StopButton As ToolStripButton
+    Friend WithEvents SetStartButton As ToolStripButton
     Friend WithEvents ButtonCancel As ToolStripButton
-    Friend WithEvents ButtonClear As ToolStripButton
+    Friend WithEvents StopAllButton As ToolStripButton
     Friend WithEvents ButtonConvert As ToolStripSplitButton
-    Friend WithEvents ButtonOptions As ToolStripButton
-    Friend WithEvents ButtonRemove As ToolStripButton
+    Friend WithEvents SetEndButton As ToolStripButton
+    Friend WithEvents EditTagButton As ToolStripButton
     Friend WithEvents ButtonStop As ToolStripButton
     Friend WithEvents ColumnFormat As ColumnHeader
     Friend WithEvents ColumnBitrate As ColumnHeader
@@ -94,7 +94,7 @@ Partial Class MainForm
     Friend WithEvents MenuSupport As ToolStripMenuItem
     Friend WithEvents MenuUpdate As ToolStripMenuItem
     Friend WithEvents MenuWebsite As ToolStripMenuItem
-    Friend WithEvents MoveUpButton As ToolStripButton
+    Friend WithEvents OptionsButton As ToolStripButton
     Friend WithEvents NextConversionTimer As System.Windows.Forms.Timer
     Friend WithEvents SeparatorDonate As ToolStripSeparator
     Friend WithEvents SeparatorFile As ToolStripSeparator

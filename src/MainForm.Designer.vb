@@ -27,17 +27,17 @@ Partial Class MainForm
         Me.ContentPanel = New System.Windows.Forms.Panel
         Me.ScrollBar = New System.Windows.Forms.HScrollBar
         Me.MainToolStrip = New System.Windows.Forms.ToolStrip
+        Me.ZoomMaxButton = New System.Windows.Forms.ToolStripButton
+        Me.CheckAllButton = New System.Windows.Forms.ToolStripButton
+        Me.UncheckAllButton = New System.Windows.Forms.ToolStripButton
+        Me.EditTagButton = New System.Windows.Forms.ToolStripButton
+        Me.ToolbarSeparator = New System.Windows.Forms.ToolStripSeparator
+        Me.SetStartButton = New System.Windows.Forms.ToolStripButton
+        Me.SetEndButton = New System.Windows.Forms.ToolStripButton
+        Me.SeparatorOptions = New System.Windows.Forms.ToolStripSeparator
         Me.PlayButton = New System.Windows.Forms.ToolStripButton
         Me.StopButton = New System.Windows.Forms.ToolStripButton
-        Me.DeleteButton = New System.Windows.Forms.ToolStripButton
-        Me.ButtonRemove = New System.Windows.Forms.ToolStripButton
-        Me.ToolbarSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.ButtonBrowse = New System.Windows.Forms.ToolStripButton
-        Me.ButtonOptions = New System.Windows.Forms.ToolStripButton
-        Me.SeparatorOptions = New System.Windows.Forms.ToolStripSeparator
-        Me.AddButton = New System.Windows.Forms.ToolStripButton
-        Me.ButtonAddFiles = New System.Windows.Forms.ToolStripButton
-        Me.ButtonClear = New System.Windows.Forms.ToolStripButton
+        Me.StopAllButton = New System.Windows.Forms.ToolStripButton
         Me.ImportSeparator = New System.Windows.Forms.ToolStripSeparator
         Me.InfoLabel = New System.Windows.Forms.ToolStripLabel
         Me.LabelProgress = New System.Windows.Forms.ToolStripLabel
@@ -63,9 +63,9 @@ Partial Class MainForm
         Me.MenuFormat4 = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuFormat5 = New System.Windows.Forms.ToolStripMenuItem
         Me.ButtonStop = New System.Windows.Forms.ToolStripButton
-        Me.ConvertButton = New System.Windows.Forms.ToolStripButton
+        Me.ClearListButton = New System.Windows.Forms.ToolStripButton
         Me.ThirdSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.MoveUpButton = New System.Windows.Forms.ToolStripButton
+        Me.OptionsButton = New System.Windows.Forms.ToolStripButton
         Me.ButtonCancel = New System.Windows.Forms.ToolStripButton
         Me.FourthSeparator = New System.Windows.Forms.ToolStripSeparator
         Me.ConvertSelectedButton = New System.Windows.Forms.ToolStripButton
@@ -81,7 +81,7 @@ Partial Class MainForm
         Me.FileSeparator = New System.Windows.Forms.ToolStripSeparator
         Me.HelpMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.HelpSeparator = New System.Windows.Forms.ToolStripSeparator
-        Me.AboutItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.ExitMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.EditOptionsMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.LicenseItem = New System.Windows.Forms.ToolStripMenuItem
         Me.LicenseSeparator = New System.Windows.Forms.ToolStripSeparator
@@ -101,7 +101,7 @@ Partial Class MainForm
         Me.OptionsItem = New System.Windows.Forms.ToolStripMenuItem
         Me.OptionsSeparator = New System.Windows.Forms.ToolStripSeparator
         Me.ExportItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.ImportItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.AboutMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.StatusBar.SuspendLayout()
         Me.FileListMenu.SuspendLayout()
         Me.MainSplitter.Panel1.SuspendLayout()
@@ -234,83 +234,83 @@ Partial Class MainForm
         Me.ScrollBar.SmallChange = 100
         Me.ScrollBar.TabIndex = 0
         'MainToolStrip
-        Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PlayButton, Me.StopButton, Me.DeleteButton, Me.ButtonRemove, Me.ToolbarSeparator, Me.ButtonBrowse, Me.ButtonOptions, Me.SeparatorOptions, Me.AddButton, Me.ButtonAddFiles, Me.ButtonClear, Me.ImportSeparator, Me.InfoLabel, Me.LabelProgress, Me.IdleImageLabel, Me.ComboFormat})
+        Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ZoomMaxButton, Me.CheckAllButton, Me.UncheckAllButton, Me.EditTagButton, Me.ToolbarSeparator, Me.SetStartButton, Me.SetEndButton, Me.SeparatorOptions, Me.PlayButton, Me.StopButton, Me.StopAllButton, Me.ImportSeparator, Me.InfoLabel, Me.LabelProgress, Me.IdleImageLabel, Me.ComboFormat})
         Me.MainToolStrip.Location = New System.Drawing.Point(0, 0)
         Me.MainToolStrip.Name = "ToolStrip1"
         Me.MainToolStrip.Size = New System.Drawing.Size(631, 23)
         Me.MainToolStrip.TabIndex = 0
         Me.MainToolStrip.Text = "ToolStrip1"
-        'PlayButton
-        Me.PlayButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.PlayButton.Image = CType(resources.GetObject("ToolStripButton1.Image"), System.Drawing.Image)
-        Me.PlayButton.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.PlayButton.Name = "ToolStripButton1"
-        Me.PlayButton.Size = New System.Drawing.Size(23, 20)
-        Me.PlayButton.ToolTipText = "Gray scale"
-        'StopButton
-        Me.StopButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.StopButton.Image = CType(resources.GetObject("ToolStripButton2.Image"), System.Drawing.Image)
-        Me.StopButton.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.StopButton.Name = "ToolStripButton2"
-        Me.StopButton.Size = New System.Drawing.Size(23, 20)
-        Me.StopButton.ToolTipText = "Ambercolor"
-        'DeleteButton
-        Me.DeleteButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.DeleteButton.Image = CType(resources.GetObject("ToolStripButton3.Image"), System.Drawing.Image)
-        Me.DeleteButton.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.DeleteButton.Name = "ToolStripButton3"
-        Me.DeleteButton.Size = New System.Drawing.Size(23, 20)
-        Me.DeleteButton.ToolTipText = "Blue scale"
-        'ButtonRemove
-        Me.ButtonRemove.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ButtonRemove.Image = CType(resources.GetObject("ToolStripButton4.Image"), System.Drawing.Image)
-        Me.ButtonRemove.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ButtonRemove.Name = "ToolStripButton4"
-        Me.ButtonRemove.Size = New System.Drawing.Size(23, 20)
-        Me.ButtonRemove.ToolTipText = "Purple scale"
+        'ZoomMaxButton
+        Me.ZoomMaxButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.ZoomMaxButton.Image = CType(resources.GetObject("ToolStripButton1.Image"), System.Drawing.Image)
+        Me.ZoomMaxButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.ZoomMaxButton.Name = "ToolStripButton1"
+        Me.ZoomMaxButton.Size = New System.Drawing.Size(23, 20)
+        Me.ZoomMaxButton.ToolTipText = "Gray scale"
+        'CheckAllButton
+        Me.CheckAllButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.CheckAllButton.Image = CType(resources.GetObject("ToolStripButton2.Image"), System.Drawing.Image)
+        Me.CheckAllButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.CheckAllButton.Name = "ToolStripButton2"
+        Me.CheckAllButton.Size = New System.Drawing.Size(23, 20)
+        Me.CheckAllButton.ToolTipText = "Ambercolor"
+        'UncheckAllButton
+        Me.UncheckAllButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.UncheckAllButton.Image = CType(resources.GetObject("ToolStripButton3.Image"), System.Drawing.Image)
+        Me.UncheckAllButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.UncheckAllButton.Name = "ToolStripButton3"
+        Me.UncheckAllButton.Size = New System.Drawing.Size(23, 20)
+        Me.UncheckAllButton.ToolTipText = "Blue scale"
+        'EditTagButton
+        Me.EditTagButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.EditTagButton.Image = CType(resources.GetObject("ToolStripButton4.Image"), System.Drawing.Image)
+        Me.EditTagButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.EditTagButton.Name = "ToolStripButton4"
+        Me.EditTagButton.Size = New System.Drawing.Size(23, 20)
+        Me.EditTagButton.ToolTipText = "Purple scale"
         'ToolbarSeparator
         Me.ToolbarSeparator.Name = "ToolStripSeparator3"
         Me.ToolbarSeparator.Size = New System.Drawing.Size(6, 23)
-        'ButtonBrowse
-        Me.ButtonBrowse.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ButtonBrowse.Enabled = False
-        Me.ButtonBrowse.Image = CType(resources.GetObject("btn_play.Image"), System.Drawing.Image)
-        Me.ButtonBrowse.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ButtonBrowse.Name = "btn_play"
-        Me.ButtonBrowse.Size = New System.Drawing.Size(23, 20)
-        Me.ButtonBrowse.Text = "Play"
-        'ButtonOptions
-        Me.ButtonOptions.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ButtonOptions.Enabled = False
-        Me.ButtonOptions.Image = CType(resources.GetObject("btn_pause.Image"), System.Drawing.Image)
-        Me.ButtonOptions.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ButtonOptions.Name = "btn_pause"
-        Me.ButtonOptions.Size = New System.Drawing.Size(23, 20)
-        Me.ButtonOptions.Text = "Pause"
+        'SetStartButton
+        Me.SetStartButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.SetStartButton.Enabled = False
+        Me.SetStartButton.Image = CType(resources.GetObject("btn_play.Image"), System.Drawing.Image)
+        Me.SetStartButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.SetStartButton.Name = "btn_play"
+        Me.SetStartButton.Size = New System.Drawing.Size(23, 20)
+        Me.SetStartButton.Text = "Play"
+        'SetEndButton
+        Me.SetEndButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.SetEndButton.Enabled = False
+        Me.SetEndButton.Image = CType(resources.GetObject("btn_pause.Image"), System.Drawing.Image)
+        Me.SetEndButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.SetEndButton.Name = "btn_pause"
+        Me.SetEndButton.Size = New System.Drawing.Size(23, 20)
+        Me.SetEndButton.Text = "Pause"
         'SeparatorOptions
         Me.SeparatorOptions.Name = "ToolStripSeparator2"
         Me.SeparatorOptions.Size = New System.Drawing.Size(6, 23)
-        'AddButton
-        Me.AddButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.AddButton.Image = CType(resources.GetObject("ToolStripButton5.Image"), System.Drawing.Image)
-        Me.AddButton.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.AddButton.Name = "ToolStripButton5"
-        Me.AddButton.Size = New System.Drawing.Size(23, 20)
-        Me.AddButton.ToolTipText = "Add array"
-        'ButtonAddFiles
-        Me.ButtonAddFiles.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ButtonAddFiles.Image = CType(resources.GetObject("ToolStripButton6.Image"), System.Drawing.Image)
-        Me.ButtonAddFiles.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ButtonAddFiles.Name = "ToolStripButton6"
-        Me.ButtonAddFiles.Size = New System.Drawing.Size(23, 20)
-        Me.ButtonAddFiles.ToolTipText = "Remove array"
-        'ButtonClear
-        Me.ButtonClear.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ButtonClear.Image = CType(resources.GetObject("ToolStripButton7.Image"), System.Drawing.Image)
-        Me.ButtonClear.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ButtonClear.Name = "ToolStripButton7"
-        Me.ButtonClear.Size = New System.Drawing.Size(23, 20)
-        Me.ButtonClear.Text = "More"
+        'PlayButton
+        Me.PlayButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.PlayButton.Image = CType(resources.GetObject("ToolStripButton5.Image"), System.Drawing.Image)
+        Me.PlayButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.PlayButton.Name = "ToolStripButton5"
+        Me.PlayButton.Size = New System.Drawing.Size(23, 20)
+        Me.PlayButton.ToolTipText = "Add array"
+        'StopButton
+        Me.StopButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.StopButton.Image = CType(resources.GetObject("ToolStripButton6.Image"), System.Drawing.Image)
+        Me.StopButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.StopButton.Name = "ToolStripButton6"
+        Me.StopButton.Size = New System.Drawing.Size(23, 20)
+        Me.StopButton.ToolTipText = "Remove array"
+        'StopAllButton
+        Me.StopAllButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.StopAllButton.Image = CType(resources.GetObject("ToolStripButton7.Image"), System.Drawing.Image)
+        Me.StopAllButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.StopAllButton.Name = "ToolStripButton7"
+        Me.StopAllButton.Size = New System.Drawing.Size(23, 20)
+        Me.StopAllButton.Text = "More"
         'ImportSeparator
         Me.ImportSeparator.Name = "ToolStripSeparator1"
         Me.ImportSeparator.Size = New System.Drawing.Size(6, 23)
@@ -372,7 +372,7 @@ Partial Class MainForm
         'ButtonStrip
         Me.ButtonStrip.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.ButtonStrip.ImageScalingSize = New System.Drawing.Size(32, 32)
-        Me.ButtonStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.BrowseButton, Me.ButtonConvert, Me.ButtonStop, Me.ConvertButton, Me.ThirdSeparator, Me.MoveUpButton, Me.ButtonCancel, Me.FourthSeparator, Me.ConvertSelectedButton, Me.FifthSeparator, Me.ExitButton})
+        Me.ButtonStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.BrowseButton, Me.ButtonConvert, Me.ButtonStop, Me.ClearListButton, Me.ThirdSeparator, Me.OptionsButton, Me.ButtonCancel, Me.FourthSeparator, Me.ConvertSelectedButton, Me.FifthSeparator, Me.ExitButton})
         Me.ButtonStrip.Location = New System.Drawing.Point(0, 24)
         Me.ButtonStrip.Name = "ToolStrip2"
         Me.ButtonStrip.Size = New System.Drawing.Size(631, 54)
@@ -432,23 +432,23 @@ Partial Class MainForm
         Me.ButtonStop.Text = "&Open"
         Me.ButtonStop.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
         Me.ButtonStop.Visible = False
-        'ConvertButton
-        Me.ConvertButton.Image = CType(resources.GetObject("btnopenfile.Image"), System.Drawing.Image)
-        Me.ConvertButton.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ConvertButton.Name = "btnopenfile"
-        Me.ConvertButton.Size = New System.Drawing.Size(55, 51)
-        Me.ConvertButton.Text = "&Open file"
-        Me.ConvertButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        'ClearListButton
+        Me.ClearListButton.Image = CType(resources.GetObject("btnopenfile.Image"), System.Drawing.Image)
+        Me.ClearListButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.ClearListButton.Name = "btnopenfile"
+        Me.ClearListButton.Size = New System.Drawing.Size(55, 51)
+        Me.ClearListButton.Text = "&Open file"
+        Me.ClearListButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
         'ThirdSeparator
         Me.ThirdSeparator.Name = "ToolStripSeparator6"
         Me.ThirdSeparator.Size = New System.Drawing.Size(6, 54)
-        'MoveUpButton
-        Me.MoveUpButton.Image = CType(resources.GetObject("btn_moveup.Image"), System.Drawing.Image)
-        Me.MoveUpButton.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.MoveUpButton.Name = "btn_moveup"
-        Me.MoveUpButton.Size = New System.Drawing.Size(70, 51)
-        Me.MoveUpButton.Text = "Move up"
-        Me.MoveUpButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        'OptionsButton
+        Me.OptionsButton.Image = CType(resources.GetObject("btn_moveup.Image"), System.Drawing.Image)
+        Me.OptionsButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.OptionsButton.Name = "btn_moveup"
+        Me.OptionsButton.Size = New System.Drawing.Size(70, 51)
+        Me.OptionsButton.Text = "Move up"
+        Me.OptionsButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
         'ButtonCancel
         Me.ButtonCancel.Image = CType(resources.GetObject("btn_movedow.Image"), System.Drawing.Image)
         Me.ButtonCancel.ImageTransparentColor = System.Drawing.Color.Magenta
@@ -496,7 +496,7 @@ Partial Class MainForm
         Me.MainMenu.TabIndex = 7
         Me.MainMenu.Text = "MenuStrip1"
         'FileMenuItem
-        Me.FileMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.EditMenuItem, Me.ViewMenuItem, Me.MenuLicense, Me.FileSeparator, Me.HelpMenuItem, Me.HelpSeparator, Me.AboutItem})
+        Me.FileMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.EditMenuItem, Me.ViewMenuItem, Me.MenuLicense, Me.FileSeparator, Me.HelpMenuItem, Me.HelpSeparator, Me.ExitMenuItem})
         Me.FileMenuItem.Name = "openFiles"
         Me.FileMenuItem.Size = New System.Drawing.Size(37, 20)
         Me.FileMenuItem.Text = "File"
@@ -530,10 +530,10 @@ Partial Class MainForm
         'HelpSeparator
         Me.HelpSeparator.Name = "viewconsole"
         Me.HelpSeparator.Size = New System.Drawing.Size(234, 6)
-        'AboutItem
-        Me.AboutItem.Name = "ViewToolStripMenuItem"
-        Me.AboutItem.Size = New System.Drawing.Size(237, 22)
-        Me.AboutItem.Text = "View"
+        'ExitMenuItem
+        Me.ExitMenuItem.Name = "ViewToolStripMenuItem"
+        Me.ExitMenuItem.Size = New System.Drawing.Size(237, 22)
+        Me.ExitMenuItem.Text = "View"
         'EditOptionsMenuItem
         Me.EditOptionsMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.LicenseItem, Me.LicenseSeparator})
         Me.EditOptionsMenuItem.Name = "EditToolStripMenuItem"
@@ -608,7 +608,7 @@ Partial Class MainForm
         Me.MenuSupport.Size = New System.Drawing.Size(251, 22)
         Me.MenuSupport.Text = "Empty windows"
         'LanguageItem
-        Me.LanguageItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OptionsItem, Me.OptionsSeparator, Me.ExportItem, Me.ImportItem})
+        Me.LanguageItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OptionsItem, Me.OptionsSeparator, Me.ExportItem, Me.AboutMenuItem})
         Me.LanguageItem.Name = "Q"
         Me.LanguageItem.Size = New System.Drawing.Size(82, 20)
         Me.LanguageItem.Text = "Help"
@@ -625,12 +625,12 @@ Partial Class MainForm
         Me.ExportItem.Name = "ToolStripMenuItem10"
         Me.ExportItem.Size = New System.Drawing.Size(176, 22)
         Me.ExportItem.Text = "CODEC"
-        'ImportItem
-        Me.ImportItem.Image = CType(resources.GetObject("Search_Return.Image"), System.Drawing.Image)
-        Me.ImportItem.Name = "Search_Return"
-        Me.ImportItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.I), System.Windows.Forms.Keys)
-        Me.ImportItem.Size = New System.Drawing.Size(176, 22)
-        Me.ImportItem.Text = "Clear"
+        'AboutMenuItem
+        Me.AboutMenuItem.Image = CType(resources.GetObject("Search_Return.Image"), System.Drawing.Image)
+        Me.AboutMenuItem.Name = "Search_Return"
+        Me.AboutMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.I), System.Windows.Forms.Keys)
+        Me.AboutMenuItem.Size = New System.Drawing.Size(176, 22)
+        Me.AboutMenuItem.Text = "Clear"
         'MainForm
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font

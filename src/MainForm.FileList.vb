@@ -32,12 +32,12 @@ Partial Public Class MainForm
             ' mIsConverting is always the opposite of value.
             mIsConverting = Not value
             BrowseButton.Enabled = value
-            ConvertButton.Enabled = value
+            ClearListButton.Enabled = value
             ButtonConvert.Visible = value
             ' The cancel button shows only while the save button is hidden, so one of them is
             ' always on the strip.
             ButtonCancel.Visible = Not value
-            MoveUpButton.Enabled = value
+            OptionsButton.Enabled = value
             EditMenuItem.Enabled = value
             MainToolStrip.Enabled = value
             MenuLicense.Enabled = value
@@ -63,15 +63,15 @@ Partial Public Class MainForm
         ContentPanel.Controls.Add(TabDraw)
         MainToolStrip.Items.Add(New ToolStripControlHost(Visualizer))
         AddHandler FileList.SelectedIndexChanged, AddressOf OnSelectedIndexChanged
-        AddHandler PlayButton.Click, AddressOf OnZoomMaxClick
-        AddHandler StopButton.Click, AddressOf OnCheckAllClick
-        AddHandler DeleteButton.Click, AddressOf UncheckAllItems
-        AddHandler ButtonRemove.Click, AddressOf OnEditTagClick
-        AddHandler ButtonBrowse.Click, AddressOf OnSetStartClick
-        AddHandler ButtonOptions.Click, AddressOf OnSetEndClick
-        AddHandler AddButton.Click, AddressOf OnPlayClick
-        AddHandler ButtonAddFiles.Click, AddressOf OnStopClick
-        AddHandler ButtonClear.Click, AddressOf OnStopAllButtonClick
+        AddHandler ZoomMaxButton.Click, AddressOf OnZoomMaxClick
+        AddHandler CheckAllButton.Click, AddressOf OnCheckAllClick
+        AddHandler UncheckAllButton.Click, AddressOf UncheckAllItems
+        AddHandler EditTagButton.Click, AddressOf OnEditTagClick
+        AddHandler SetStartButton.Click, AddressOf OnSetStartClick
+        AddHandler SetEndButton.Click, AddressOf OnSetEndClick
+        AddHandler PlayButton.Click, AddressOf OnPlayClick
+        AddHandler StopButton.Click, AddressOf OnStopClick
+        AddHandler StopAllButton.Click, AddressOf OnStopAllButtonClick
         AddHandler ComboFormat.SelectedIndexChanged, AddressOf OnModeSelectionChanged
         AddHandler BrowseButton.Click, AddressOf OnAddFilesClick
         AddHandler ButtonConvert.ButtonClick, AddressOf OnConvertClick
@@ -81,8 +81,8 @@ Partial Public Class MainForm
         AddHandler MenuFormat3.Click, AddressOf SelectMode3Click
         AddHandler MenuFormat4.Click, AddressOf SelectMode4Click
         AddHandler MenuFormat5.Click, AddressOf SelectMode5Click
-        AddHandler ConvertButton.Click, AddressOf OnResetClick
-        AddHandler MoveUpButton.Click, AddressOf ShowOptionsDialog
+        AddHandler ClearListButton.Click, AddressOf OnResetClick
+        AddHandler OptionsButton.Click, AddressOf ShowOptionsDialog
         AddHandler ButtonCancel.Click, AddressOf OnCancelClick
         AddHandler ConvertSelectedButton.Click, AddressOf ConvertSelectedFile
         AddHandler ExitButton.Click, AddressOf OnExitClick
@@ -91,7 +91,7 @@ Partial Public Class MainForm
         AddHandler ViewMenuItem.Click, AddressOf OnCancelClick
         AddHandler MenuLicense.Click, AddressOf ConvertSelectedFile
         AddHandler HelpMenuItem.Click, AddressOf OnOpenOutputFolderClick
-        AddHandler AboutItem.Click, AddressOf OnExitClick
+        AddHandler ExitMenuItem.Click, AddressOf OnExitClick
         AddHandler LicenseItem.Click, AddressOf ShowOptionsDialog
         AddHandler MenuRecent.Click, AddressOf OnEditTagClick
         AddHandler MenuWebsite.Click, AddressOf OnCheckAllClick
@@ -103,11 +103,11 @@ Partial Public Class MainForm
         AddHandler MenuSupport.Click, AddressOf OnSetEndClick
         AddHandler OptionsItem.Click, AddressOf OnNoOpClick
         AddHandler ExportItem.Click, AddressOf OnNoOpClick
-        AddHandler ImportItem.Click, AddressOf OnAboutClick
+        AddHandler AboutMenuItem.Click, AddressOf OnAboutClick
         AddHandler SettingsMenuItem.Click, AddressOf ConvertSelectedFile
         AddHandler OpenMenuItem.Click, AddressOf OnOpenOutputFolderClick
         AddHandler MenuClearRecent.Click, AddressOf OnEditTagClick
-        MoveUpButton.Text = UiText.Lines(35)
+        OptionsButton.Text = UiText.Lines(35)
         ButtonCancel.Text = UiText.Lines(14)
         ConvertSelectedButton.Text = UiText.Lines(11)
         ExitButton.Text = UiText.Lines(13)
@@ -273,16 +273,16 @@ Partial Public Class MainForm
         Return IdleImageLabel
     End Function
     Private Function GetStopButton() As ToolStripButton
-        Return ButtonAddFiles
+        Return StopButton
     End Function
     Private Function GetStopAllButton() As ToolStripButton
-        Return ButtonClear
+        Return StopAllButton
     End Function
     Private Function GetSetStartButton() As ToolStripButton
-        Return ButtonBrowse
+        Return SetStartButton
     End Function
     Private Function GetSetEndButton() As ToolStripButton
-        Return ButtonOptions
+        Return SetEndButton
     End Function
     Private Function GetSetStartMenuItem() As ToolStripMenuItem
         Return MenuContents

@@ -226,7 +226,7 @@ Public Class ConversionTests
             Dim row As ListViewItem = AddCopy(form, Tone("playconv.m4a", 300, "-c:a aac"))
             Dim sf As soundfiles = AppSettings.FileList(row.Index)
             row.Selected = True
-            Assert.True(WaitFor(Function() form.AddButton.Enabled, 30))
+            Assert.True(WaitFor(Function() form.PlayButton.Enabled, 30))
             sf.mCurrentPosPlayer = 1
             sf.setStartToCurrentPos()
             sf.mCurrentPosPlayer = 299
@@ -239,7 +239,7 @@ Public Class ConversionTests
             Assert.True(sf.mCONVERTING)
             Assert.True(WaitFor(Function() form.ButtonConvert.Visible AndAlso Not sf.mCONVERTING, 120))
             sf.stopPlay()
-            Assert.True(WaitFor(Function() form.AddButton.Enabled AndAlso Not sf.isPLaying(), 5))
+            Assert.True(WaitFor(Function() form.PlayButton.Enabled AndAlso Not sf.isPLaying(), 5))
             Assert.InRange(Val(Probe(Path.ChangeExtension(sf.FileName, ".wav"), "format=duration")), 297, 299)
         Finally
             Close(form)

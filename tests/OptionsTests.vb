@@ -34,14 +34,14 @@ Public Class OptionsTests
                                                                                      p.lamePathTextBox.Text = "/usr/bin/lame"
                                                                                      p.StartButton.PerformClick()
                                                                                  End Sub)
-            form.MoveUpButton.PerformClick()
+            form.OptionsButton.PerformClick()
             Assert.Equal("|True|False", shown)
             Assert.True(AppSettings.EncoderFound)
             Assert.Equal("/usr/bin/lame", AppSettings.LamePath)
             ' The dialog is opened again and shows the settings as they are now.
             AppSettings.LamePath = "/usr/bin/lame-other"
             WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.Parameters, Sub() shown = Free_M4A_Audio_Converter.My.Forms.Parameters.lamePathTextBox.Text)
-            form.MoveUpButton.PerformClick()
+            form.OptionsButton.PerformClick()
             Assert.Equal("/usr/bin/lame-other", shown)
         Finally
             CloseMainForm()
@@ -92,7 +92,7 @@ Public Class OptionsTests
             Assert.Equal(0, form.FileList.CheckedItems.Count)
             form.MenuWebsite.PerformClick()
             Assert.Equal(2, form.FileList.CheckedItems.Count)
-            form.ConvertButton.PerformClick()
+            form.ClearListButton.PerformClick()
             Assert.Equal(0, form.FileList.Items.Count)
             Assert.Equal(0, AppSettings.FileList.Count)
         Finally
@@ -106,7 +106,7 @@ Public Class OptionsTests
         Try
             Dim version As String = Nothing
             WhileShown(Function() Free_M4A_Audio_Converter.My.Forms.About, Sub() version = Free_M4A_Audio_Converter.My.Forms.About.Label6.Text)
-            form.ImportItem.PerformClick()
+            form.AboutMenuItem.PerformClick()
             Assert.Equal("Version " & GetType(MainForm).Assembly.GetName().Version.ToString(3), version)
         Finally
             CloseMainForm()

@@ -10,18 +10,18 @@ Public Class PlaybackTests
             form.AddFiles(New String() {Tone("play10.mp3")})
             form.FileList.Items(0).Selected = True
             ' The toolbar, and with it Play, stays off while the waveform loads.
-            Assert.True(WaitFor(Function() form.AddButton.Enabled, 15))
+            Assert.True(WaitFor(Function() form.PlayButton.Enabled, 15))
             Dim sel As soundfiles = AppSettings.FileList(0)
             form.MenuHelp.PerformClick()
             Assert.True(WaitFor(Function() sel.mCurrentPosPlayer > 1, 15), "position")
             Assert.True(sel.isPLaying())
             Assert.True(form.isPlaying())
-            Assert.False(form.AddButton.Enabled)
-            Assert.True(form.ButtonAddFiles.Enabled)
+            Assert.False(form.PlayButton.Enabled)
+            Assert.True(form.StopButton.Enabled)
             form.MenuLanguage.PerformClick()
-            Assert.True(WaitFor(Function() form.AddButton.Enabled AndAlso Not sel.isPLaying(), 5), "stopped")
+            Assert.True(WaitFor(Function() form.PlayButton.Enabled AndAlso Not sel.isPLaying(), 5), "stopped")
             Assert.Equal(sel.myDemuxer.demuxer.seekMSecFrames(sel.xStartSample) / 1000, sel.mCurrentPosPlayer)
-            Assert.False(form.ButtonAddFiles.Enabled)
+            Assert.False(form.StopButton.Enabled)
         Finally
             CloseMainForm()
         End Try
@@ -67,14 +67,14 @@ Public Class PlaybackTests
         Try
             form.AddFiles(New String() {Tone("marked10.mp3")})
             form.FileList.Items(0).Selected = True
-            Assert.True(WaitFor(Function() form.AddButton.Enabled, 15))
+            Assert.True(WaitFor(Function() form.PlayButton.Enabled, 15))
             Dim sf As soundfiles = AppSettings.FileList(0)
             sf.xStartSample = FrameAt(sf, 2)
             sf.xEndSample = FrameAt(sf, 4)
             sf.PLayMusicParameter(0, 0, False)
             sf.PlayMusic()
             Assert.True(WaitFor(Function() sf.isPLaying(), 5))
-            Assert.True(WaitFor(Function() form.AddButton.Enabled AndAlso Not sf.isPLaying(), 10), "end marker")
+            Assert.True(WaitFor(Function() form.PlayButton.Enabled AndAlso Not sf.isPLaying(), 10), "end marker")
             Assert.InRange(sf.mCurrentPosPlayer, 3.9, 4.3)
 
             ' stopPlay halts without rewinding, and the next play resumes there.
@@ -82,7 +82,7 @@ Public Class PlaybackTests
             sf.PlayMusic()
             Assert.True(WaitFor(Function() sf.mCurrentPosPlayer > 2.8, 10), "second play")
             sf.stopPlay()
-            Assert.True(WaitFor(Function() form.AddButton.Enabled AndAlso Not sf.isPLaying(), 5), "stopPlay")
+            Assert.True(WaitFor(Function() form.PlayButton.Enabled AndAlso Not sf.isPLaying(), 5), "stopPlay")
             Dim stoppedAt As Double = sf.mCurrentPosPlayer
             Assert.InRange(stoppedAt, 2.8, 3.3)
             Assert.True(sf._mStopped)
@@ -91,7 +91,7 @@ Public Class PlaybackTests
             Assert.True(WaitFor(Function() sf.isPLaying(), 5), "resume")
             Assert.InRange(sf.mCurrentPosPlayer, stoppedAt, stoppedAt + 0.5)
             sf.sTopGoStart()
-            Assert.True(WaitFor(Function() form.AddButton.Enabled AndAlso Not sf.isPLaying(), 5), "sTopGoStart")
+            Assert.True(WaitFor(Function() form.PlayButton.Enabled AndAlso Not sf.isPLaying(), 5), "sTopGoStart")
             Assert.Equal(sf.myDemuxer.demuxer.seekMSecFrames(sf.xStartSample) / 1000, sf.mCurrentPosPlayer)
         Finally
             CloseMainForm()

@@ -33,7 +33,7 @@ Public Class WaveformTests
 
             ' Zoom to the maximum: one column per frame, and the scroll bar moves along it.
             SelectRow(form, 1, m4a)
-            form.PlayButton.PerformClick()
+            form.ZoomMaxButton.PerformClick()
             Dim columns As Integer = m4a.myDemuxer.demuxer.frameOffsets.Length - 1
             Assert.True(WaitFor(Function() form.TabDraw.Width = columns))
             Assert.Equal(columns - form.ContentPanel.Width + 100, form.ScrollBar.Maximum)
