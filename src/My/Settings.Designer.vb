@@ -1,9 +1,12 @@
 Namespace My
-    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    <HideModuleName()>
     Friend Module MySettingsProperty
-        Friend ReadOnly Property Settings() As Global.Free_M4A_Audio_Converter.My.MySettings
+        ''' <summary>
+        ''' Returns the shared default instance, so every caller sees the same changes.
+        ''' </summary>
+        Friend ReadOnly Property Settings() As My.MySettings
             Get
-                Return Global.Free_M4A_Audio_Converter.My.MySettings.Default
+                Return My.MySettings.Default
             End Get
         End Property
     End Module
