@@ -44,7 +44,7 @@ Friend Module AppResources
     '''<summary>
     '''  Looks up a localized resource of type System.Drawing.Bitmap.
     '''</summary>
-    Friend Function GetFirstBitmap() As System.Drawing.Bitmap
+    Friend Function GetMenuBackground() As System.Drawing.Bitmap
         Dim obj As Object = GetResourceManager().GetObject(StringTable.rt(-116399477), resourceCulture)
         Return CType(obj, System.Drawing.Bitmap)
     End Function

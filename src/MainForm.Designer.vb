@@ -487,7 +487,7 @@ Partial Class MainForm
         Me.ImageListIcons.TransparentColor = System.Drawing.Color.Transparent
         Me.ImageListIcons.Images.SetKeyName(0, "imageres_75.ico")
         'MainMenu
-        Me.MainMenu.BackgroundImage = AppResources.GetFirstBitmap()
+        Me.MainMenu.BackgroundImage = AppResources.GetMenuBackground()
         Me.MainMenu.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.MainMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FileMenuItem, Me.EditOptionsMenuItem, Me.MenuPreferences, Me.LanguageItem})
         Me.MainMenu.Location = New System.Drawing.Point(0, 0)
